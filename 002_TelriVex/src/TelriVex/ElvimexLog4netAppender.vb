@@ -1,0 +1,27 @@
+Imports log4net.Core
+
+Namespace TelriVex
+Public Class ElvimexLog4netAppender
+    Inherits log4net.Appender.AppenderSkeleton
+    Shared Public m_Form As TelriVexForm
+
+    Protected Overrides Sub Append(ByVal loggingEvent As log4net.Core.LoggingEvent)
+        ' Events logged before the form is assigned are dropped, not queued.
+        If m_Form IsNot Nothing Then
+
+            Dim logtype As ErrorStatusForm.LogType = ErrorStatusForm.LogType.Info
+            ' Matched by exact level name, so FATAL, DEBUG and custom levels all show as Info.
+            Select Case loggingEvent.Level.Name
+                Case "WARN"
+                    logtype = ErrorStatusForm.LogType.Warning
+                Case "ERROR"
+                    logtype = ErrorStatusForm.LogType.Error
+            End Select
+            Dim Message As String = RenderLoggingEvent(loggingEvent)
+            m_Form.LogMessage(logtype, Message)
+        End If
+
+    End Sub
+
+End Class
+End Namespace

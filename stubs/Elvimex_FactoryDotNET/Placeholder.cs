@@ -1,0 +1,1 @@
+namespace Elvimex_FactoryDotNET { }

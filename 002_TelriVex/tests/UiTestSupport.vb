@@ -1,0 +1,83 @@
+' Shared support for the tests that drive the program's forms under Xvfb.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Module UiTestSupport
+
+    ''' <summary>
+    ''' Runs the action while a timer answers every message box (or other modal dialog) it opens by
+    ''' clicking the button with the given text (or closing the dialog when there is none).
+    ''' Returns the caption and message of each dialog answered.
+    ''' </summary>
+    Public Function AnswerDialogs(action As Action, Optional answer As String = "OK") As List(Of String)
+        Dim shown As New List(Of String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    If Not f.Modal Then Continue For
+                    shown.Add(f.Text & ": " & DialogMessage(f))
+                    Dim button = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer)
+                    If button IsNot Nothing Then button.PerformClick() Else f.Close()
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Stop()
+            timer.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    ''' <summary>Pumps the message loop until the condition holds or the time runs out.</summary>
+    Public Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
+        Dim until = DateTime.Now.AddSeconds(seconds)
+        While Not condition() AndAlso DateTime.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+        Return condition()
+    End Function
+
+    ''' <summary>Reads a private field or property of an object by name.</summary>
+    Public Function Member(target As Object, name As String) As Object
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim t = target.GetType()
+        While t IsNot Nothing
+            Dim f = t.GetField(name, flags)
+            If f IsNot Nothing Then Return f.GetValue(target)
+            Dim p = t.GetProperty(name, flags)
+            If p IsNot Nothing Then Return p.GetValue(target, Nothing)
+            t = t.BaseType
+        End While
+        Throw New MissingMemberException(target.GetType().Name, name)
+    End Function
+
+    ''' <summary>Calls a private method of an object by name, as its control's event would.</summary>
+    Public Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic
+        Dim m = target.GetType().GetMethods(flags).First(Function(x) x.Name = name AndAlso x.GetParameters().Length = args.Length)
+        Return m.Invoke(target, args)
+    End Function
+
+    Private Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In AllControls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ' The message of a dialog: the text of its labels, or of the string field a message box keeps.
+    Private Function DialogMessage(f As Form) As String
+        Dim labels = String.Join(" ", AllControls(f).OfType(Of Label)().Select(Function(l) l.Text))
+        If labels <> "" Then Return labels
+        For Each fi In f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            If fi.FieldType Is GetType(String) AndAlso fi.Name.ToLower().Contains("text") Then Return CStr(fi.GetValue(f))
+        Next
+        Return ""
+    End Function
+
+End Module

@@ -1,0 +1,26 @@
+#!/usr/bin/env bash
+# Builds every project and runs all test assemblies with the xunit console runner under Mono and
+# Xvfb. The last line is "N passed, N failed", summed over all test assemblies.
+set -u
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build All.sln -c Debug -v q -nologo || exit 1
+runner="$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)"
+results="$(mktemp -d)"
+export ELVIMEX_SDK_DATA="$results/sdkdata"
+mkdir -p "$ELVIMEX_SDK_DATA"
+i=0
+status=0
+for dll in 001_IPConfig/tests/bin/Debug/net48/IPConfig.Tests.dll 002_TelriVex/tests/bin/Debug/net48/TelriVex.Tests.dll; do
+  i=$((i + 1))
+  xvfb-run -a -s "-screen 0 1280x1024x24" timeout 1800 mono "$runner" "$dll" -xml "$results/r$i.xml" -noshadow -parallel none || status=1
+done
+python3 - "$results" "$status" <<'PY'
+import glob, sys, xml.etree.ElementTree as ET
+passed = failed = 0
+for f in glob.glob(sys.argv[1] + '/r*.xml'):
+    for a in ET.parse(f).getroot().iter('assembly'):
+        passed += int(a.get('passed', 0)); failed += int(a.get('failed', 0)) + int(a.get('errors', 0))
+print(f'{passed} passed, {failed} failed')
+sys.exit(1 if failed or passed == 0 or sys.argv[2] != '0' else 0)
+PY

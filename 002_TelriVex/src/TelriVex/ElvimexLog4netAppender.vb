@@ -2,20 +2,20 @@ Imports log4net.Core
 
 Namespace TelriVex
 Public Class ElvimexLog4netAppender
-    Inherits log4net.Appender.AppenderSkeleton
+    Inherits Elvimex_FactoryDotNET.ElvimexLog4netAppender
     Shared Public m_Form As TelriVexForm
 
     Protected Overrides Sub Append(ByVal loggingEvent As log4net.Core.LoggingEvent)
         ' Events logged before the form is assigned are dropped, not queued.
         If m_Form IsNot Nothing Then
 
-            Dim logtype As ErrorStatusForm.LogType = ErrorStatusForm.LogType.Info
+            Dim logtype As ElvimexLog4netAppender.LogType = ElvimexLog4netAppender.LogType.Info
             ' Matched by exact level name, so FATAL, DEBUG and custom levels all show as Info.
             Select Case loggingEvent.Level.Name
                 Case "WARN"
-                    logtype = ErrorStatusForm.LogType.Warning
+                    logtype = ElvimexLog4netAppender.LogType.Warning
                 Case "ERROR"
-                    logtype = ErrorStatusForm.LogType.Error
+                    logtype = ElvimexLog4netAppender.LogType.Error
             End Select
             Dim Message As String = RenderLoggingEvent(loggingEvent)
             m_Form.LogMessage(logtype, Message)

@@ -123,6 +123,16 @@ Partial Public Class LUTEditorForm
     Return Nothing
   End Function
 
+  ' A point dragged with Shift+Left button: clamp it and keep the list and the array in step,
+  ' as drawing does
+  Private Function zedGraphControl1_PointEditEvent(ByVal sender As ZedGraphControl, ByVal pane As GraphPane, ByVal curve As CurveItem, ByVal iPt As Integer) As String
+    Dim newY As Integer = Math.Min(Math.Max(Convert.ToInt32(curve.Points(iPt).Y), myValueMin), myValueMax)
+    curve.Points(iPt).Y = newY
+    Me.listView1.Items(iPt).Text = newY.ToString()
+    myNewValues(iPt) = newY
+    Return Nothing
+  End Function
+
   ' Update values according to the change in the listview
   Private Sub listView1_AfterLabelEdit(ByVal sender As Object, ByVal e As LabelEditEventArgs)
     ' Edit was cancelled

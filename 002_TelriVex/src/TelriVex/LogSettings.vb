@@ -254,7 +254,7 @@ Namespace TelriVex
             End Set
         End Property
 
-        <Description("Custom logging properties file path."), DisplayName("Custom logging properties file path"), [ReadOnly](True), DefaultValue(""), XmlAttribute(), Editor(GetType(UIEditors.UIFilenameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
+        <Description("Custom logging properties file path."), DisplayName("Custom logging properties file path"), [ReadOnly](True), DefaultValue(""), XmlAttribute(), Editor(GetType(PropertyGridEx.UIFilenameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public Property CustomPropertiesFilePath() As String
             Get
                 Return m_CustomFilePath
@@ -271,7 +271,7 @@ Namespace TelriVex
         ''' DefaultValue only decides bold display and Reset in the grid; it is not applied to the
         ''' field.
         ''' </summary>
-        <DefaultValue("$(ELVIMEX_SDK_DATA)\Elvimex.log"), DisplayName("Output log file path"), Description("Output log file path. This MUST be defined if a custom properties file is NOT used."), [ReadOnly](True), XmlAttribute(), Editor(GetType(UIEditors.UIFilenameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
+        <DefaultValue("$(ELVIMEX_SDK_DATA)\Elvimex.log"), DisplayName("Output log file path"), Description("Output log file path. This MUST be defined if a custom properties file is NOT used."), [ReadOnly](True), XmlAttribute(), Editor(GetType(PropertyGridEx.UIFilenameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public Property OutputLogFilePath() As String
             Get
                 Return m_OutputFilePath

@@ -9,7 +9,7 @@ Friend Class Program
     ''' The main entry point for the application
     ''' </summary>
     <STAThread()> _
-    Private Shared Sub Main()
+    Friend Shared Sub Main()
 
         ' Both handlers are attached before any form exists, so an error while the main form is
         ' still being built is still caught and reported.
@@ -46,7 +46,7 @@ Friend Class Program
             ' myControlForm is Nothing until the main form is created, and always in a second
             ' instance, so the message box is the fallback.
             If Not myControlForm Is Nothing Then
-                myControlForm.myErrorStatusForm.AddItem(ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.LogType.Exception, ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.ErrorCodes.AbnormalApplicationTermination, , Date.Now, e.ToString)
+                myControlForm.myErrorStatusForm.AddItem(ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.LogType.Exception, ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.ErrorCodes.AbnormalApplicationTermination, "", Date.Now, e.ToString)
             Else
                 MessageBox.Show(e.ToString(), System.Windows.Forms.Application.ProductName & " Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             End If
@@ -70,7 +70,7 @@ Friend Class Program
         ' running after the error is recorded.
         Dim ex As Exception = e.Exception
         If Not myControlForm Is Nothing Then
-            myControlForm.myErrorStatusForm.AddItem(ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.LogType.Exception, ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.ErrorCodes.AbnormalApplicationTermination, , Date.Now, ex.ToString)
+            myControlForm.myErrorStatusForm.AddItem(ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.LogType.Exception, ELVIMEX_FactoryDotNET.ElvimexLog4netAppender.ErrorCodes.AbnormalApplicationTermination, "", Date.Now, ex.ToString)
         Else
             MessageBox.Show(ex.ToString(), System.Windows.Forms.Application.ProductName & " Error", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
         End If

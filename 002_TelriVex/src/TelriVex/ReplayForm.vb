@@ -140,7 +140,7 @@ Public Partial Class ReplayForm
     ''' list untouched. If J_Image_Malloc returns a non-zero status, no bytes are copied into the
     ''' result.
     ''' </summary>
-    Private Function CloneImage(ByVal originalImage As ImageInfo) As ImageInfo
+    Friend Shared Function CloneImage(ByVal originalImage As ImageInfo) As ImageInfo
         Dim clonedImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
         clonedImage.ImageBuffer = IntPtr.Zero
         Dim Status As EFactoryError = J_Image_Malloc(originalImage, clonedImage, 0)
@@ -409,9 +409,11 @@ Public Partial Class ReplayForm
         toolStrip1.Enabled = True
     End Sub
 
-    ' Define the Copymemory API in VB.NET.
-    <DllImport("kernel32.dll", EntryPoint:="CopyMemory")> _
+    ' A managed copy of length bytes from source to destination (kernel32 is not to be had here).
     Private Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInt32)
+        Dim bytes(CInt(length) - 1) As Byte
+        Marshal.Copy(source, bytes, 0, bytes.Length)
+        Marshal.Copy(bytes, 0, destination, bytes.Length)
     End Sub
 
     Private m_CancelAVIFileCreation As Boolean

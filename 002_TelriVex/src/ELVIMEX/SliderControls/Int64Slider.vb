@@ -926,11 +926,11 @@ Public Class Int64Slider
         Dim innerBrush As LinearGradientBrush
         If (_orientation = Orientation.Horizontal) Then
             ' The inner gradient runs across the line: 90 degrees for horizontal, 0 for vertical.
-            innerBrush = New LinearGradientBrush(RectangleF.Inflate(drawRect, -1.5F, -1.5F), Color.LightGray, Color.DarkGray, 90, True)
+            innerBrush = New LinearGradientBrush(RectangleF.Inflate(drawRect, -1.0F, -1.0F), Color.LightGray, Color.DarkGray, 90, True)
         Else
-            innerBrush = New LinearGradientBrush(RectangleF.Inflate(drawRect, -1.5F, -1.5F), Color.LightGray, Color.DarkGray, 0, True)
+            innerBrush = New LinearGradientBrush(RectangleF.Inflate(drawRect, -1.0F, -1.0F), Color.LightGray, Color.DarkGray, 0, True)
         End If
-        g.FillRectangle(innerBrush, RectangleF.Inflate(drawRect, -1.5F, -1.5F))
+        g.FillRectangle(innerBrush, RectangleF.Inflate(drawRect, -1.0F, -1.0F))
     End Sub
 
     Private Sub DrawTracker(ByVal g As Graphics, ByVal trackerRect As RectangleF)

@@ -1,0 +1,99 @@
+' Tests of the smaller forms the main window opens: about, register access, the inter-packet delay
+' wizard and the script delay, each driven through its own controls and handlers.
+Imports TelriVex
+Imports Elvimex_FactoryDotNET
+
+Public Class FormsTests
+
+    ' Opens the first simulated camera for control; the caller closes it and the factory.
+    Private Shared Function OpenCamera(factory As CFactory) As CCamera
+        factory.Open("")
+        factory.UpdateCameraList(CFactory.EDriverType.FilterDriver)
+        Dim camera = factory.CameraList(0)
+        camera.Open()
+        Return camera
+    End Function
+
+    Private Shared Function Find(Of T As Control)(f As Form, name As String) As T
+        Return CType(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    <Fact>
+    Public Sub AboutShowsTheProgramsNameAndVersion()
+        Using about As New AboutBox1()
+            about.Show()
+            Assert.Equal("TelriVex", Find(Of Label)(about, "productNameLabel").Text)
+            Assert.Contains(GetType(AboutBox1).Assembly.GetName().Version.ToString(), Find(Of Label)(about, "versionLabel").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RegisterIsWrittenAndReadBackAtAHexAddress()
+        Dim factory As New CFactory()
+        Dim camera = OpenCamera(factory)
+        Try
+            Using f As New RegisterAccessForm(Nothing)
+                f.Show()
+                f.SetCamera(camera)
+                Find(Of TextBox)(f, "addressTextBox").Text = "0x0938"
+                Find(Of TextBox)(f, "valueTextBox").Text = "0x1F40"
+                Find(Of Button)(f, "writeButton").PerformClick()
+                Find(Of TextBox)(f, "valueTextBox").Text = "0"
+                Find(Of Button)(f, "readButton").PerformClick()
+                Assert.Equal("0x00001F40", Find(Of TextBox)(f, "valueTextBox").Text)
+            End Using
+            ' The register behind GevHeartbeatTimeout.
+            Assert.Equal(8000L, Convert.ToInt64(camera.GetNode("GevHeartbeatTimeout").Value))
+        Finally
+            camera.Close()
+            factory.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InterPacketDelayStartsAtGevSCPDWithinItsRangeAndIsWritten()
+        Dim factory As New CFactory()
+        Dim camera = OpenCamera(factory)
+        Try
+            Dim node = camera.GetNode("GevSCPD")
+            node.Value = 2500L
+            Dim start As Decimal, maximum As Decimal
+            ' As the wizard button does: the node is written only on OK.
+            Using f As New InterPacketDelayForm(camera)
+                AddHandler f.Shown, Sub()
+                                        Dim box = Find(Of NumericUpDown)(f, "delayNumericUpDown")
+                                        start = box.Value
+                                        maximum = box.Maximum
+                                        box.Value = 4000
+                                        Find(Of Button)(f, "okButton").PerformClick()
+                                    End Sub
+                If f.ShowDialog() = DialogResult.OK Then
+                    node.Value = f.InterPacketDelay
+                End If
+            End Using
+            Assert.Equal(2500D, start)
+            Assert.Equal(Convert.ToDecimal(node.Max), maximum)
+            Assert.Equal(4000L, Convert.ToInt64(node.Value))
+        Finally
+            camera.Close()
+            factory.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ScriptDelayIsAppendedInMilliseconds()
+        Dim script As New CCamera.Script()
+        ' As addScriptDelayToolStripMenuItem_Click does while a script is recorded.
+        Using f As New AddDelayForm()
+            AddHandler f.Shown, Sub()
+                                    Find(Of NumericUpDown)(f, "delayNumericUpDown").Value = 250
+                                    Find(Of Button)(f, "okButton").PerformClick()
+                                End Sub
+            If f.ShowDialog() = DialogResult.OK Then
+                script.AppendDelay(f.DelayMs)
+            End If
+        End Using
+        Assert.Equal("250", script.CommandList.Last().FeatureValue)
+    End Sub
+
+End Class

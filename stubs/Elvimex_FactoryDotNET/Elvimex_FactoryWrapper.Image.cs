@@ -1,0 +1,388 @@
+// Stand-in for the camera SDK Elvimex_FactoryDotNET (not to be had here): the image side of the
+// wrapper - pixel formats and the other image enums, the image structures, and the J_Image_*
+// functions (buffers, conversion, LUT, histogram, view windows). The work is done for real, in
+// plain managed code (ImageOps.cs, ImageView.cs).
+using System;
+using System.Runtime.InteropServices;
+using System.Text;
+
+namespace Elvimex_FactoryDotNET
+{
+    public partial class Elvimex_FactoryWrapper
+    {
+        // GenICam PFNC codes (the GigE Vision codes are the same numbers). Each format is named
+        // in the four schemes the callers use.
+        public enum EPixelFormatType : uint
+        {
+            Undefined = 0,
+            Mono8 = 0x01080001, PFNC_Mono8 = 0x01080001, GVSP_PIX_MONO8 = 0x01080001, J_GVSP_PIX_MONO8 = 0x01080001,
+            Mono10 = 0x01100003, PFNC_Mono10 = 0x01100003, GVSP_PIX_MONO10 = 0x01100003, J_GVSP_PIX_MONO10 = 0x01100003,
+            Mono10Packed = 0x010C0004, GVSP_PIX_MONO10_PACKED = 0x010C0004, J_GVSP_PIX_MONO10_PACKED = 0x010C0004,
+            Mono12 = 0x01100005, PFNC_Mono12 = 0x01100005, GVSP_PIX_MONO12 = 0x01100005, J_GVSP_PIX_MONO12 = 0x01100005,
+            Mono12Packed = 0x010C0006, GVSP_PIX_MONO12_PACKED = 0x010C0006, J_GVSP_PIX_MONO12_PACKED = 0x010C0006,
+            Mono16 = 0x01100007, PFNC_Mono16 = 0x01100007, GVSP_PIX_MONO16 = 0x01100007, J_GVSP_PIX_MONO16 = 0x01100007,
+            BayerGR8 = 0x01080008, PFNC_BayerGR8 = 0x01080008, GVSP_PIX_BAYGR8 = 0x01080008, J_GVSP_PIX_BAYGR8 = 0x01080008,
+            BayerRG8 = 0x01080009, PFNC_BayerRG8 = 0x01080009, GVSP_PIX_BAYRG8 = 0x01080009, J_GVSP_PIX_BAYRG8 = 0x01080009,
+            BayerGB8 = 0x0108000A, PFNC_BayerGB8 = 0x0108000A, GVSP_PIX_BAYGB8 = 0x0108000A, J_GVSP_PIX_BAYGB8 = 0x0108000A,
+            BayerBG8 = 0x0108000B, PFNC_BayerBG8 = 0x0108000B, GVSP_PIX_BAYBG8 = 0x0108000B, J_GVSP_PIX_BAYBG8 = 0x0108000B,
+            BayerGR10 = 0x0110000C, PFNC_BayerGR10 = 0x0110000C, GVSP_PIX_BAYGR10 = 0x0110000C, J_GVSP_PIX_BAYGR10 = 0x0110000C,
+            BayerRG10 = 0x0110000D, PFNC_BayerRG10 = 0x0110000D, GVSP_PIX_BAYRG10 = 0x0110000D, J_GVSP_PIX_BAYRG10 = 0x0110000D,
+            BayerGB10 = 0x0110000E, PFNC_BayerGB10 = 0x0110000E, GVSP_PIX_BAYGB10 = 0x0110000E, J_GVSP_PIX_BAYGB10 = 0x0110000E,
+            BayerBG10 = 0x0110000F, PFNC_BayerBG10 = 0x0110000F, GVSP_PIX_BAYBG10 = 0x0110000F, J_GVSP_PIX_BAYBG10 = 0x0110000F,
+            BayerGR12 = 0x01100010, PFNC_BayerGR12 = 0x01100010, GVSP_PIX_BAYGR12 = 0x01100010, J_GVSP_PIX_BAYGR12 = 0x01100010,
+            BayerRG12 = 0x01100011, PFNC_BayerRG12 = 0x01100011, GVSP_PIX_BAYRG12 = 0x01100011, J_GVSP_PIX_BAYRG12 = 0x01100011,
+            BayerGB12 = 0x01100012, PFNC_BayerGB12 = 0x01100012, GVSP_PIX_BAYGB12 = 0x01100012, J_GVSP_PIX_BAYGB12 = 0x01100012,
+            BayerBG12 = 0x01100013, PFNC_BayerBG12 = 0x01100013, GVSP_PIX_BAYBG12 = 0x01100013, J_GVSP_PIX_BAYBG12 = 0x01100013,
+            BayerGR16 = 0x0110002E, PFNC_BayerGR16 = 0x0110002E, GVSP_PIX_BAYGR16 = 0x0110002E, J_GVSP_PIX_BAYGR16 = 0x0110002E,
+            BayerRG16 = 0x0110002F, PFNC_BayerRG16 = 0x0110002F, GVSP_PIX_BAYRG16 = 0x0110002F, J_GVSP_PIX_BAYRG16 = 0x0110002F,
+            BayerGB16 = 0x01100030, PFNC_BayerGB16 = 0x01100030, GVSP_PIX_BAYGB16 = 0x01100030, J_GVSP_PIX_BAYGB16 = 0x01100030,
+            BayerBG16 = 0x01100031, PFNC_BayerBG16 = 0x01100031, GVSP_PIX_BAYBG16 = 0x01100031, J_GVSP_PIX_BAYBG16 = 0x01100031,
+            RGB8 = 0x02180014, PFNC_RGB8 = 0x02180014, GVSP_PIX_RGB8_PACKED = 0x02180014, J_GVSP_PIX_RGB8_PACKED = 0x02180014,
+            BGR8 = 0x02180015, PFNC_BGR8 = 0x02180015, GVSP_PIX_BGR8_PACKED = 0x02180015, J_GVSP_PIX_BGR8_PACKED = 0x02180015,
+            RGBa8 = 0x02200016, PFNC_RGBa8 = 0x02200016, GVSP_PIX_RGBA8_PACKED = 0x02200016, J_GVSP_PIX_RGBA8_PACKED = 0x02200016,
+            BGRa8 = 0x02200017, PFNC_BGRa8 = 0x02200017, GVSP_PIX_BGRA8_PACKED = 0x02200017, J_GVSP_PIX_BGRA8_PACKED = 0x02200017,
+            RGB10 = 0x02300018, PFNC_RGB10 = 0x02300018, GVSP_PIX_RGB10_PACKED = 0x02300018, J_GVSP_PIX_RGB10_PACKED = 0x02300018,
+            BGR10 = 0x02300019, PFNC_BGR10 = 0x02300019, GVSP_PIX_BGR10_PACKED = 0x02300019, J_GVSP_PIX_BGR10_PACKED = 0x02300019,
+            RGB12 = 0x0230001A, PFNC_RGB12 = 0x0230001A, GVSP_PIX_RGB12_PACKED = 0x0230001A, J_GVSP_PIX_RGB12_PACKED = 0x0230001A,
+            BGR12 = 0x0230001B, PFNC_BGR12 = 0x0230001B, GVSP_PIX_BGR12_PACKED = 0x0230001B, J_GVSP_PIX_BGR12_PACKED = 0x0230001B,
+            RGB16 = 0x02300033, PFNC_RGB16 = 0x02300033, GVSP_PIX_RGB16_PACKED = 0x02300033, J_GVSP_PIX_RGB16_PACKED = 0x02300033,
+            RGB8_Planar = 0x02180021, PFNC_RGB8_Planar = 0x02180021, GVSP_PIX_RGB8_PLANAR = 0x02180021, J_GVSP_PIX_RGB8_PLANAR = 0x02180021,
+            RGB10_Planar = 0x02300022, PFNC_RGB10_Planar = 0x02300022, GVSP_PIX_RGB10_PLANAR = 0x02300022, J_GVSP_PIX_RGB10_PLANAR = 0x02300022,
+            RGB12_Planar = 0x02300023, PFNC_RGB12_Planar = 0x02300023, GVSP_PIX_RGB12_PLANAR = 0x02300023, J_GVSP_PIX_RGB12_PLANAR = 0x02300023,
+            RGB16_Planar = 0x02300024, PFNC_RGB16_Planar = 0x02300024, GVSP_PIX_RGB16_PLANAR = 0x02300024, J_GVSP_PIX_RGB16_PLANAR = 0x02300024,
+        }
+
+        // The same codes as EPixelFormatType, so the two compare equal.
+        public enum EPixelType : uint
+        {
+            Mono8 = 0x01080001, Mono10 = 0x01100003, Mono12 = 0x01100005, Mono16 = 0x01100007,
+            BayerGR8 = 0x01080008, BayerRG8 = 0x01080009, BayerGB8 = 0x0108000A, BayerBG8 = 0x0108000B,
+            RGB8 = 0x02180014, BGR8 = 0x02180015, RGBa8 = 0x02200016, BGRa8 = 0x02200017, RGB8_Planar = 0x02180021,
+        }
+
+        public enum ESaveFileFormat
+        {
+            FILE_FORMAT_TIFF = 0, Tiff = 0,
+            FILE_FORMAT_JPG = 1, Jpeg = 1, sfJPEG = 1,
+            FILE_FORMAT_BMP = 2, Bmp = 2,
+            FILE_FORMAT_ELVIMEX_RAW = 3, Elvimex = 3,
+            FILE_FORMAT_RAW = 4, Raw = 4,
+        }
+
+        public enum EFlipType { Horizontal = 0, Flip_Horizontal = 0, Vertical = 1, Flip_Vertical = 1 }
+
+        public enum ERotateType { Rotate_90_CW = 0, Rotate_90_CCW = 1, Rotate_180 = 2 }
+
+        public enum EParallelProcessingMode { Auto = -1, Off = 0, Default_1 = 1, OpenMP_2 = 2 }
+
+        public enum EColorInterpolationAlgorithm
+        {
+            NN = 0, NN_Neon = 1, Optimized_NN = 2, Optimized_NN_Neon = 3,
+            Simple_NN = 4, Simple_NN_Neon = 5, Optimized_Simple_NN = 6, Optimized_Simple_NN_Neon = 7,
+            ciaBilinear = 8,
+        }
+
+        public enum EIVWWindowType { EIVW_OVERLAPPEDWindow = 0, EIVW_CHILDWindow = 1 }
+
+        public enum EIVWOptionType { EIVWO_AutoShowWindow = 0, EIVWO_StretchImage = 1 }
+
+        public struct ImageInfo
+        {
+            public EPixelFormatType PixelFormat;
+            public uint SizeX;
+            public uint SizeY;
+            public uint ImageSize;
+            public IntPtr ImageBuffer;
+            public ulong TimeStamp;
+        }
+
+        // One table of UInt32 entries per colour; LutG/LutB are zero for a mono table.
+        public struct LUTInfo
+        {
+            public uint LUTEntries;
+            public uint Colors;
+            public IntPtr LutR;
+            public IntPtr LutG;
+            public IntPtr LutB;
+        }
+
+        // One array of 32-bit counts per colour; HistG/HistB are zero for a mono histogram.
+        public struct HistogramInfo
+        {
+            public uint HistEntries;
+            public uint Colors;
+            public IntPtr HistR;
+            public IntPtr HistG;
+            public IntPtr HistB;
+        }
+
+        public struct RECT
+        {
+            public int Left, Top, Right, Bottom;
+            public RECT(int left, int top, int right, int bottom) { Left = left; Top = top; Right = right; Bottom = bottom; }
+        }
+
+        public struct POINT
+        {
+            public int X, Y;
+            public POINT(int x, int y) { X = x; Y = y; }
+        }
+
+        public struct SIZE
+        {
+            public int cx, cy;
+            public SIZE(int x, int y) { cx = x; cy = y; }
+        }
+
+        public struct IVWOptionValue
+        {
+            public bool BooleanValue;
+            public int IntegerValue;
+        }
+
+        // ---- image buffers -------------------------------------------------------------------
+
+        public static EFactoryError J_Image_Malloc(ImageInfo src, ref ImageInfo dst, uint options = 0)
+        {
+            int size = Math.Max((int)src.ImageSize, ImageOps.ConvertedSize(src));
+            if (size <= 0) return EFactoryError.Invalid_Parameter;
+            dst = src;
+            dst.ImageBuffer = ImageOps.Alloc(size);
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_MallocDIB(ImageInfo src, ref ImageInfo dst)
+        {
+            int size = (int)(src.SizeX * src.SizeY * 4);
+            dst = src;
+            dst.ImageBuffer = IntPtr.Zero;
+            if (size <= 0) return EFactoryError.Invalid_Parameter;
+            dst.ImageBuffer = ImageOps.Alloc(size);
+            dst.ImageSize = (uint)size;
+            dst.PixelFormat = EPixelFormatType.BGRa8;
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_Free(ref ImageInfo image)
+        {
+            ImageOps.Free(image.ImageBuffer);
+            image.ImageBuffer = IntPtr.Zero;
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_FromRawToDIB(ImageInfo src, ref ImageInfo dst, uint redGain, uint greenGain, uint blueGain)
+        {
+            return ImageOps.ToDIB(src, ref dst, EColorInterpolationAlgorithm.ciaBilinear, true, redGain, greenGain, blueGain);
+        }
+
+        public static EFactoryError J_Image_FromRawToImage(ImageInfo src, ref ImageInfo dst, uint redGain, uint greenGain, uint blueGain)
+        {
+            return ImageOps.ToImage(src, ref dst, EColorInterpolationAlgorithm.ciaBilinear, redGain, greenGain, blueGain);
+        }
+
+        public static EFactoryError J_Image_FromRawToImage(ImageInfo src, ref ImageInfo dst, EColorInterpolationAlgorithm algorithm, uint redGain, uint greenGain, uint blueGain)
+        {
+            return ImageOps.ToImage(src, ref dst, algorithm, redGain, greenGain, blueGain);
+        }
+
+        public static EFactoryError J_Image_SaveFileEx(ImageInfo image, string fileName, ESaveFileFormat format, byte quality = 75)
+        {
+            return ImageOps.Save(image, fileName, format, quality);
+        }
+
+        public static EFactoryError J_Image_LUT(ref ImageInfo image, LUTInfo lut)
+        {
+            return ImageOps.ApplyLUT(ref image, lut);
+        }
+
+        public static EFactoryError J_Image_Rotate(ref ImageInfo image, ERotateType rotation)
+        {
+            return ImageOps.Transform(ref image, rotation == ERotateType.Rotate_90_CW ? 1 : rotation == ERotateType.Rotate_90_CCW ? 2 : 3);
+        }
+
+        public static EFactoryError J_Image_Flip(ref ImageInfo image, EFlipType flip)
+        {
+            return ImageOps.Transform(ref image, flip == EFlipType.Horizontal ? 4 : 5);
+        }
+
+        // No frame grabber converts here, so a known format is compatible with itself.
+        public static EFactoryError J_Image_Get_Compatible_PixelFormat(IntPtr handle, string pixelFormatName, StringBuilder result, int capacity = 512)
+        {
+            EPixelFormatType format;
+            if (pixelFormatName == null || !Enum.TryParse(pixelFormatName, true, out format) || ImageOps.Layout(format) == null)
+                return EFactoryError.NotAvailable;
+            result.Length = 0;
+            result.Append(pixelFormatName);
+            return EFactoryError.Success;
+        }
+
+        internal static EParallelProcessingMode parallelProcessingMode = EParallelProcessingMode.Off;
+
+        public static EFactoryError J_Image_EnableParallelProcessing(EParallelProcessingMode mode)
+        {
+            parallelProcessingMode = mode;
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_ResizeChildWindow(IntPtr windowHandle, RECT rect)
+        {
+            return ImageView.ResizeView(windowHandle, rect) ? EFactoryError.Success : EFactoryError.Invalid_Handle;
+        }
+
+        // ---- LUT ---------------------------------------------------------------------------
+
+        public static EFactoryError J_Image_MallocLUT(ImageInfo image, ref LUTInfo lut)
+        {
+            ImageOps.PixelLayout layout = ImageOps.LayoutOrGuess(image.PixelFormat);
+            ImageOps.AllocLUT(ref lut, 1u << layout.Depth, layout.Colors);
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_FreeLUT(ref LUTInfo lut)
+        {
+            ImageOps.Free(lut.LutR);
+            ImageOps.Free(lut.LutG);
+            ImageOps.Free(lut.LutB);
+            lut = new LUTInfo();
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_ConvertLUT(LUTInfo src, ref LUTInfo dst)
+        {
+            return ImageOps.ConvertLUT(src, ref dst);
+        }
+
+        public static EFactoryError J_Image_LoadLUT(ref LUTInfo lut, string fileName)
+        {
+            return ImageOps.LoadLUT(ref lut, fileName);
+        }
+
+        public static EFactoryError J_Image_SaveLUT(LUTInfo lut, string fileName)
+        {
+            return ImageOps.SaveLUT(lut, fileName);
+        }
+
+        public static EFactoryError J_Image_GetLUTValue(LUTInfo lut, uint color, uint index, ref uint value)
+        {
+            IntPtr table = ImageOps.LutTable(lut, color);
+            if (table == IntPtr.Zero || index >= lut.LUTEntries) return EFactoryError.Invalid_Parameter;
+            value = (uint)Marshal.ReadInt32(table, (int)index * 4);
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_SetLUTValue(LUTInfo lut, uint color, uint index, uint value)
+        {
+            IntPtr table = ImageOps.LutTable(lut, color);
+            if (table == IntPtr.Zero || index >= lut.LUTEntries) return EFactoryError.Invalid_Parameter;
+            Marshal.WriteInt32(table, (int)index * 4, (int)Math.Min(value, lut.LUTEntries - 1));
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_CreateGammaLUT(ref LUTInfo lut, uint color, double gamma)
+        {
+            if (gamma <= 0) return EFactoryError.Invalid_Parameter;
+            double max = lut.LUTEntries - 1.0;
+            return ImageOps.FillLUT(lut, color, i => max * Math.Pow(i / max, 1.0 / gamma));
+        }
+
+        // Input up to x1 gives y1, from x2 on gives y2, a straight line between.
+        public static EFactoryError J_Image_CreateLinearLUT(ref LUTInfo lut, uint color, uint x1, uint x2, uint y1, uint y2)
+        {
+            return ImageOps.FillLUT(lut, color, i => i <= x1 ? y1 : i >= x2 ? y2 : y1 + ((double)y2 - y1) * (i - x1) / ((double)x2 - x1));
+        }
+
+        // Straight lines from (0,0) through the two knees to (max,max).
+        public static EFactoryError J_Image_CreateKneeLUT(ref LUTInfo lut, uint color, POINT p1, POINT p2)
+        {
+            double max = lut.LUTEntries - 1.0;
+            double[] xs = { 0, p1.X, p2.X, max };
+            double[] ys = { 0, p1.Y, p2.Y, max };
+            return ImageOps.FillLUT(lut, color, i =>
+            {
+                for (int k = 1; k < 4; k++)
+                    if (i <= xs[k])
+                        return xs[k] == xs[k - 1] ? ys[k] : ys[k - 1] + (ys[k] - ys[k - 1]) * (i - xs[k - 1]) / (xs[k] - xs[k - 1]);
+                return max;
+            });
+        }
+
+        // ---- histogram -----------------------------------------------------------------------
+
+        public static EFactoryError J_Image_MallocHistogram(ImageInfo image, ref HistogramInfo histogram)
+        {
+            ImageOps.PixelLayout layout = ImageOps.Layout(image.PixelFormat);
+            if (layout == null) return EFactoryError.Invalid_Parameter;
+            histogram = new HistogramInfo();
+            histogram.HistEntries = 1u << layout.Depth;
+            histogram.Colors = layout.Colors;
+            int bytes = (int)histogram.HistEntries * 4;
+            histogram.HistR = ImageOps.Alloc(bytes, true);
+            if (histogram.Colors > 1)
+            {
+                histogram.HistG = ImageOps.Alloc(bytes, true);
+                histogram.HistB = ImageOps.Alloc(bytes, true);
+            }
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_FreeHistogram(ref HistogramInfo histogram)
+        {
+            ImageOps.Free(histogram.HistR);
+            ImageOps.Free(histogram.HistG);
+            ImageOps.Free(histogram.HistB);
+            histogram = new HistogramInfo();
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_CreateHistogram(ImageInfo image, RECT area, ref HistogramInfo histogram)
+        {
+            return ImageOps.Histogram(image, area, histogram);
+        }
+
+        public static EFactoryError J_Image_GetHistogramValue(HistogramInfo histogram, uint color, uint index, ref uint value)
+        {
+            IntPtr table = color == 0 ? histogram.HistR : color == 1 ? histogram.HistG : color == 2 ? histogram.HistB : IntPtr.Zero;
+            if (table == IntPtr.Zero || index >= histogram.HistEntries) return EFactoryError.Invalid_Parameter;
+            value = (uint)Marshal.ReadInt32(table, (int)index * 4);
+            return EFactoryError.Success;
+        }
+
+        // ---- view windows --------------------------------------------------------------------
+
+        public static EFactoryError J_Image_OpenViewWindowEx(EIVWWindowType windowType, string title, RECT viewRect, SIZE imageSize, IntPtr parentHwnd, ref IntPtr windowHandle)
+        {
+            ImageView view = ImageView.Open(windowType == EIVWWindowType.EIVW_CHILDWindow ? parentHwnd : IntPtr.Zero, title, viewRect);
+            if (view == null) return EFactoryError.Invalid_Handle;
+            windowHandle = view.Handle;
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_SetViewWindowOption(IntPtr windowHandle, EIVWOptionType option, IVWOptionValue value)
+        {
+            ImageView view = ImageView.Find(windowHandle);
+            if (view == null) return EFactoryError.Invalid_Handle;
+            if (option == EIVWOptionType.EIVWO_AutoShowWindow) view.AutoShow = value.BooleanValue;
+            else if (option == EIVWOptionType.EIVWO_StretchImage) view.Stretch = value.BooleanValue;
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_CloseViewWindow(IntPtr windowHandle)
+        {
+            ImageView view = ImageView.Find(windowHandle);
+            if (view == null) return EFactoryError.Invalid_Handle;
+            view.CloseView();
+            return EFactoryError.Success;
+        }
+
+        public static EFactoryError J_Image_ShowImage(IntPtr windowHandle, ImageInfo image, uint redGain = 4096, uint greenGain = 4096, uint blueGain = 4096)
+        {
+            ImageView view = ImageView.Find(windowHandle);
+            if (view == null) return EFactoryError.Invalid_Handle;
+            System.Drawing.Bitmap bitmap;
+            EFactoryError err = ImageOps.ToBitmap(image, EColorInterpolationAlgorithm.ciaBilinear, true, redGain, greenGain, blueGain, out bitmap);
+            if (err != EFactoryError.Success) return err;
+            view.SetImage(bitmap);
+            return EFactoryError.Success;
+        }
+    }
+}

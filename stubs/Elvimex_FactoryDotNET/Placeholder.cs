@@ -1,1 +1,0 @@
-namespace Elvimex_FactoryDotNET { }

@@ -255,6 +255,7 @@ namespace Elvimex_FactoryDotNET
         }
 
         readonly AutoResetEvent triggerEvent = new AutoResetEvent(false);
+        int converting;
 
         // TriggerSoftware with TriggerSelector at FrameStart (or without a selector) releases a
         // frame when the frame trigger is on.
@@ -321,15 +322,29 @@ namespace Elvimex_FactoryDotNET
                 lastFrameTime = now;
 
                 ImageView v = view;
-                // A frame is dropped when the window still has one to draw and busy frames are
-                // skipped, or when it has more than two waiting.
-                if (v != null && v.IsOpen && EnableDisplayDuringAcquisition && v.Pending <= (SkipImageDisplayWhenBusy ? 0 : 2))
+                // The picture is made on a pool thread. A frame is not shown while the one before
+                // is still being made, nor when the window still has one to draw and busy frames
+                // are skipped, nor when it has more than two waiting.
+                if (v != null && v.IsOpen && EnableDisplayDuringAcquisition && v.Pending <= (SkipImageDisplayWhenBusy ? 0 : 2)
+                    && Interlocked.CompareExchange(ref converting, 1, 0) == 0)
                 {
-                    System.Drawing.Bitmap bitmap;
-                    if (ImageOps.ToBitmap(processed, ColorInterpolationAlgorithm, EnableColorInterpolation, gainR, gainG, gainB, out bitmap) == EFactoryError.Success)
-                        v.SetImage(bitmap);
+                    ImageInfo shown = ImageOps.Copy(processed);
+                    ThreadPool.QueueUserWorkItem(_ =>
+                    {
+                        try
+                        {
+                            System.Drawing.Bitmap bitmap;
+                            if (ImageOps.ToBitmap(shown, ColorInterpolationAlgorithm, EnableColorInterpolation, gainR, gainG, gainB, out bitmap) == EFactoryError.Success)
+                                v.SetImage(bitmap);
+                        }
+                        finally
+                        {
+                            ImageOps.Free(shown.ImageBuffer);
+                            Volatile.Write(ref converting, 0);
+                        }
+                    });
                 }
-                if (v != null && now - lastDisplayTime >= 1)
+                if (v != null && (double.IsNaN(lastDisplayTime) || now - lastDisplayTime >= 1))
                 {
                     if (!double.IsNaN(lastDisplayTime)) FramesDisplayedPerSecond = (v.DisplayedFrames - lastDisplayed) / (now - lastDisplayTime);
                     lastDisplayed = v.DisplayedFrames;

@@ -20,7 +20,7 @@ namespace Elvimex_FactoryDotNET
 {
     public partial class CCamera
     {
-        public const string ExecuteCommandValue = "#EXECUTE_COMMAND";
+        internal const string ExecuteCommandValue = "#EXECUTE_COMMAND";
         internal const string DelayName = "#DELAY";
         internal const string StartAcquisitionName = "#START_IMAGE_ACQUISITION";
         internal const string StopAcquisitionName = "#STOP_IMAGE_ACQUISITION";
@@ -439,6 +439,7 @@ namespace Elvimex_FactoryDotNET
             foreach (CNode sel in features)
             {
                 if (!sel.IsSelector || !Settable(sel) || selected.Contains(sel.Name)) continue;
+                if (!sel.SelectedNodes.Exists(Settable)) { AddValue(script, sel); continue; }
                 object original = sel.Value;
                 foreach (string entry in SelectorEntries(sel))
                 {

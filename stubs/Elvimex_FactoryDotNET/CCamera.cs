@@ -108,7 +108,11 @@ namespace Elvimex_FactoryDotNET
         public Elvimex_FactoryWrapper.EFactoryError Open(Elvimex_FactoryWrapper.EDeviceAccessFlags access, uint timeout)
         {
             bool control = access == Elvimex_FactoryWrapper.EDeviceAccessFlags.Control || access == Elvimex_FactoryWrapper.EDeviceAccessFlags.DEVICE_ACCESS_EXCLUSIVE;
-            if (control && Item.State.ControlOwner != null) return Elvimex_FactoryWrapper.EFactoryError.BusyOrLocked;
+            if (control && Item.State.ControlOwner != null)
+            {
+                Elvimex_FactoryWrapper.Log("WARN", "Camera " + DisplayName + " is already opened for control", DisplayName);
+                return Elvimex_FactoryWrapper.EFactoryError.BusyOrLocked;
+            }
             if (IsOpen) return Elvimex_FactoryWrapper.EFactoryError.BusyOrLocked;
             if (control) Item.State.ControlOwner = this;
             map = new NodeMap(Item.State, () => IsOpen && Item.State.ControlOwner == this);
@@ -116,7 +120,7 @@ namespace Elvimex_FactoryDotNET
             NodeMap.NodeChanged += OnNodeChanged;
             IsOpen = true;
             IsReadOnly = !control;
-            Elvimex_FactoryWrapper.Log("INFO", "Camera " + DisplayName + " opened for " + (control ? "control" : "monitoring"));
+            Elvimex_FactoryWrapper.Log("INFO", "Camera " + DisplayName + " opened for " + (control ? "control" : "monitoring"), DisplayName);
             if (NewConnectionStatusDelegate != null) NewConnectionStatusDelegate(this, ConnectionStatus);
             return Elvimex_FactoryWrapper.EFactoryError.Success;
         }
@@ -131,7 +135,7 @@ namespace Elvimex_FactoryDotNET
             NodeMap.NodeChanged -= OnNodeChanged;
             map.CommandExecuted -= OnCommandExecuted;
             IsOpen = false;
-            Elvimex_FactoryWrapper.Log("INFO", "Camera " + DisplayName + " closed");
+            Elvimex_FactoryWrapper.Log("INFO", "Camera " + DisplayName + " closed", DisplayName);
             if (NewConnectionStatusDelegate != null) NewConnectionStatusDelegate(this, ConnectionStatus);
             return Elvimex_FactoryWrapper.EFactoryError.Success;
         }
@@ -148,11 +152,8 @@ namespace Elvimex_FactoryDotNET
             if (selector == null || notification == null || GEVEventDelegate == null) return;
             CNode.IEnumValue entry = selector.FindEnumValue(command.Name, false);
             if (entry == null) return;
-            object old = selector.Value;
-            selector.Write(entry.Name, false);
-            bool on = notification.Value.ToString() == "On";
-            selector.Write(old, false);
-            if (on) GEVEventDelegate(this, entry.Value, entry.Name);
+            object on = notification.ReadStored(notification.Name + "[" + entry.Name + "]");
+            if ((long)on == notification.FindEnumValue("On", false).Value) GEVEventDelegate(this, entry.Value, entry.Name);
         }
 
         internal void RaiseViewWindowEvent(int eventCode, IntPtr windowHandle)
@@ -161,6 +162,8 @@ namespace Elvimex_FactoryDotNET
         }
 
         // ---- registers ----
+        const uint FactoryUnlockKey = 0x4400165;
+
         public Elvimex_FactoryWrapper.EFactoryError ReadRegister(long address, ref uint value)
         {
             if (!IsOpen) return Elvimex_FactoryWrapper.EFactoryError.Invalid_Handle;
@@ -175,6 +178,14 @@ namespace Elvimex_FactoryDotNET
             if (!IsOpen) return Elvimex_FactoryWrapper.EFactoryError.Invalid_Handle;
             if (Item.State.ControlOwner != this) return Elvimex_FactoryWrapper.EFactoryError.Access_Denied;
             if (!Item.State.Registers.ContainsKey((uint)address)) return Elvimex_FactoryWrapper.EFactoryError.Invalid_Address;
+            // 0xF000 saves the current settings as the factory settings, once 0xF004 holds the key.
+            if (address == 0xF000)
+            {
+                uint key;
+                Item.State.Registers.TryGetValue(0xF004, out key);
+                if (key != FactoryUnlockKey) return Elvimex_FactoryWrapper.EFactoryError.Access_Denied;
+                Item.State.UserSets["Factory"] = Item.State.SharedMap.Snapshot();
+            }
             Item.State.Registers[(uint)address] = value;
             return Elvimex_FactoryWrapper.EFactoryError.Success;
         }

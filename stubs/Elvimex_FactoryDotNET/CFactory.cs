@@ -98,7 +98,7 @@ namespace Elvimex_FactoryDotNET
             cam.State.Registers[0x0024] = (ifIp & ifMask) | (host & ~ifMask);
             cam.State.Registers[0x0034] = ifMask;
             cam.State.Registers[0x0044] = 0;
-            Elvimex_FactoryWrapper.Log("INFO", "ForceIP on " + cam.Attr("MAC"));
+            Elvimex_FactoryWrapper.Log("INFO", "ForceIP: temporary address given to " + cam.Attr("MAC"), cam.Attr("MAC"));
         }
     }
 }

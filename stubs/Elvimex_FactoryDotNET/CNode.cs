@@ -219,6 +219,7 @@ namespace Elvimex_FactoryDotNET
                 map.State.Registers.TryGetValue(address.Value, out r);
                 return ToStored(r);
             }
+            if (Attr("Of") != null) return ReadTable();
             object v;
             if (map.State.Values.TryGetValue(key, out v) || map.State.Values.TryGetValue(Name, out v))
                 return v is string && NodeValueType != typeof(string) ? ToStored(v) : v;
@@ -280,6 +281,29 @@ namespace Elvimex_FactoryDotNET
             }
         }
 
+        // A register that is the whole table of a selected node (Of=, selected by Index=): one
+        // 32-bit little-endian word per index value, e.g. LUTValueAll over LUTValue[LUTIndex].
+        byte[] ReadTable()
+        {
+            CNode of = map.Get(Attr("Of")), index = map.Get(Attr("Index"));
+            long min = (long)index.Min, max = (long)index.Max;
+            byte[] bytes = new byte[(max - min + 1) * 4];
+            for (long i = min; i <= max; i++)
+                BitConverter.GetBytes((uint)(long)of.ReadStored(of.Name + "[" + i + "]")).CopyTo(bytes, (i - min) * 4);
+            return bytes;
+        }
+
+        void WriteTable(byte[] bytes)
+        {
+            CNode of = map.Get(Attr("Of")), index = map.Get(Attr("Index"));
+            long min = (long)index.Min, max = (long)of.Max;
+            for (int i = 0; i + 4 <= bytes.Length; i += 4)
+                if (BitConverter.ToUInt32(bytes, i) > max)
+                    throw Elvimex_FactoryWrapper.NodeError(Name, "the value at index " + (min + i / 4) + " is above " + max);
+            for (int i = 0; i + 4 <= bytes.Length; i += 4)
+                map.State.Values[of.Name + "[" + (min + i / 4) + "]"] = (long)BitConverter.ToUInt32(bytes, i);
+        }
+
         public object Value
         {
             get
@@ -321,7 +345,8 @@ namespace Elvimex_FactoryDotNET
                 throw Elvimex_FactoryWrapper.NodeError(Name, "the buffer is longer than the register");
             if (check && NodeType == EType.Enumeration && !entries.First(x => x.Value == (long)v).IsAvailable)
                 throw Elvimex_FactoryWrapper.NodeError(Name, "the entry is not available");
-            if (address.HasValue && v is long) map.State.Registers[address.Value] = unchecked((uint)(long)v);
+            if (Attr("Of") != null) WriteTable((byte[])v);
+            else if (address.HasValue && v is long) map.State.Registers[address.Value] = unchecked((uint)(long)v);
             else map.State.Values[Key()] = v;
             map.Changed(this);
         }

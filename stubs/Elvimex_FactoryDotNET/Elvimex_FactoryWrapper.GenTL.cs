@@ -56,13 +56,37 @@ namespace Elvimex_FactoryDotNET
             return EFactoryError.Success;
         }
 
+        // ---- Camera Link serial ports: the simulated system has no Camera Link transport layer ----
+        public static System.Collections.Generic.List<string> J_CL_GetSerialPorts(bool comPorts, bool framegrabberPorts)
+        {
+            return new System.Collections.Generic.List<string>();
+        }
+
+        public static EFactoryError J_CL_ProbePort(string port, ref string deviceID, ref string shortDeviceID, System.Collections.Generic.List<string> baudRates)
+        {
+            return EFactoryError.Invalid_ID;
+        }
+
+        public static EFactoryError J_CL_SetPortBaudRate(string port, string baudRate)
+        {
+            return EFactoryError.Invalid_ID;
+        }
+
         // ---- the SDK's log ----
         static string logFile;
         static string logLevel = "INFO";
         static readonly string[] levels = { "TRACE", "DEBUG", "INFO", "WARN", "ERROR", "FATAL" };
 
-        internal static void Log(string level, string text)
+        static readonly log4net.ILog logger = log4net.LogManager.GetLogger("Elvimex_FactoryDotNET");
+
+        // An SDK log line: to log4net (the camera's name in the thread context "CameraName", as
+        // the program's appender reads it) and to the file of J_EnableLogging.
+        internal static void Log(string level, string text, string cameraName = "")
         {
+            log4net.ThreadContext.Properties["CameraName"] = cameraName;
+            if (level == "ERROR") logger.Error(text);
+            else if (level == "WARN") logger.Warn(text);
+            else logger.Info(text);
             string file = logFile;
             if (file == null || Array.IndexOf(levels, level) < Array.IndexOf(levels, logLevel)) return;
             try { File.AppendAllText(file, DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss.fff") + " " + level + " " + text + Environment.NewLine); }

@@ -84,7 +84,7 @@ namespace Elvimex_FactoryDotNET
 
         public enum EIVWWindowType { EIVW_OVERLAPPEDWindow = 0, EIVW_CHILDWindow = 1 }
 
-        public enum EIVWOptionType { EIVWO_AutoShowWindow = 0, EIVWO_StretchImage = 1 }
+        public enum EIVWOptionType { EIVWO_AutoShowWindow = 0 }
 
         public struct ImageInfo
         {
@@ -137,7 +137,6 @@ namespace Elvimex_FactoryDotNET
         public struct IVWOptionValue
         {
             public bool BooleanValue;
-            public int IntegerValue;
         }
 
         // ---- image buffers -------------------------------------------------------------------
@@ -362,7 +361,6 @@ namespace Elvimex_FactoryDotNET
             ImageView view = ImageView.Find(windowHandle);
             if (view == null) return EFactoryError.Invalid_Handle;
             if (option == EIVWOptionType.EIVWO_AutoShowWindow) view.AutoShow = value.BooleanValue;
-            else if (option == EIVWOptionType.EIVWO_StretchImage) view.Stretch = value.BooleanValue;
             return EFactoryError.Success;
         }
 

@@ -239,21 +239,24 @@ namespace Elvimex_FactoryDotNET
 
         // ---- the simulated camera's picture --------------------------------------------------
 
-        static int Tri(int v) { v &= 511; return v < 256 ? v : 511 - v; }
-
         // A moving picture seen through the ROI at (offsetX, offsetY). Pattern 0: diagonal colour
         // waves drifting with the frame number over a vertical ramp, with a slight colour cast so
         // white balance has something to correct; 1/2: grey ramps moving right/down; 3: colour
-        // bars moving right. gain scales the light (exposure and gain), black is added (8-bit).
-        internal static ImageInfo TestFrame(PixelLayout l, int w, int h, int offsetX, int offsetY, long frame, int pattern = 0, double gain = 1, int black = 0)
+        // bars moving right. light scales the picture (exposure and gain), black is added (8-bit).
+        internal static ImageInfo TestFrame(PixelLayout l, int w, int h, int offsetX, int offsetY, long frame, int pattern = 0, double light = 1, int black = 0)
         {
-            Img img = new Img(w, h, l.Channels, l.Depth) { Pattern = l.Pattern };
-            int t = (int)(frame * 6 % 512), max = l.Max;
+            int n = w * h, max = l.Max, t = (int)(frame * 6 % 512), lightFix = (int)Math.Min(light * 256, 1 << 20);
+            byte[] b = new byte[l.FrameSize(w, h)];
+            int[] tri = new int[512];
+            for (int i = 0; i < 512; i++) tri[i] = i < 256 ? i : 511 - i;
             int[] bars = { 0xFFFFFF, 0xFFFF00, 0x00FFFF, 0x00FF00, 0xFF00FF, 0xFF0000, 0x0000FF, 0x000000 };
+            int[] rx = new int[w];
+            for (int x = 0; x < w; x++) rx[x] = tri[(x + offsetX + t) & 511] * 3;
+            int[] rgb = new int[3];
             for (int y = 0; y < h; y++)
             {
-                int sy = y + offsetY;
-                int ramp = (sy * 2) & 255;
+                int sy = y + offsetY, ramp = (sy * 2) & 255, by = tri[(sy * 2 + t) & 511] * 3 + ramp;
+                int blockY = (sy >> 6) + (int)(frame >> 4);
                 for (int x = 0; x < w; x++)
                 {
                     int sx = x + offsetX;
@@ -262,35 +265,119 @@ namespace Elvimex_FactoryDotNET
                     else if (pattern == 2) r = g = bl = (sy + t) & 255;
                     else if (pattern == 3)
                     {
-                        int c = bars[((sx + t) & 511) * 8 / 512];
+                        int c = bars[((sx + t) & 511) >> 6];
                         r = c >> 16; g = (c >> 8) & 255; bl = c & 255;
                     }
+                    else if (((sx >> 6) + blockY) % 7 == 0) r = g = bl = 255 - ramp;
                     else
                     {
-                        r = (Tri(sx + t) * 3 + ramp) / 4 * 7 / 8;
-                        g = (Tri(sx + sy - t) * 3 + ramp) / 4;
-                        bl = (Tri(sy * 2 + t) * 3 + ramp) / 4 * 3 / 4;
-                        if (((sx >> 6) + (sy >> 6) + (int)(frame >> 4)) % 7 == 0) { r = g = bl = 255 - ramp; }
+                        r = ((rx[x] + ramp) * 7) >> 5;
+                        g = (tri[(sx + sy - t) & 511] * 3 + ramp) >> 2;
+                        bl = (by * 3) >> 4;
                     }
-                    if (gain != 1) { r = (int)(r * gain); g = (int)(g * gain); bl = (int)(bl * gain); }
+                    if (lightFix != 256) { r = (r * lightFix) >> 8; g = (g * lightFix) >> 8; bl = (bl * lightFix) >> 8; }
                     r = Math.Min(255, r + black); g = Math.Min(255, g + black); bl = Math.Min(255, bl + black);
                     int i = y * w + x;
-                    if (img.C == 3)
+                    switch (l.Kind)
                     {
-                        img.D[i * 3] = Scale(r, max); img.D[i * 3 + 1] = Scale(g, max); img.D[i * 3 + 2] = Scale(bl, max);
+                        case Kind.Mono:
+                            Put(b, i, l.Bytes, Scale((r * 77 + g * 150 + bl * 29) >> 8, max));
+                            break;
+                        case Kind.Bayer:
+                            char site = l.Pattern[(y & 1) * 2 + (x & 1)];
+                            Put(b, i, l.Bytes, Scale(site == 'R' ? r : site == 'G' ? g : bl, max));
+                            break;
+                        case Kind.Interleaved:
+                            rgb[0] = r; rgb[1] = g; rgb[2] = bl;
+                            for (int c = 0; c < 3; c++) Put(b, i * l.Comps + l.Order[c], l.Bytes, Scale(rgb[c], max));
+                            if (l.Comps == 4) Put(b, i * 4 + 3, l.Bytes, (ushort)max);
+                            break;
+                        default:
+                            Put(b, i, l.Bytes, Scale(r, max)); Put(b, n + i, l.Bytes, Scale(g, max)); Put(b, 2 * n + i, l.Bytes, Scale(bl, max));
+                            break;
                     }
-                    else if (l.Kind == Kind.Bayer)
-                    {
-                        int c = img.SiteColor(x, y);
-                        img.D[i] = Scale(c == 0 ? r : c == 1 ? g : bl, max);
-                    }
-                    else img.D[i] = Scale((r * 77 + g * 150 + bl * 29) >> 8, max);
                 }
             }
             ImageInfo info = new ImageInfo();
-            info.ImageBuffer = Alloc(l.FrameSize(w, h));
-            Write(img, l, ref info);
+            info.ImageBuffer = Alloc(b.Length);
+            Marshal.Copy(b, 0, info.ImageBuffer, b.Length);
+            info.PixelFormat = l.Format;
+            info.SizeX = (uint)w;
+            info.SizeY = (uint)h;
+            info.ImageSize = (uint)b.Length;
             return info;
+        }
+
+        // B,G,R,A bytes of an 8-bit mono, Bayer or interleaved colour image, straight from its
+        // bytes (the fast path of the display); null for other layouts.
+        static byte[] FastBGRA(ImageInfo src, PixelLayout l, EColorInterpolationAlgorithm algorithm, bool interpolate, uint gr, uint gg, uint gb)
+        {
+            if (l.Bytes != 1 || l.Kind == Kind.Planar) return null;
+            int w = (int)src.SizeX, h = (int)src.SizeY, n = w * h;
+            if (n <= 0 || src.ImageBuffer == IntPtr.Zero || l.FrameSize(w, h) > Capacity(src.ImageBuffer, src.ImageSize)) return null;
+            byte[] s = new byte[l.FrameSize(w, h)];
+            Marshal.Copy(src.ImageBuffer, s, 0, s.Length);
+            byte[] px = new byte[n * 4];
+            bool color = l.Kind == Kind.Interleaved || (l.Kind == Kind.Bayer && interpolate);
+            int[] gain = { (int)gr, (int)gg, (int)gb };
+            bool gains = color && (gr != 4096 || gg != 4096 || gb != 4096);
+            int[] site = new int[4];
+            if (l.Kind == Kind.Bayer) for (int k = 0; k < 4; k++) site[k] = "RGB".IndexOf(l.Pattern[k]);
+            bool bilinear = algorithm == EColorInterpolationAlgorithm.ciaBilinear && w > 1 && h > 1;
+            int[] c = new int[3];
+            for (int y = 0; y < h; y++)
+            {
+                int ym = y > 0 ? y - 1 : y + 1, yp = y < h - 1 ? y + 1 : y - 1;
+                if (h == 1) ym = yp = 0;
+                for (int x = 0; x < w; x++)
+                {
+                    int i = y * w + x;
+                    if (!color) c[0] = c[1] = c[2] = s[i];
+                    else if (l.Kind == Kind.Interleaved)
+                        for (int k = 0; k < 3; k++) c[k] = s[i * l.Comps + l.Order[k]];
+                    else if (bilinear)
+                    {
+                        int xm = x > 0 ? x - 1 : x + 1, xp = x < w - 1 ? x + 1 : x - 1;
+                        int own = site[(y & 1) * 2 + (x & 1)];
+                        int orth = (s[ym * w + x] + s[yp * w + x] + s[y * w + xm] + s[y * w + xp]) >> 2;
+                        int diag = (s[ym * w + xm] + s[ym * w + xp] + s[yp * w + xm] + s[yp * w + xp]) >> 2;
+                        int hor = (s[y * w + xm] + s[y * w + xp]) >> 1, ver = (s[ym * w + x] + s[yp * w + x]) >> 1;
+                        c[own] = s[i];
+                        if (own == 1)
+                        {
+                            // A green site: the row neighbours have the colour of the row.
+                            int rowColor = site[(y & 1) * 2 + ((x + 1) & 1)];
+                            c[rowColor] = hor;
+                            c[2 - rowColor] = ver;
+                        }
+                        else
+                        {
+                            c[1] = orth;
+                            c[2 - own] = diag;
+                        }
+                    }
+                    else
+                    {
+                        int cx = Math.Min(x & ~1, w - 2), cy = Math.Min(y & ~1, h - 2);
+                        if (cx < 0) cx = 0;
+                        if (cy < 0) cy = 0;
+                        c[0] = c[1] = c[2] = -1;
+                        for (int k = 0; k < 4; k++)
+                        {
+                            int xx = cx + (k & 1), yy = cy + (k >> 1);
+                            if (xx >= w || yy >= h) continue;
+                            int sc = site[(yy & 1) * 2 + (xx & 1)];
+                            if (c[sc] < 0) c[sc] = s[yy * w + xx];
+                        }
+                        int ownc = site[(y & 1) * 2 + (x & 1)];
+                        c[ownc] = s[i];
+                        for (int k = 0; k < 3; k++) if (c[k] < 0) c[k] = 0;
+                    }
+                    if (gains) for (int k = 0; k < 3; k++) c[k] = Math.Min(255, (c[k] * gain[k]) >> 12);
+                    px[i * 4] = (byte)c[2]; px[i * 4 + 1] = (byte)c[1]; px[i * 4 + 2] = (byte)c[0]; px[i * 4 + 3] = 255;
+                }
+            }
+            return px;
         }
 
         static ushort Scale(int v8, int max) { return (ushort)(v8 * max / 255); }
@@ -392,14 +479,13 @@ namespace Elvimex_FactoryDotNET
         {
             PixelLayout l = Layout(src.PixelFormat);
             if (l == null) return EFactoryError.Invalid_Parameter;
-            Img img = ToColor(src, l, algorithm, interpolate, r, g, b);
-            if (img == null) return EFactoryError.Invalid_Parameter;
-            byte[] px = ToBGRA(img);
+            byte[] px = BGRA(src, l, algorithm, interpolate, r, g, b);
+            if (px == null) return EFactoryError.Invalid_Parameter;
             Ensure(ref dst, px.Length);
             Marshal.Copy(px, 0, dst.ImageBuffer, px.Length);
             dst.PixelFormat = EPixelFormatType.BGRa8;
-            dst.SizeX = (uint)img.W;
-            dst.SizeY = (uint)img.H;
+            dst.SizeX = src.SizeX;
+            dst.SizeY = src.SizeY;
             dst.ImageSize = (uint)px.Length;
             dst.TimeStamp = src.TimeStamp;
             return EFactoryError.Success;
@@ -410,10 +496,18 @@ namespace Elvimex_FactoryDotNET
             bitmap = null;
             PixelLayout l = Layout(src.PixelFormat);
             if (l == null) return EFactoryError.Invalid_Parameter;
-            Img img = ToColor(src, l, algorithm, interpolate, r, g, b);
-            if (img == null) return EFactoryError.Invalid_Parameter;
-            bitmap = FromBGRA(ToBGRA(img), img.W, img.H, PixelFormat.Format32bppRgb);
+            byte[] px = BGRA(src, l, algorithm, interpolate, r, g, b);
+            if (px == null) return EFactoryError.Invalid_Parameter;
+            bitmap = FromBGRA(px, (int)src.SizeX, (int)src.SizeY, PixelFormat.Format32bppRgb);
             return EFactoryError.Success;
+        }
+
+        static byte[] BGRA(ImageInfo src, PixelLayout l, EColorInterpolationAlgorithm algorithm, bool interpolate, uint r, uint g, uint b)
+        {
+            byte[] px = FastBGRA(src, l, algorithm, interpolate, r, g, b);
+            if (px != null) return px;
+            Img img = ToColor(src, l, algorithm, interpolate, r, g, b);
+            return img != null ? ToBGRA(img) : null;
         }
 
         static Bitmap FromBGRA(byte[] px, int w, int h, PixelFormat format)
@@ -424,9 +518,13 @@ namespace Elvimex_FactoryDotNET
             byte[] row = new byte[w * bpp];
             for (int y = 0; y < h; y++)
             {
-                for (int x = 0; x < w; x++)
-                    for (int k = 0; k < bpp; k++) row[x * bpp + k] = px[(y * w + x) * 4 + k];
-                Marshal.Copy(row, 0, data.Scan0 + y * data.Stride, row.Length);
+                if (bpp == 4) Marshal.Copy(px, y * w * 4, data.Scan0 + y * data.Stride, w * 4);
+                else
+                {
+                    for (int x = 0; x < w; x++)
+                        for (int k = 0; k < 3; k++) row[x * 3 + k] = px[(y * w + x) * 4 + k];
+                    Marshal.Copy(row, 0, data.Scan0 + y * data.Stride, row.Length);
+                }
             }
             bitmap.UnlockBits(data);
             return bitmap;
@@ -565,7 +663,18 @@ namespace Elvimex_FactoryDotNET
             Img img = Read(image, l);
             if (img == null) return EFactoryError.Invalid_Parameter;
             uint[][] t = new uint[3][];
-            for (uint c = 0; c < 3; c++) t[c] = ReadTable(LutTable(lut, lut.Colors > 1 ? c : 0), lut.LUTEntries);
+            // Read under the buffer lock: a camera's LUT may be freed by the program right after
+            // it hands over a new one, while a frame is still being made.
+            lock (allocations)
+            {
+                for (uint c = 0; c < 3; c++)
+                {
+                    IntPtr table = LutTable(lut, lut.Colors > 1 ? c : 0);
+                    int size;
+                    if (!allocations.TryGetValue(table, out size) || size < lut.LUTEntries * 4) return EFactoryError.Invalid_Parameter;
+                    t[c] = ReadTable(table, lut.LUTEntries);
+                }
+            }
             int max = img.Max;
             long e = lut.LUTEntries - 1;
             for (int y = 0; y < img.H; y++)
@@ -593,16 +702,27 @@ namespace Elvimex_FactoryDotNET
             int w = src.W, h = src.H;
             bool swap = op == 1 || op == 2;
             Img dst = new Img(swap ? h : w, swap ? w : h, src.C, src.Depth);
+            // The source pixel of destination pixel (x, y).
             Func<int, int, Tuple<int, int>> from = (x, y) =>
                 op == 1 ? Tuple.Create(y, h - 1 - x) :
                 op == 2 ? Tuple.Create(w - 1 - y, x) :
                 op == 3 ? Tuple.Create(w - 1 - x, h - 1 - y) :
                 op == 4 ? Tuple.Create(w - 1 - x, y) : Tuple.Create(x, h - 1 - y);
+            int C = src.C;
             for (int y = 0; y < dst.H; y++)
                 for (int x = 0; x < dst.W; x++)
                 {
-                    Tuple<int, int> s = from(x, y);
-                    Array.Copy(src.D, (s.Item2 * w + s.Item1) * src.C, dst.D, (y * dst.W + x) * src.C, src.C);
+                    int sx, sy;
+                    switch (op)
+                    {
+                        case 1: sx = y; sy = h - 1 - x; break;
+                        case 2: sx = w - 1 - y; sy = x; break;
+                        case 3: sx = w - 1 - x; sy = h - 1 - y; break;
+                        case 4: sx = w - 1 - x; sy = y; break;
+                        default: sx = x; sy = h - 1 - y; break;
+                    }
+                    int si = (sy * w + sx) * C, di = (y * dst.W + x) * C;
+                    for (int k = 0; k < C; k++) dst.D[di + k] = src.D[si + k];
                 }
             PixelLayout outLayout = l;
             if (l.Kind == Kind.Bayer)

@@ -64,6 +64,7 @@ namespace Elvimex_FactoryDotNET
             ParentInterface = parent;
             RemoteCamera = camera;
             ItemHandle = item.LocalState.NodeMapHandle;
+            MulticastIPAddress = 0xEF000001;
             AcquisitionBufferCount = 4;
             EnablePacketResend = true;
             ReadWriteAckTimeout = 200;

@@ -81,6 +81,23 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub PluginsListsTheAssembliesInTheSearchPath()
+        Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        File.Copy(GetType(FactAttribute).Assembly.Location, Path.Combine(folder, "plugin.dll"))
+        File.WriteAllText(Path.Combine(folder, "native.dll"), "not an assembly")
+        Try
+            Using f As New PluginContainerForm(Nothing, folder)
+                Dim list = Find(Of ListView)(f, "pluginListView")
+                Assert.Equal(1, list.Items.Count)
+                Assert.Equal(GetType(FactAttribute).Assembly.GetName().Name, list.Items(0).Text)
+            End Using
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ScriptDelayIsAppendedInMilliseconds()
         Dim script As New CCamera.Script()
         ' As addScriptDelayToolStripMenuItem_Click does while a script is recorded.

@@ -3,6 +3,7 @@
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports Ralvavan.Windows.Forms
+Imports Elvimex_FactoryDotNET
 
 Public Class GridTests
 
@@ -70,6 +71,38 @@ Public Class GridTests
             Dim editor As Object = TypeDescriptor.GetProperties(bag)(name).GetEditor(GetType(UITypeEditor))
             Assert.Equal("UIEditors." & name, editor.GetType().FullName)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub CommandEditorExecutesTheCommandNodeAndHandsTheRowToTheBag()
+        Dim factory As New CFactory()
+        factory.Open("")
+        factory.UpdateCameraList(CFactory.EDriverType.FilterDriver)
+        Dim camera = factory.CameraList(0)
+        camera.Open()
+        Try
+            camera.GetNode("BlackLevel").Value = 100L
+            Dim setRows As New List(Of String)
+            Dim bag As New PropertyBag() With {.camera = camera}
+            AddHandler bag.GetValue, Sub(s, e) e.Value = e.Property.Node.Value
+            AddHandler bag.SetValue, Sub(s, e) setRows.Add(e.Property.Name)
+            Dim load As CNode = camera.GetNode("UserSetLoad")
+            bag.Properties.Add(New PropertySpec(load.Name, load.DisplayName, load.NodeValueType, "User Set Control", "", Nothing) With {.Node = load, .EditorTypeName = "UIEditors.ICommandTypeEditor"})
+            Using form As New Form(), grid As New PropertyGridEx.PropertyGridEx()
+                form.Controls.Add(grid)
+                form.Show()
+                grid.SelectedObject = bag
+                Dim row As GridItem = grid.SelectedGridItem
+                Dim editor = DirectCast(row.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+                editor.EditValue(DirectCast(row, ITypeDescriptorContext), DirectCast(row, IServiceProvider), row.Value)
+            End Using
+            ' Loading the selected (factory) user set brings BlackLevel back to its start value.
+            Assert.Equal(16L, camera.GetNode("BlackLevel").Value)
+            Assert.Equal({"UserSetLoad"}, setRows)
+        Finally
+            camera.Close()
+            factory.Close()
+        End Try
     End Sub
 
 End Class

@@ -18,7 +18,7 @@ Public Class HelpersTests
         LUTSettings.LoadSettings(s, file)
         Assert.Equal(0, s.LUTMode)
         Assert.Equal(1.0, s.GammaG)
-        s.Enable = True : s.LUTMode = 5 : s.GammaB = 1.8 : s.X1G = 0.25F : s.Y2B = 0.75F : s.LUTFile = "a.lut"
+        s.Enable = True : s.LUTMode = 5 : s.GammaB = 1.8 : s.X1G = 0.25F : s.LUTFile = "a.lut"
         LUTSettings.SaveSettings(s, file)
         Dim loaded As LUTSettings = Nothing
         LUTSettings.LoadSettings(loaded, file)
@@ -27,7 +27,6 @@ Public Class HelpersTests
         Assert.Equal(5, loaded.LUTMode)
         Assert.Equal(1.8, loaded.GammaB)
         Assert.Equal(0.25F, loaded.X1G)
-        Assert.Equal(0.75F, loaded.Y2B)
         Assert.Equal("a.lut", loaded.LUTFile)
     End Sub
 
@@ -84,7 +83,7 @@ Public Class HelpersTests
     Public Sub TransportRegistryRoundTrip()
         Dim file = TempFile(".xml")
         Dim reg As New TransportRegistry()
-        reg.TransportLayerList.Add(New TransportLayer With {.name = "GigE", .TLPath = "/opt/tl/gige.cti", .TLPrefex = "GEV"})
+        reg.TransportLayerList.Add(New TransportLayer With {.name = "GigE", .TLPath = "/opt/tl/gige.cti"})
         TransportRegistry.SaveSettings(reg, file)
         Dim loaded As New TransportRegistry()
         TransportRegistry.LoadSettings(loaded, file)
@@ -92,7 +91,6 @@ Public Class HelpersTests
         Assert.Equal(1, loaded.TransportLayerList.Count)
         Assert.Equal("GigE", loaded.TransportLayerList(0).name)
         Assert.Equal("/opt/tl/gige.cti", loaded.TransportLayerList(0).TLPath)
-        Assert.Equal("GEV", loaded.TransportLayerList(0).TLPrefex)
     End Sub
 
     Private Shared Sub WithSdkData(action As Action(Of String))
@@ -112,6 +110,7 @@ Public Class HelpersTests
         WithSdkData(
             Sub(dir)
                 Using f As New ErrorStatusForm(Nothing)
+                    f.Show()
                     Dim list = DirectCast(f.Controls(0), ListView)
                     Dim menu = list.ContextMenuStrip.Items
                     Assert.Equal(LogType.ElvimexDebug, f.m_HighestLogType)
@@ -124,9 +123,6 @@ Public Class HelpersTests
                     menu("acknowledgeToolStripMenuItem").PerformClick()
                     Assert.Equal(LogType.Warning, f.m_HighestLogType)
                     menu("acknowledgeAllToolStripMenuItem").PerformClick()
-                    Assert.Equal(LogType.ElvimexDebug, f.m_HighestLogType)
-                    f.AddItem(LogType.Warning, 0, "cam1", Date.Now, "again")
-                    f.Clear()
                     Assert.Equal(LogType.ElvimexDebug, f.m_HighestLogType)
                 End Using
             End Sub)

@@ -23,7 +23,7 @@ Public Partial Class ConfigureCameraLinkDevices
     ' The copy of the devices edited in the grid; OK puts it in place of the shared list.
     Private myEditedSettings As CameraLinkSettings
 
-    Public Sub New(ByVal controlToolForm As TelriVexForm)
+    Public Sub New(ByVal controlToolForm As Form)
         InitializeComponent()
     End Sub
 

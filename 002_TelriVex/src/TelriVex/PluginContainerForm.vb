@@ -8,7 +8,7 @@ Public Partial Class PluginContainerForm
 
     Private myCamera As Elvimex_FactoryDotNET.CCamera
 
-    Public Sub New(ByVal controlToolForm As TelriVexForm, ByVal searchPath As String)
+    Public Sub New(ByVal controlToolForm As Form, ByVal searchPath As String)
         InitializeComponent()
 
         ' An absolute search path stays as it is.

@@ -28,6 +28,7 @@ Public Partial Class RegisterAccessForm
 
     Private Sub readButton_Click(ByVal sender As Object, ByVal e As EventArgs)
         Dim value As UInt32 = 0
+        ' Convert.ToUInt32 with base 16 also takes a leading "0x".
         Dim result As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError = myCamera.ReadRegister(Convert.ToUInt32(addressTextBox.Text, 16), value)
         If result = Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError.Success Then
             valueTextBox.Text = "0x" & value.ToString("X8")

@@ -36,6 +36,9 @@ Partial Public Class TelriVexForm
         myTransportRegistry64 = New TransportRegistry()
         TransportRegistry.LoadSettings(myTransportRegistry64, dataPath & "\Registry_64.xml")
         mySettings.TransportLayerList64 = myTransportRegistry64.TransportLayerList
+        ' Loading marks the settings as changed; only what the user changes from here on is asked
+        ' about on exit.
+        mySettings.Changes = False
 
         ' Log lines of the SDK reach the error window through this appender.
         myErrorStatusForm = New ErrorStatusForm(Me)
@@ -83,6 +86,7 @@ Partial Public Class TelriVexForm
             Try
                 e.Value = e.Property.Node.Value
             Catch ex As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.FactoryErrorException
+                e.Value = e.Property.DefaultValue
             End Try
         End If
     End Sub

@@ -199,12 +199,12 @@ Partial Class TelriVexForm
         '
         'StartAcquisitionToolStripButton
         '
-        Me.StartAcquisitionToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.StartAcquisitionToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.StartAcquisitionToolStripButton.Enabled = False
         Me.StartAcquisitionToolStripButton.Image = Global.TelriVex.Properties.Resources.play
         Me.StartAcquisitionToolStripButton.Name = "StartAcquisitionToolStripButton"
         Me.StartAcquisitionToolStripButton.Tag = "Start Acquisition"
-        Me.StartAcquisitionToolStripButton.Text = "Start Acquisition"
+        Me.StartAcquisitionToolStripButton.Text = "Start"
         VisualTip1.Image = Global.TelriVex.Properties.Resources.play
         VisualTip1.Text = "Start the image acquisition and display from the selected camera."
         VisualTip1.Title = "Start Acquisition"
@@ -213,7 +213,7 @@ Partial Class TelriVexForm
         '
         'PauseSnapStripButton
         '
-        Me.PauseSnapStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.PauseSnapStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.PauseSnapStripButton.Enabled = False
         Me.PauseSnapStripButton.Image = Global.TelriVex.Properties.Resources.pause
         Me.PauseSnapStripButton.Name = "PauseSnapStripButton"
@@ -227,12 +227,12 @@ Partial Class TelriVexForm
         '
         'StopAcquisitionToolStripButton
         '
-        Me.StopAcquisitionToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.StopAcquisitionToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.StopAcquisitionToolStripButton.Enabled = False
         Me.StopAcquisitionToolStripButton.Image = Global.TelriVex.Properties.Resources.play_stop
         Me.StopAcquisitionToolStripButton.Name = "StopAcquisitionToolStripButton"
         Me.StopAcquisitionToolStripButton.Tag = "Stop Acquisition"
-        Me.StopAcquisitionToolStripButton.Text = "Stop Acquisition"
+        Me.StopAcquisitionToolStripButton.Text = "Stop"
         VisualTip3.Image = Global.TelriVex.Properties.Resources.play_stop
         VisualTip3.Text = "Stop the image acquisition and display from the selected camera."
         VisualTip3.Title = "Stop Acquisition"
@@ -241,12 +241,12 @@ Partial Class TelriVexForm
         '
         'SnapToolStripButton
         '
-        Me.SnapToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.SnapToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.SnapToolStripButton.Enabled = False
         Me.SnapToolStripButton.Image = Global.TelriVex.Properties.Resources.save
         Me.SnapToolStripButton.Name = "SnapToolStripButton"
         Me.SnapToolStripButton.Tag = "Save Last Image"
-        Me.SnapToolStripButton.Text = "Save Last Image"
+        Me.SnapToolStripButton.Text = "Save Image"
         VisualTip4.Image = Global.TelriVex.Properties.Resources.save
         VisualTip4.Text = "Save the last acquired image to disk."
         VisualTip4.Title = "Save Last Image"
@@ -255,10 +255,10 @@ Partial Class TelriVexForm
         '
         'RefreshToolStripButton
         '
-        Me.RefreshToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.RefreshToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.RefreshToolStripButton.Image = Global.TelriVex.Properties.Resources.refresh
         Me.RefreshToolStripButton.Name = "RefreshToolStripButton"
-        Me.RefreshToolStripButton.Text = "Refresh the feature values"
+        Me.RefreshToolStripButton.Text = "Refresh"
         Me.RefreshToolStripButton.Visible = False
         AddHandler Me.RefreshToolStripButton.Click, New System.EventHandler(AddressOf Me.RefreshToolStripButton_Click)
         '
@@ -268,12 +268,12 @@ Partial Class TelriVexForm
         '
         'createScriptToolStripSplitButton
         '
-        Me.createScriptToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.createScriptToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.createScriptToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.recordScriptToolStripMenuItem, Me.stopRecordToolStripMenuItem, Me.appendScritpToolStripMenuItem, Me.addScriptDelayToolStripMenuItem, Me.toolStripSeparator2, Me.runScriptToolStripMenuItem, Me.validateScriptToolStripMenuItem, Me.saveSettingsMenuItem, Me.sendSettingsMenuItem})
         Me.createScriptToolStripSplitButton.Enabled = False
         Me.createScriptToolStripSplitButton.Image = Global.TelriVex.Properties.Resources.scroll
         Me.createScriptToolStripSplitButton.Name = "createScriptToolStripSplitButton"
-        Me.createScriptToolStripSplitButton.Text = "Script recording"
+        Me.createScriptToolStripSplitButton.Text = "Script"
         AddHandler Me.createScriptToolStripSplitButton.ButtonClick, New System.EventHandler(AddressOf Me.createScriptToolStripSplitButton_ButtonClick)
         '
         'recordScriptToolStripMenuItem
@@ -341,7 +341,7 @@ Partial Class TelriVexForm
         '
         'recordImagesToolStripSplitButton
         '
-        Me.recordImagesToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.recordImagesToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.recordImagesToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.stopImageRecordingToolStripMenuItem, Me.replayRecordedImagesToolStripMenuItem, Me.saveRecordeImagesToolStripMenuItem, Me.deleteRecordedImagesToolStripMenuItem, Me.changeRecordingSettingsToolStripMenuItem})
         Me.recordImagesToolStripSplitButton.Enabled = False
         Me.recordImagesToolStripSplitButton.Image = Global.TelriVex.Properties.Resources.record_button
@@ -414,12 +414,12 @@ Partial Class TelriVexForm
         '
         'printToolStripSplitButton
         '
-        Me.printToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.printToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.printToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.toolStripMenuItemPrint, Me.toolStripMenuItemPrintPreview, Me.toolStripMenuItemPageSetup, Me.toolStripMenuItemSaveFeatureProperties, Me.toolStripMenuItemSendFeatureProperties})
         Me.printToolStripSplitButton.Enabled = False
         Me.printToolStripSplitButton.Image = Global.TelriVex.Properties.Resources.printer
         Me.printToolStripSplitButton.Name = "printToolStripSplitButton"
-        Me.printToolStripSplitButton.Text = "Print the feature properties"
+        Me.printToolStripSplitButton.Text = "Print"
         AddHandler Me.printToolStripSplitButton.ButtonClick, New System.EventHandler(AddressOf Me.printToolStripSplitButton_ButtonClick)
         AddHandler Me.printToolStripSplitButton.Click, New System.EventHandler(AddressOf Me.printToolStripSplitButton_Click)
         '
@@ -459,12 +459,12 @@ Partial Class TelriVexForm
         '
         'printFeatureTreeToolStripSplitButton
         '
-        Me.printFeatureTreeToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.printFeatureTreeToolStripSplitButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.printFeatureTreeToolStripSplitButton.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.printFeatureTreeToolStripMenuItem, Me.printPreviewFeatureTreeToolStripMenuItem, Me.pageSetupFeatureTreeToolStripMenuItem, Me.toolStripMenuItemSaveFeatureTree, Me.toolStripMenuItemSendFeatureTree})
         Me.printFeatureTreeToolStripSplitButton.Enabled = False
         Me.printFeatureTreeToolStripSplitButton.Image = Global.TelriVex.Properties.Resources.printer1
         Me.printFeatureTreeToolStripSplitButton.Name = "printFeatureTreeToolStripSplitButton"
-        Me.printFeatureTreeToolStripSplitButton.Text = "Print the feature tree"
+        Me.printFeatureTreeToolStripSplitButton.Text = "Print Tree"
         AddHandler Me.printFeatureTreeToolStripSplitButton.ButtonClick, New System.EventHandler(AddressOf Me.printFeatureTreeToolStripSplitButton_ButtonClick)
         '
         'printFeatureTreeToolStripMenuItem
@@ -515,37 +515,38 @@ Partial Class TelriVexForm
         Me.VisibilityToolStripComboBox.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.VisibilityToolStripComboBox.Name = "VisibilityToolStripComboBox"
         Me.VisibilityToolStripComboBox.Size = New System.Drawing.Size(121, 25)
+        AddHandler Me.VisibilityToolStripComboBox.SelectedIndexChanged, New System.EventHandler(AddressOf Me.VisibilityToolStripComboBox_SelectedIndexChanged)
         '
         'WiewToolStripButton
         '
         Me.WiewToolStripButton.CheckOnClick = True
-        Me.WiewToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.WiewToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.WiewToolStripButton.Image = Global.TelriVex.Properties.Resources.media
         Me.WiewToolStripButton.Name = "WiewToolStripButton"
-        Me.WiewToolStripButton.Text = "Show live video"
+        Me.WiewToolStripButton.Text = "Live Video"
         AddHandler Me.WiewToolStripButton.Click, New System.EventHandler(AddressOf Me.WiewToolStripButton_Click)
         '
         'WizardToolStripButton
         '
-        Me.WizardToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.WizardToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.WizardToolStripButton.Enabled = False
         Me.WizardToolStripButton.Image = Global.TelriVex.Properties.Resources.tools_wizard
         Me.WizardToolStripButton.Name = "WizardToolStripButton"
-        Me.WizardToolStripButton.Text = "Open the wizard of the selected feature"
+        Me.WizardToolStripButton.Text = "Wizard"
         AddHandler Me.WizardToolStripButton.Click, New System.EventHandler(AddressOf Me.WizardToolStripButton_Click)
         '
         'NodeInfoToolStripButton
         '
         Me.NodeInfoToolStripButton.CheckOnClick = True
-        Me.NodeInfoToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.NodeInfoToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.NodeInfoToolStripButton.Image = Global.TelriVex.Properties.Resources.info
         Me.NodeInfoToolStripButton.Name = "NodeInfoToolStripButton"
-        Me.NodeInfoToolStripButton.Text = "Show the node information window"
+        Me.NodeInfoToolStripButton.Text = "Node Info"
         AddHandler Me.NodeInfoToolStripButton.Click, New System.EventHandler(AddressOf Me.NodeInfoToolStripButton_Click)
         '
         'SettingsToolStripButton
         '
-        Me.SettingsToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.SettingsToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.SettingsToolStripButton.Image = Global.TelriVex.Properties.Resources.settingsDialog
         Me.SettingsToolStripButton.Name = "SettingsToolStripButton"
         Me.SettingsToolStripButton.Text = "Settings"
@@ -553,15 +554,15 @@ Partial Class TelriVexForm
         '
         'ShowPluginsToolStripButton
         '
-        Me.ShowPluginsToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.ShowPluginsToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.ShowPluginsToolStripButton.Image = Global.TelriVex.Properties.Resources.thunderbolt
         Me.ShowPluginsToolStripButton.Name = "ShowPluginsToolStripButton"
-        Me.ShowPluginsToolStripButton.Text = "Show plug-ins"
+        Me.ShowPluginsToolStripButton.Text = "Plug-ins"
         AddHandler Me.ShowPluginsToolStripButton.Click, New System.EventHandler(AddressOf Me.ShowPluginsToolStripButton_Click)
         '
         'AboutToolStripButton
         '
-        Me.AboutToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.AboutToolStripButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.AboutToolStripButton.Image = Global.TelriVex.Properties.Resources.help
         Me.AboutToolStripButton.Name = "AboutToolStripButton"
         Me.AboutToolStripButton.Text = "About"
@@ -800,11 +801,11 @@ Partial Class TelriVexForm
         '
         'toolStripSearchButton
         '
-        Me.toolStripSearchButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.toolStripSearchButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.toolStripSearchButton.Enabled = False
         Me.toolStripSearchButton.Image = Global.TelriVex.Properties.Resources.search
         Me.toolStripSearchButton.Name = "toolStripSearchButton"
-        Me.toolStripSearchButton.Text = "Find next"
+        Me.toolStripSearchButton.Text = "Find"
         AddHandler Me.toolStripSearchButton.Click, New System.EventHandler(AddressOf Me.toolStripSearchButton_Click)
         '
         'tabControl1
@@ -880,11 +881,11 @@ Partial Class TelriVexForm
         '
         'toolStripNodeSearchButton
         '
-        Me.toolStripNodeSearchButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.toolStripNodeSearchButton.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.ImageAndText
         Me.toolStripNodeSearchButton.Enabled = False
         Me.toolStripNodeSearchButton.Image = Global.TelriVex.Properties.Resources.search1
         Me.toolStripNodeSearchButton.Name = "toolStripNodeSearchButton"
-        Me.toolStripNodeSearchButton.Text = "Find next"
+        Me.toolStripNodeSearchButton.Text = "Find"
         AddHandler Me.toolStripNodeSearchButton.Click, New System.EventHandler(AddressOf Me.toolStripNodeSearchButton_Click)
         '
         'WhiteBalanceTabPage

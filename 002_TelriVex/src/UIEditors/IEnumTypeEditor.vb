@@ -7,7 +7,7 @@ Namespace UIEditors
 
     ''' <summary>
     ''' Drop-down list of an enumeration node's available entries, by display name. Picking one
-    ''' returns the entry's name, which the bag's SetValue handler writes to the node.
+    ''' returns that entry, which the bag's SetValue handler writes to the node.
     ''' </summary>
     Public Class IEnumTypeEditor
         Inherits UITypeEditor
@@ -48,7 +48,7 @@ Namespace UIEditors
                                      End Sub
             edSvc.DropDownControl(list)
             If picked AndAlso list.SelectedIndex >= 0 Then
-                value = entries(list.SelectedIndex).Name
+                value = entries(list.SelectedIndex)
             End If
             list.Dispose()
             Return value

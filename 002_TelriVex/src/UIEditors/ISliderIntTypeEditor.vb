@@ -33,14 +33,16 @@ Namespace UIEditors
         End Function
 
         ''' <summary>
-        ''' A slider over min..max at value, moving by inc (and by ten steps with Page keys). The
-        ''' range is cut to +-1E15 so the slider's position arithmetic stays within Int64.
+        ''' A slider over min..max at value, moving by inc (and by ten steps with Page keys), with
+        ''' a tick and label at every quarter. The range is cut to +-1E15 so the slider's
+        ''' arithmetic stays within Int64.
         ''' </summary>
         Friend Shared Function NewSlider(ByVal min As Long, ByVal max As Long, ByVal inc As Long, ByVal value As Long) As Int64Slider
             Dim slider As New Int64Slider()
             slider.Width = 250
             slider.SetRange(Math.Max(min, -1000000000000000L), Math.Min(max, 1000000000000000L))
             slider.Value = value
+            slider.TickFrequency = Math.Max(1L, (slider.Maximum - slider.Minimum) \ 4)
             If inc < 1 Then inc = 1
             slider.SmallChange = inc
             slider.LargeChange = inc * 10

@@ -143,9 +143,16 @@ Namespace Ralvavan.Windows.Forms
         End Get
       End Property
 
+      ''' <summary>
+      ''' The row's type. An interface type (an enumeration node's entry) is given as Object: the
+      ''' framework's converter for interfaces looks values up as designer references and shows
+      ''' them blank, while Object's shows the value's own text.
+      ''' </summary>
       Public Overrides ReadOnly Property PropertyType() As Type
         Get
-          Return Type.GetType(item.TypeName)
+          Dim t As Type = Type.GetType(item.TypeName)
+          If t IsNot Nothing AndAlso t.IsInterface Then Return GetType(Object)
+          Return t
         End Get
       End Property
 

@@ -1,5 +1,6 @@
-' Tests of the smaller forms the main window opens: about, register access, the inter-packet delay
-' wizard and the script delay, each driven through its own controls and handlers.
+' Tests of the smaller forms the main window opens: about, register access, the exposure-mode and
+' inter-packet delay wizards, plug-ins, Camera Link devices and the script delay, each driven
+' through its own controls and handlers as the main window's caller uses it.
 Imports TelriVex
 Imports Elvimex_FactoryDotNET
 
@@ -81,6 +82,25 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub ExposureModeWizardSetsTheCamerasExposureMode()
+        Dim factory As New CFactory()
+        Dim camera = OpenCamera(factory)
+        Try
+            Using f As New ELVIMEXTriggerWizardForm(Nothing, camera)
+                f.Show()
+                Dim combo = Find(Of ComboBox)(f, "exposureModeComboBox")
+                Dim other = combo.Items.Cast(Of String)().First(Function(entry) entry <> combo.Text)
+                combo.SelectedItem = other
+                Invoke(f, "exposureModeComboBox_SelectionChangeCommitted", combo, EventArgs.Empty)
+                Assert.Equal(other, camera.GetNode("ExposureMode").Value.ToString())
+            End Using
+        Finally
+            camera.Close()
+            factory.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PluginsListsTheAssembliesInTheSearchPath()
         Dim folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
@@ -95,6 +115,28 @@ Public Class FormsTests
         Finally
             Directory.Delete(folder, True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CameraLinkDialogProbesAndHandsBackThePortChoices()
+        ' As configureCameraLinkDevicesToolStripMenuItem_Click does.
+        ConfigureCameraLinkDevices.ShowCameraLinkWarningDialog = False
+        Dim result As DialogResult
+        Using f As New ConfigureCameraLinkDevices(Nothing)
+            ConfigureCameraLinkDevices.UseComPorts = False
+            ConfigureCameraLinkDevices.UseFramegrabberPorts = True
+            AddHandler f.Shown, Sub()
+                                    Find(Of CheckBox)(f, "useComPortsCheckBox").Checked = True
+                                    Find(Of Button)(f, "probeButton").PerformClick()
+                                    Find(Of Button)(f, "okButton").PerformClick()
+                                End Sub
+            result = f.ShowDialog()
+        End Using
+        Assert.Equal(DialogResult.OK, result)
+        Assert.True(ConfigureCameraLinkDevices.UseComPorts)
+        Assert.True(ConfigureCameraLinkDevices.UseFramegrabberPorts)
+        Assert.False(ConfigureCameraLinkDevices.IsProbing())
+        Assert.False(ConfigureCameraLinkDevices.GetAutoProbeError())
     End Sub
 
     <Fact>

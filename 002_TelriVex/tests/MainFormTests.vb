@@ -158,11 +158,10 @@ Public Class MainFormTests
         Dim camera = OpenFirstCamera()
         Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
         Dim original = Convert.ToDouble(camera.GetNode("ExposureTime").Value)
-        Descriptor("ExposureTime").SetValue(Bag, original + 1000)
+        Descriptor("ExposureTime").SetValue(Bag, If(original = 5000.0, 6000.0, 5000.0))
         grid.Refresh()
         Dim row = GridRoot(grid).GridItems.Cast(Of GridItem)().SelectMany(Function(c) c.GridItems.Cast(Of GridItem)()).First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = "ExposureTime")
         grid.SelectedGridItem = row
-        Console.WriteLine("DBG sel=" & If(grid.SelectedGridItem Is Nothing, "null", grid.SelectedGridItem.Label & " " & grid.SelectedGridItem.PropertyDescriptor.GetType().FullName & " " & grid.SelectedObject.GetType().FullName & " can=" & grid.SelectedGridItem.PropertyDescriptor.CanResetValue(grid.SelectedObject)))
         Dim opening As New CancelEventArgs()
         Invoke(form, "ResetValueContextMenuStrip_Opening", Nothing, opening)
         Assert.False(opening.Cancel)
@@ -269,13 +268,14 @@ Public Class MainFormTests
     <Fact>
     Public Sub ExitAsksToSaveChangedSettingsAndWritesThem()
         Dim file = Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA") & "\Settings.xml"
-        Ctl(Of ToolStripComboBox)("VisibilityToolStripComboBox").SelectedItem = "conf_vis_Guru"
+        Dim level = If(form.mySettings.Visibility = Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Guru, Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Expert, Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Guru)
+        Ctl(Of ToolStripComboBox)("VisibilityToolStripComboBox").SelectedItem = level.ToString()
         Dim asked = AnswerDialogs(Sub() form.Close(), "Yes")
         Try
             Assert.Contains(asked, Function(a) a.Contains("The Settings has been changed!"))
             Dim saved As New Settings()
             Settings.LoadSettings(saved, file)
-            Assert.Equal(Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Guru, saved.Visibility)
+            Assert.Equal(level, saved.Visibility)
         Finally
             IO.File.Delete(file)
         End Try

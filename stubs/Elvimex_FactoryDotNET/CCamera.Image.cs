@@ -83,8 +83,23 @@ namespace Elvimex_FactoryDotNET
         public bool FlipImageVertically { get; set; }
         [Category("Image Display")]
         public bool EnableLUT { get; set; }
+        // An open camera has a LUT from the start: an identity table for its pixel format.
+        LUTInfo lut;
         [Browsable(false)]
-        public LUTInfo LUT { get; set; }
+        public LUTInfo LUT
+        {
+            get
+            {
+                if (lut.LutR == IntPtr.Zero && IsOpen)
+                {
+                    CNode pf = GetNode("PixelFormat");
+                    CNode.IEnumValue e = pf != null ? pf.Value as CNode.IEnumValue : null;
+                    J_Image_MallocLUT(new ImageInfo { PixelFormat = e != null ? (EPixelFormatType)(uint)e.Value : EPixelFormatType.Mono8 }, ref lut);
+                }
+                return lut;
+            }
+            set { lut = value; }
+        }
 
         // ---- state -------------------------------------------------------------------------
 
@@ -153,6 +168,8 @@ namespace Elvimex_FactoryDotNET
                 view.EnableMouseZoom = EnableMouseZoom;
                 view.EnableMouseCursorDisplay = EnableMouseCursorDisplay;
                 WindowHandle = view.Handle;
+                IntPtr handle = view.Handle;
+                view.CursorMoved = text => { ViewWindowInfo = text; RaiseViewWindowEvent(ViewWindowCursorEvent, handle); };
             }
             stopRequested = false;
             stopEvent.Reset();
@@ -449,6 +466,12 @@ namespace Elvimex_FactoryDotNET
         }
 
         // ---- zoom and pan of the video window --------------------------------------------------
+
+        // The event code of ViewWindowEventDelegate when the cursor moved over the live video with
+        // EnableMouseCursorDisplay on; ViewWindowInfo then tells what is under it.
+        public const int ViewWindowCursorEvent = 1;
+        [Browsable(false)]
+        public string ViewWindowInfo { get; private set; } = "";
 
         void OnView(Action<ImageView> a) { ImageView v = view; if (v != null) a(v); }
 

@@ -189,11 +189,15 @@ namespace Elvimex_FactoryDotNET
                         return r;
                     }
                     scriptProgress = (i + 1) * 100 / list.Count;
+                    Pump();
                 }
                 return RunScriptResult.SUCCESS;
             }
             finally { scriptProgress = -1; }
         }
+
+        // The calling window stays alive while a script runs, so it can show the script's progress.
+        static void Pump() { System.Windows.Forms.Application.DoEvents(); }
 
         static string LinePrefix(Command c, int index)
         {
@@ -217,7 +221,7 @@ namespace Elvimex_FactoryDotNET
                         message = "invalid delay '" + c.FeatureValue + "'.";
                         return RunScriptResult.INVALID_VALUE;
                     }
-                    Thread.Sleep(ms);
+                    for (DateTime end = DateTime.Now.AddMilliseconds(ms); DateTime.Now < end; Thread.Sleep(10)) Pump();
                     return RunScriptResult.SUCCESS;
                 case StartAcquisitionName:
                     bool show;

@@ -202,24 +202,37 @@ namespace Elvimex_FactoryDotNET
             g.TranslateTransform(-tl.X, -tl.Y);
             g.DrawImage(image, 0, 0, image.Width, image.Height);
             g.Restore(state);
-            if (EnableMouseCursorDisplay && cursor.X >= 0)
+            string text = EnableMouseCursorDisplay ? CursorText() : null;
+            if (text != null)
             {
-                int ix = (int)(tl.X + cursor.X / scale.Width), iy = (int)(tl.Y + cursor.Y / scale.Height);
-                if (ix < image.Width && iy < image.Height)
-                {
-                    Color c = image.GetPixel(ix, iy);
-                    string text = "X=" + ix + " Y=" + iy + "  R=" + c.R + " G=" + c.G + " B=" + c.B + "  Zoom=" + (zoom * 100).ToString("0") + "%";
-                    g.FillRectangle(Brushes.Black, 0, ClientSize.Height - 16, ClientSize.Width, 16);
-                    g.DrawString(text, Font, Brushes.White, 2, ClientSize.Height - 15);
-                }
+                g.FillRectangle(Brushes.Black, 0, ClientSize.Height - 16, ClientSize.Width, 16);
+                g.DrawString(text, Font, Brushes.White, 2, ClientSize.Height - 15);
             }
         }
+
+        // Position, colour and zoom of the image point under the cursor; null when it is off the image.
+        string CursorText()
+        {
+            if (image == null || cursor.X < 0) return null;
+            SizeF scale = ViewScale();
+            PointF tl = TopLeft(scale);
+            int ix = (int)(tl.X + cursor.X / scale.Width), iy = (int)(tl.Y + cursor.Y / scale.Height);
+            if (ix >= image.Width || iy >= image.Height) return null;
+            Color c = image.GetPixel(ix, iy);
+            return "X=" + ix + " Y=" + iy + "  R=" + c.R + " G=" + c.G + " B=" + c.B + "  Zoom=" + (zoom * 100).ToString("0") + "%";
+        }
+
+        // Told the cursor text when the cursor moves over the image with the cursor display on.
+        internal Action<string> CursorMoved;
 
         protected override void OnMouseMove(MouseEventArgs e)
         {
             base.OnMouseMove(e);
             cursor = e.Location;
-            if (EnableMouseCursorDisplay) Invalidate();
+            if (!EnableMouseCursorDisplay) return;
+            Invalidate();
+            string text = CursorText();
+            if (text != null && CursorMoved != null) CursorMoved(text);
         }
 
         protected override void OnMouseEnter(EventArgs e)

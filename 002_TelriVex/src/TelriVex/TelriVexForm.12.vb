@@ -25,7 +25,8 @@ Partial Public Class TelriVexForm
     Private printPreviewDialog1 As System.Windows.Forms.PrintPreviewDialog
 
     Private m_CreationDateTime As DateTime
-    Private StoredPageSettings As PageSettings
+    ' Starts as default page settings: print and preview assign it to their document before any page setup.
+    Private StoredPageSettings As New PageSettings()
 
     ''' <summary>
     ''' Stretches the selected channel. The input range becomes the first to last histogram bin

@@ -299,9 +299,9 @@ Partial Public Class TelriVexForm
         End If
     End Sub
 
-    ''' <summary>An event of a camera's video window: shown in the info window.</summary>
+    ''' <summary>The cursor moved over a camera's video window: the info window shows what is under it.</summary>
     Private Sub myLocalViewWindowCallbackFunction(ByVal camera As Elvimex_FactoryDotNET.CCamera, ByVal eventCode As Integer, ByVal windowHandle As IntPtr)
-        myInfoForm.SetInfoText(camera.DisplayName & ": video window event " & eventCode.ToString())
+        myInfoForm.SetInfoText(camera.DisplayName & ": " & camera.ViewWindowInfo)
     End Sub
 
     Private Function CloneImage(ByVal originalImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo) As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo

@@ -775,6 +775,7 @@ Partial Public Class TelriVexForm
             If recordingToolStripProgressBar.Visible <> ((SelectedCamera.IsAsyncImageRecordingRunning) OrElse (SelectedCamera.TotalAsyncImagesRecordedCount > 0)) Then
                 recordingToolStripProgressBar.Visible = (SelectedCamera.IsAsyncImageRecordingRunning) OrElse (SelectedCamera.TotalAsyncImagesRecordedCount > 0)
             End If
+            recordingToolStripProgressBar.Value = Math.Min(SelectedCamera.TotalAsyncImagesRecordedCount, recordingToolStripProgressBar.Maximum)
 
             ' While recording, the button alternates between the two record images in step with
             ' Toggle.

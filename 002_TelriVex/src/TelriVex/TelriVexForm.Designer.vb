@@ -352,6 +352,7 @@ Partial Class TelriVexForm
         VisualTip5.Text = "Toggle the asynchronous image recording to memory on and off."
         VisualTip5.Title = "Start/Stop asynchronous image recording"
         Me.visualTipProvider1.SetVisualTip(Me.recordImagesToolStripSplitButton, VisualTip5)
+        AddHandler Me.recordImagesToolStripSplitButton.ButtonClick, New System.EventHandler(AddressOf Me.recordImagesToolStripSplitButton_ButtonClick)
         '
         'stopImageRecordingToolStripMenuItem
         '
@@ -363,6 +364,7 @@ Partial Class TelriVexForm
         VisualTip6.Text = "Stop the asynchronous image recording."
         VisualTip6.Title = "Stop Image Recording"
         Me.visualTipProvider1.SetVisualTip(Me.stopImageRecordingToolStripMenuItem, VisualTip6)
+        AddHandler Me.stopImageRecordingToolStripMenuItem.Click, New System.EventHandler(AddressOf Me.stopImageRecordingToolStripMenuItem_Click)
         '
         'replayRecordedImagesToolStripMenuItem
         '
@@ -374,6 +376,7 @@ Partial Class TelriVexForm
         VisualTip7.Text = "Replay the recorded images in a new Video Window."
         VisualTip7.Title = "Replay Recorded Images"
         Me.visualTipProvider1.SetVisualTip(Me.replayRecordedImagesToolStripMenuItem, VisualTip7)
+        AddHandler Me.replayRecordedImagesToolStripMenuItem.Click, New System.EventHandler(AddressOf Me.replayRecordedImagesToolStripMenuItem_Click)
         '
         'saveRecordeImagesToolStripMenuItem
         '
@@ -386,6 +389,7 @@ Partial Class TelriVexForm
         VisualTip8.Text = "Save the recorded images to disk."
         VisualTip8.Title = "Save Recorded Images"
         Me.visualTipProvider1.SetVisualTip(Me.saveRecordeImagesToolStripMenuItem, VisualTip8)
+        AddHandler Me.saveRecordeImagesToolStripMenuItem.Click, New System.EventHandler(AddressOf Me.saveRecordeImagesToolStripMenuItem_Click)
         '
         'saveAsAVIfileToolStripMenuItem
         '
@@ -404,6 +408,7 @@ Partial Class TelriVexForm
         VisualTip9.Text = "Delete the recorded images from memory."
         VisualTip9.Title = "Delete Recorded Images"
         Me.visualTipProvider1.SetVisualTip(Me.deleteRecordedImagesToolStripMenuItem, VisualTip9)
+        AddHandler Me.deleteRecordedImagesToolStripMenuItem.Click, New System.EventHandler(AddressOf Me.deleteRecordedImagesToolStripMenuItem_Click)
         '
         'changeRecordingSettingsToolStripMenuItem
         '

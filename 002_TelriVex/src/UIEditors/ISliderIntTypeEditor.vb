@@ -40,9 +40,12 @@ Namespace UIEditors
         Friend Shared Function NewSlider(ByVal min As Long, ByVal max As Long, ByVal inc As Long, ByVal value As Long) As Int64Slider
             Dim slider As New Int64Slider()
             slider.Width = 250
-            slider.SetRange(Math.Max(min, -1000000000000000L), Math.Min(max, 1000000000000000L))
+            min = Math.Max(min, -1000000000000000L)
+            max = Math.Min(max, 1000000000000000L)
+            ' Set before the range: a repaint with one label per unit would take forever.
+            slider.TickFrequency = Math.Max(1L, (max - min) \ 4)
+            slider.SetRange(min, max)
             slider.Value = value
-            slider.TickFrequency = Math.Max(1L, (slider.Maximum - slider.Minimum) \ 4)
             If inc < 1 Then inc = 1
             slider.SmallChange = inc
             slider.LargeChange = inc * 10

@@ -1,0 +1,506 @@
+' Tests of the main window's image jobs: acquisition, display, saving, zoom/pan, cursor info, white
+' balance, rotate/flip, LUT, histogram and the two LUT editors, each driven through the handlers
+' its controls call, on TelriVexForm created and shown as Program does, with the simulated cameras.
+Imports System.ComponentModel
+Imports System.Drawing.Design
+Imports System.Runtime.InteropServices
+Imports TelriVex
+Imports Elvimex_FactoryDotNET
+Imports Elvimex_FactoryDotNET.Elvimex_FactoryWrapper
+
+Public Class ImageJobsTests
+    Implements IDisposable
+
+    Private ReadOnly form As TelriVexForm
+    Private ReadOnly data As String = Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA")
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "ImageJobs" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        For Each f In Directory.GetFiles(data, "LUT_*.lutSettings")
+            File.Delete(f)
+        Next
+        Directory.CreateDirectory(folder)
+        ' The selection is Shared: a new form starts without one.
+        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
+            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
+        form = New TelriVexForm()
+        AnswerDialogs(Sub()
+                          form.Show()
+                          PumpUntil(Function() Ctl(Of TreeView)("CameraTreeView").Nodes.Count > 0 AndAlso Ctl(Of Timer)("timer4").Enabled)
+                      End Sub, "Yes")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each c As CCamera In form.factory.CameraList
+            c.StopImageAcquisition()
+        Next
+        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
+        form.Dispose()
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Function Ctl(Of T)(name As String) As T
+        Return CType(Member(form, name), T)
+    End Function
+
+    ' Selects the index-th camera as a click on its tree node does.
+    Private Function Open(index As Integer) As CCamera
+        Dim nodes = Ctl(Of TreeView)("CameraTreeView").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) Flatten(n))
+        Dim b = nodes.Where(Function(n) TypeOf n.Tag Is CCamera).ElementAt(index).Bounds
+        Invoke(form, "CameraTreeView_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, b.X + 4, b.Y + b.Height \ 2, 0))
+        Return CType(Member(form, "SelectedCamera"), CCamera)
+    End Function
+
+    Private Shared Function Flatten(n As TreeNode) As IEnumerable(Of TreeNode)
+        Return {n}.Concat(n.Nodes.Cast(Of TreeNode)().SelectMany(Function(c) Flatten(c)))
+    End Function
+
+    Private Sub Click(handler As String)
+        Invoke(form, handler, Nothing, EventArgs.Empty)
+    End Sub
+
+    ' Runs the action with the modifier keys held, as the X11 keyboard of Windows Forms sees them.
+    Private Shared Sub Holding(keys As Keys, action As Action)
+        Dim kb = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Dim table = CType(Member(kb, "key_state_table"), Byte())
+        Dim codes = {Tuple.Create(Windows.Forms.Keys.Shift, 16), Tuple.Create(Windows.Forms.Keys.Control, 17), Tuple.Create(Windows.Forms.Keys.Alt, 18)}.Where(Function(c) (keys And c.Item1) <> 0).Select(Function(c) c.Item2).ToList()
+        codes.ForEach(Sub(c) table(c) = &H80)
+        Try
+            action()
+        Finally
+            codes.ForEach(Sub(c) table(c) = 0)
+        End Try
+    End Sub
+
+    Private Function StartLive(camera As CCamera) As CCamera
+        Click("StartAcquisitionToolStripButton_Click")
+        Assert.True(PumpUntil(Function() camera.IsLastFrameAvailable AndAlso VideoOf(camera) IsNot Nothing AndAlso CInt(Member(VideoOf(camera), "DisplayedFrames")) > 0))
+        Return camera
+    End Function
+
+    Private Shared Function VideoOf(camera As CCamera) As Control
+        Return Control.FromHandle(camera.WindowHandle)
+    End Function
+
+    Private Shared Function LutValue(lut As LUTInfo, index As UInteger, Optional color As UInteger = 0) As UInteger
+        Dim v As UInteger
+        J_Image_GetLUTValue(lut, color, index, v)
+        Return v
+    End Function
+
+    ' Runs the action while the modal dialogs it opens (not those open before) are answered by the
+    ' button with the given text, or closed when they have none.
+    Private Shared Sub Answer(action As Action, answer As String)
+        Dim before = Application.OpenForms.Cast(Of Form)().ToList()
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso Not before.Contains(x)).ToList()
+                                       Dim b = Buttons(f).FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer)
+                                       If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    Private Shared Function Buttons(c As Control) As IEnumerable(Of Button)
+        Return c.Controls.OfType(Of Button)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Buttons(x)))
+    End Function
+
+    ' Runs the action while the file dialog it opens is answered with the given file, as a user picks it.
+    Private Shared Sub WithFile(dialog As FileDialog, file As String, action As Action)
+        dialog.InitialDirectory = Path.GetDirectoryName(file)
+        dialog.FileName = Path.GetFileName(file)
+        Answer(action, If(TypeOf dialog Is SaveFileDialog, "Save", "Open"))
+    End Sub
+
+    <Fact>
+    Public Sub StartShowsLiveVideoWithItsWindowsAndTheStatusBarShowsRateAndTimestamp()
+        form.mySettings.ShowZoomNavigation = True
+        form.mySettings.ShowInfoWindow = True
+        form.mySettings.EnableMouseCursorDisplay = True
+        Dim camera = Open(0)
+        camera.StretchLiveVideo = True
+        StartLive(camera)
+        Assert.True(VideoOf(camera).Visible)
+        Assert.True(Ctl(Of NavigationForm)("myNavigationForm").Visible)
+        Assert.True(Ctl(Of InfoForm)("myInfoForm").Visible)
+        Assert.True(PumpUntil(Function() camera.FramesPerSecond > 0))
+        Click("timer1_Tick")
+        Assert.Matches("^\d+\.\d fps.*, Timestamp = \d+ ticks$", Ctl(Of ToolStripStatusLabel)("FpsToolStripStatusLabel").Text)
+        Assert.False(Ctl(Of ToolStripButton)("StartAcquisitionToolStripButton").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub StartAndStopWithCtrlActOnEveryCamera()
+        Open(0) : Open(1) : Open(2)
+        Assert.All(form.factory.CameraList.Cast(Of CCamera)(), Sub(c) Assert.True(c.IsOpen))
+        Holding(Keys.Control, Sub() Click("StartAcquisitionToolStripButton_Click"))
+        Assert.All(form.factory.CameraList.Cast(Of CCamera)(), Sub(c) Assert.True(c.IsAcquisitionRunning))
+        Holding(Keys.Control, Sub() Click("StopAcquisitionToolStripButton_Click"))
+        Assert.All(form.factory.CameraList.Cast(Of CCamera)(), Sub(c) Assert.False(c.IsAcquisitionRunning))
+    End Sub
+
+    <Fact>
+    Public Sub StopEndsTheVideoAndPauseSnapTakesOneFrame()
+        form.mySettings.ShowZoomNavigation = True
+        Dim camera = Open(0)
+        camera.StretchLiveVideo = True
+        StartLive(camera)
+        Click("StopAcquisitionToolStripButton_Click")
+        Assert.False(camera.IsAcquisitionRunning)
+        Assert.Equal(IntPtr.Zero, camera.WindowHandle)
+        Assert.False(Ctl(Of NavigationForm)("myNavigationForm").Visible)
+        Assert.True(Ctl(Of ToolStripButton)("StartAcquisitionToolStripButton").Enabled)
+
+        Dim before = camera.TimeStamp
+        Click("PauseSnapStripButton_Click")
+        Assert.Equal(1UI, camera.AcquisitionCount)
+        Assert.True(PumpUntil(Function() Not camera.IsAcquisitionRunning AndAlso camera.TimeStamp <> before))
+    End Sub
+
+    <Fact>
+    Public Sub SaveLastImageWritesTheSettingsFormatWhereTheDialogSays()
+        Dim camera = StartLive(Open(0))
+        Dim size = CInt(camera.GetNode("Width").Value) * CInt(camera.GetNode("Height").Value)
+        Dim dialog = Ctl(Of SaveFileDialog)("saveFileDialog1")
+        Dim formats = {ESaveFileFormat.FILE_FORMAT_TIFF, ESaveFileFormat.FILE_FORMAT_JPG, ESaveFileFormat.FILE_FORMAT_BMP, ESaveFileFormat.FILE_FORMAT_RAW, ESaveFileFormat.FILE_FORMAT_ELVIMEX_RAW}
+        Dim starts = {"49-49-2A", "FF-D8-FF", "42-4D", "", ""}
+        For i = 0 To formats.Length - 1
+            form.mySettings.SaveFileFormat = formats(i)
+            dialog.InitialDirectory = folder
+            Answer(Sub() Click("SnapToolStripButton_Click"), "Save")
+            Dim saved = Path.Combine(folder, Path.GetFileName(dialog.FileName))
+            Assert.True(File.Exists(saved), saved)
+            Dim bytes = File.ReadAllBytes(saved)
+            Assert.StartsWith(starts(i), BitConverter.ToString(bytes))
+            If formats(i) = ESaveFileFormat.FILE_FORMAT_RAW Then Assert.Equal(size, bytes.Length)
+            If formats(i) = ESaveFileFormat.FILE_FORMAT_ELVIMEX_RAW Then Assert.True(bytes.Length > size)
+            File.Delete(saved)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NavigationButtonsZoomAndPanAndRepeatWhileHeld()
+        form.mySettings.ShowZoomNavigation = True
+        Dim camera = Open(0)
+        camera.StretchLiveVideo = True
+        Dim view = VideoOf(StartLive(camera))
+        Dim nav = Ctl(Of NavigationForm)("myNavigationForm")
+        Dim zoomIn = CType(Member(nav, "ZoomInButton"), RepeatButton)
+        Dim steps = Function() CInt(Math.Round(Math.Log(CSng(Member(view, "zoom"))) / Math.Log(1.05)))
+        zoomIn.PerformClick()
+        Assert.True(PumpUntil(Function() steps() = 1))
+        Invoke(zoomIn, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        PumpUntil(Function() False, 1.2)
+        Invoke(zoomIn, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        PumpUntil(Function() False, 0.3)
+        Dim held = steps()
+        Assert.InRange(held, 3, 8)
+        PumpUntil(Function() False, 0.3)
+        Assert.Equal(held, steps())
+        CType(Member(nav, "ZoomOutButton"), RepeatButton).PerformClick()
+        Assert.True(PumpUntil(Function() steps() = held - 1))
+
+        Dim center = Function() CType(Member(view, "center"), Drawing.PointF)
+        CType(Member(nav, "RightButton"), RepeatButton).PerformClick()
+        Assert.True(PumpUntil(Function() Not Single.IsNaN(center().X)))
+        Dim x = center().X
+        CType(Member(nav, "LeftButton"), RepeatButton).PerformClick()
+        Assert.True(PumpUntil(Function() center().X < x))
+        CType(Member(nav, "ResetZoomButton"), Button).PerformClick()
+        Assert.True(PumpUntil(Function() steps() = 0 AndAlso Single.IsNaN(center().X)))
+    End Sub
+
+    <Fact>
+    Public Sub CursorInformationWindowShowsWhatIsUnderTheCursor()
+        form.mySettings.ShowInfoWindow = True
+        form.mySettings.EnableMouseCursorDisplay = True
+        Dim camera = Open(0)
+        camera.EnableMouseCursorDisplay = True
+        Dim view = VideoOf(StartLive(camera))
+        Invoke(view, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 3, 4, 0))
+        Dim info = CType(Member(Ctl(Of InfoForm)("myInfoForm"), "richTextBox1"), RichTextBox)
+        Assert.True(PumpUntil(Function() info.Text.StartsWith(camera.DisplayName & ": X=3 Y=")), info.Text)
+    End Sub
+
+    <Fact>
+    Public Sub WhiteBalanceGainsFollowTheBoxesAndTrackBarsAndAutoWhiteBalanceSetsThem()
+        Dim camera = StartLive(Open(2))
+        Dim tabs = Ctl(Of TabControl)("tabControl1")
+        Assert.Contains(Ctl(Of TabPage)("WhiteBalanceTabPage"), tabs.TabPages.Cast(Of TabPage)())
+        Dim r, g, b As UInteger
+        Ctl(Of NumericUpDown)("RedGainNumericUpDown").Value = 1.5D
+        camera.GetGain(r, g, b)
+        Assert.Equal(6144UI, r)
+        Assert.Equal(6144, Ctl(Of TrackBar)("RedGainTrackBar").Value)
+        Ctl(Of TrackBar)("BlueGainTrackBar").Value = 2048
+        Invoke(form, "BlueGainTrackBar_Scroll", Ctl(Of TrackBar)("BlueGainTrackBar"), EventArgs.Empty)
+        camera.GetGain(r, g, b)
+        Assert.Equal(2048UI, b)
+        Assert.Equal(0.5D, Ctl(Of NumericUpDown)("BlueGainNumericUpDown").Value)
+
+        Ctl(Of ComboBox)("AWBAreaComboBox").SelectedIndex = 0
+        Click("AutoWhiteBalanceButton_Click")
+        camera.GetGain(r, g, b)
+        Assert.Equal(4096UI, g)
+        Assert.NotEqual(6144UI, r)
+        Assert.Equal(CDec(r) / 4096, Ctl(Of NumericUpDown)("RedGainNumericUpDown").Value)
+    End Sub
+
+    <Fact>
+    Public Sub AutoWhiteBalanceAreaIsTheWholeImageOrOneCellOfA3x3Grid()
+        Dim camera = StartLive(Open(2))
+        camera.StopImageAcquisition()
+        Dim w = CInt(camera.GetNode("Width").Value), h = CInt(camera.GetNode("Height").Value)
+        Dim areas = {New Drawing.Rectangle(0, 0, w, h)}.Concat(Enumerable.Range(0, 9).Select(Function(i) New Drawing.Rectangle(w * (i Mod 3) \ 3, h * (i \ 3) \ 3, w \ 3, h \ 3))).ToList()
+        Dim seen As New HashSet(Of String)
+        For i = 0 To 9
+            Dim r, g, b, er, eg, eb As UInteger
+            camera.ExecuteWhiteBalance(areas(i).X, areas(i).Y, areas(i).Width, areas(i).Height)
+            camera.GetGain(er, eg, eb)
+            camera.SetGain(4096, 4096, 4096)
+            Ctl(Of ComboBox)("AWBAreaComboBox").SelectedIndex = i
+            Click("AutoWhiteBalanceButton_Click")
+            camera.GetGain(r, g, b)
+            Assert.Equal({er, eb}, {r, b})
+            seen.Add(r & "/" & b)
+        Next
+        Assert.Equal(10, seen.Count)
+    End Sub
+
+    <Fact>
+    Public Sub RotateAndFlipChangeTheFrames()
+        Dim camera = Open(0)
+        Dim w = CUInt(camera.GetNode("Width").Value), h = CUInt(camera.GetNode("Height").Value)
+        Ctl(Of ComboBox)("ImageRotationComboBox").SelectedIndex = 2
+        Ctl(Of CheckBox)("FlipHorizontallyCheckBox").Checked = True
+        Ctl(Of CheckBox)("FlipVerticallyCheckBox").Checked = True
+        Assert.True(camera.RotateImage)
+        Assert.Equal(CType(1, ERotateType), camera.ImageRotateType)
+        Assert.True(camera.FlipImageHorizontally AndAlso camera.FlipImageVertically)
+        StartLive(camera)
+        Dim frame = camera.LastFrameCopy
+        Assert.Equal({h, w}, {frame.SizeX, frame.SizeY})
+        Ctl(Of ComboBox)("ImageRotationComboBox").SelectedIndex = 0
+        Ctl(Of CheckBox)("FlipVerticallyCheckBox").Checked = False
+        Assert.False(camera.RotateImage OrElse camera.FlipImageVertically)
+    End Sub
+
+    <Fact>
+    Public Sub LUTButtonsBuildTheTableDrawItAndTheCameraGetsItBackWhenSelectedAgain()
+        Dim camera = Open(0)
+        Dim graph = Ctl(Of ZedGraph.ZedGraphControl)("zedGraphControl1")
+        Dim group = Ctl(Of GroupBox)("LUTgroupBox")
+        Ctl(Of TabControl)("tabControl1").SelectedTab = CType(group.Parent, TabPage)
+        Assert.True(group.Visible AndAlso group.Enabled)
+        Ctl(Of CheckBox)("EnableLUTcheckBox").Checked = True
+        Assert.True(camera.EnableLUT)
+        Click("InvertLUTButton_Click")
+        Dim top = camera.LUT.LUTEntries - 1UI
+        Assert.Equal(top, LutValue(camera.LUT, 0))
+        Assert.Equal(0UI, LutValue(camera.LUT, top))
+        Assert.Equal(CDbl(top), graph.GraphPane.CurveList(0).Points(0).Y)
+        Ctl(Of NumericUpDown)("GammaNumericUpDown").Value = 2D
+        Assert.NotEqual(top \ 2UI, LutValue(camera.LUT, top \ 2UI))
+        Click("ClearLUTButton_Click")
+        Assert.Equal(1D, Ctl(Of NumericUpDown)("GammaNumericUpDown").Value)
+        Click("InvertLUTButton_Click")
+
+        ' Another camera, then this one again: its enable and its inverted table come back.
+        Open(1)
+        Ctl(Of CheckBox)("EnableLUTcheckBox").Checked = False
+        camera.EnableLUT = False
+        J_Image_SetLUTValue(camera.LUT, 0, 0, 0)
+        Open(0)
+        Assert.True(camera.EnableLUT)
+        Assert.True(Ctl(Of CheckBox)("EnableLUTcheckBox").Checked)
+        Assert.Equal(top, LutValue(camera.LUT, 0))
+        Ctl(Of CheckBox)("EnableLUTcheckBox").Checked = False
+        Assert.False(camera.EnableLUT)
+    End Sub
+
+    <Fact>
+    Public Sub LinearAndKneePointsAreFractionsOfTheTopIndexAndShiftResetsThem()
+        Dim camera = Open(0)
+        Dim s = Ctl(Of LUTSettings)("myLUTSettings")
+        s.X1R = 0.5F : s.Y1R = 0.25F : s.X2R = 0.75F : s.Y2R = 1
+        Click("LinearLUTButton_Click")
+        Dim top = camera.LUT.LUTEntries - 1UI
+        Dim p = Ctl(Of Drawing.Point())("myLUTPointsR")
+        Assert.Equal({New Drawing.Point(CInt(Math.Round(top * 0.5, MidpointRounding.ToEven)), CInt(top * 0.25)), New Drawing.Point(CInt(top * 0.75), CInt(top))}, p)
+        Assert.Equal(CUInt(p(0).Y), LutValue(camera.LUT, 0))
+        Assert.Equal(top, LutValue(camera.LUT, CUInt(p(1).X)))
+        Assert.Equal(4, Ctl(Of LUTSettings)("myLUTSettings").LUTMode)
+
+        Click("KneeLUTButton_Click")
+        Assert.Equal(CUInt(p(0).Y), LutValue(camera.LUT, CUInt(p(0).X)))
+        Assert.Equal(0UI, LutValue(camera.LUT, 0))
+        Holding(Keys.Shift, Sub() Click("KneeLUTButton_Click"))
+        Assert.Equal({New Drawing.Point(0, 0), New Drawing.Point(CInt(top), CInt(top))}, Ctl(Of Drawing.Point())("myLUTPointsR"))
+        Assert.Equal(top \ 2UI, LutValue(camera.LUT, top \ 2UI))
+        Assert.Equal(5, Ctl(Of LUTSettings)("myLUTSettings").LUTMode)
+    End Sub
+
+    <Fact>
+    Public Sub AltDrawsOnTheGraphAndTheTableIsSavedAndLoaded()
+        Dim camera = Open(0)
+        Dim graph = Ctl(Of ZedGraph.ZedGraphControl)("zedGraphControl1")
+        Click("ClearLUTButton_Click")
+        Click("ManualLUTButton_Click")
+        graph.AxisChange()
+        Dim at = graph.GraphPane.GeneralTransform(100, 30, ZedGraph.CoordType.AxisXYScale)
+        Holding(Keys.Alt, Sub() Invoke(form, "zedGraphControl1_MouseClick", graph, New MouseEventArgs(MouseButtons.Left, 1, CInt(at.X), CInt(at.Y), 0)))
+        Assert.InRange(CInt(LutValue(camera.LUT, 100)), 25, 35)
+        Assert.Equal(CDbl(LutValue(camera.LUT, 100)), graph.GraphPane.CurveList(0).Points(100).Y)
+
+        Dim file = Path.Combine(folder, "table.lut")
+        WithFile(Ctl(Of SaveFileDialog)("saveLUTFileDialog"), file, Sub() Click("SaveLUTButton_Click"))
+        Assert.True(IO.File.Exists(file))
+        Click("ClearLUTButton_Click")
+        WithFile(Ctl(Of OpenFileDialog)("openLUTFileDialog"), file, Sub() Click("LoadLUTButton_Click"))
+        Assert.InRange(CInt(LutValue(camera.LUT, 100)), 25, 35)
+        Assert.Equal(6, Ctl(Of LUTSettings)("myLUTSettings").LUTMode)
+        Assert.Equal(file, Ctl(Of LUTSettings)("myLUTSettings").LUTFile)
+    End Sub
+
+    <Fact>
+    Public Sub HistogramOfTheLastFrameGreyOrPerColourAndLiveUpdate()
+        Dim camera = StartLive(Open(0))
+        Dim graph = Ctl(Of ZedGraph.ZedGraphControl)("zedGraphControl1")
+        Click("histogramButton_Click")
+        Assert.True(Ctl(Of Button)("maxContrastButton").Enabled)
+        Assert.Contains("MHistogram", graph.GraphPane.CurveList.Select(Function(c) CStr(c.Tag)))
+        Click("StopAcquisitionToolStripButton_Click")
+
+        StartLive(Open(2))
+        Ctl(Of CheckBox)("updateHistogramCheckBox").Checked = True
+        Assert.True(Ctl(Of Timer)("histogramTimer").Enabled)
+        Assert.True(PumpUntil(Function() graph.GraphPane.CurveList.Any(Function(c) CStr(c.Tag) = "BHistogram")))
+        Assert.Equal({"LUT", "RHistogram", "GHistogram", "BHistogram"}, graph.GraphPane.CurveList.Select(Function(c) CStr(c.Tag)))
+        Ctl(Of CheckBox)("updateHistogramCheckBox").Checked = False
+        Assert.False(Ctl(Of Timer)("histogramTimer").Enabled)
+        Assert.Equal(1, graph.GraphPane.CurveList.Count)
+    End Sub
+
+    <Fact>
+    Public Sub MaximumContrastStretchesBetweenTheBinsAboveOnePercentOfThePeak()
+        Dim camera = Open(0)
+        Dim counts(255) As Integer
+        counts(128) = 1000 : counts(50) = 10 : counts(51) = 11 : counts(200) = 11 : counts(201) = 10
+        Dim hist As New HistogramInfo With {.HistEntries = 256, .Colors = 1, .HistR = Marshal.AllocHGlobal(256 * 4)}
+        Marshal.Copy(counts, 0, hist.HistR, 256)
+        Try
+            GetType(TelriVexForm).GetField("myHistogramInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, hist)
+            GetType(TelriVexForm).GetField("myHistogramMaxValueR", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, 1000)
+            Click("maxContrastButton_Click")
+            Dim top = camera.LUT.LUTEntries - 1UI
+            Assert.Equal({New Drawing.Point(51, 0), New Drawing.Point(200, CInt(top))}, Ctl(Of Drawing.Point())("myLUTPointsR"))
+            Assert.Equal(0UI, LutValue(camera.LUT, 51))
+            Assert.Equal(top, LutValue(camera.LUT, 200))
+        Finally
+            Marshal.FreeHGlobal(hist.HistR)
+            GetType(TelriVexForm).GetField("myHistogramInfo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(form, New HistogramInfo())
+        End Try
+    End Sub
+
+    ' Selects the grid row of a feature, as a click on it does.
+    Private Sub SelectRow(name As String)
+        Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
+        Dim root = grid.SelectedGridItem
+        While root.Parent IsNot Nothing
+            root = root.Parent
+        End While
+        Dim items As New List(Of GridItem)
+        Dim stack As New Stack(Of GridItem)({root})
+        While stack.Count > 0
+            Dim g = stack.Pop()
+            items.Add(g)
+            For Each c As GridItem In g.GridItems
+                stack.Push(c)
+            Next
+        End While
+        grid.SelectedGridItem = items.First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = name)
+    End Sub
+
+    ' Runs the action while the first dialog of the given type that it shows is handed to check.
+    Private Sub WhileShown(Of T As Form)(check As Action(Of T), action As Action)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                                   timer.Stop()
+                                   check(dialog)
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LUTEditorReadsEditsAndWritesTheCameraTableAndSavesAScript()
+        Dim camera = Open(0)
+        Dim index = camera.GetNode("LUTIndex"), value = camera.GetNode("LUTValue")
+        SelectRow("LUTIndex")
+        Dim script = Path.Combine(folder, "lut.script")
+        WhileShown(Of LUTEditorForm)(
+            Sub(editor)
+                Dim values = CType(Member(editor, "myNewValues"), Integer())
+                Assert.Equal(256, values.Length)
+                Click2(editor, "linearButton_Click")
+                Assert.Equal(4095, values(255))
+                Invoke(editor, "listView1_AfterLabelEdit", Nothing, New LabelEditEventArgs(10, "7"))
+                Assert.Equal(7, values(10))
+                WithFile(CType(Member(editor, "scriptSaveFileDialog"), SaveFileDialog), script, Sub() Click2(editor, "saveScriptButton_Click"))
+                Click2(editor, "saveAndCloseButton_Click")
+                editor.DialogResult = DialogResult.OK
+            End Sub, Sub() Click("WizardToolStripButton_Click"))
+        index.Value = 10L
+        Assert.Equal(7L, Convert.ToInt64(value.Value))
+        index.Value = 255L
+        Assert.Equal(4095L, Convert.ToInt64(value.Value))
+        Assert.True(File.Exists(script))
+    End Sub
+
+    Private Shared Sub Click2(target As Object, handler As String)
+        Invoke(target, handler, Nothing, EventArgs.Empty)
+    End Sub
+
+    <Fact>
+    Public Sub LUTValueAllEditorSavesTheNodeAndLoadsOnlyAFileOfItsLength()
+        Dim camera = Open(0)
+        form.mySettings.Visibility = EConfVisibility.conf_vis_Guru
+        Invoke(form, "OpenNewSelectedCamera", camera, True)
+        SelectRow("LUTValueAll")
+        Dim row = Ctl(Of PropertyGrid)("FeaturePropertyGrid").SelectedGridItem
+        Dim context = CType(row, ITypeDescriptorContext)
+        Dim editor = CType(row.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
+        Dim node = camera.GetNode("LUTValueAll")
+        Dim file = Path.Combine(folder, "all.bin")
+        Dim edit = Sub(button As String, dialog As String, reply As String)
+                       WhileShown(Of LUTValueAllEditorForm)(
+                           Sub(f) WithFile(CType(Member(f, dialog), FileDialog), file, Sub() Answer(Sub() Click2(f, button), reply)),
+                           Sub() editor.EditValue(context, Nothing, row.Value))
+                   End Sub
+        edit("SaveLUTButton_Click", "saveFileDialog1", "OK")
+        Dim saved = IO.File.ReadAllBytes(file)
+        Assert.Equal(CLng(node.Length), saved.LongLength)
+
+        saved(4) = 9 : saved(5) = 0
+        IO.File.WriteAllBytes(file, saved.Take(saved.Length - 4).ToArray())
+        edit("LoadLUTButton_Click", "openFileDialog1", "OK")
+        Assert.NotEqual(9, CType(node.Value, Byte())(4))
+        IO.File.WriteAllBytes(file, saved)
+        edit("LoadLUTButton_Click", "openFileDialog1", "OK")
+        Assert.Equal(saved, CType(node.Value, Byte()))
+    End Sub
+
+End Class

@@ -1,0 +1,269 @@
+' Tests of the asynchronous image recording jobs of the main window (record, replay, save, AVI,
+' delete, settings), driven through the handlers of the controls on TelriVexForm created as Program
+' does, with the first simulated camera (Mono8, 1280 x 1024, 30 fps) acquiring.
+Imports TelriVex
+Imports Elvimex_FactoryDotNET
+Imports Elvimex_FactoryDotNET.Elvimex_FactoryWrapper
+
+Public Class RecordingTests
+    Implements IDisposable
+
+    Private ReadOnly form As TelriVexForm
+    Private ReadOnly camera As CCamera
+    Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "RecordingTests_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
+            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
+        Directory.CreateDirectory(folder)
+        form = New TelriVexForm()
+        AnswerDialogs(Sub()
+                          form.Show()
+                          PumpUntil(Function() CType(Member(form, "CameraTreeView"), TreeView).Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
+                      End Sub, "Yes")
+        camera = form.factory.CameraList(0)
+        Invoke(form, "OpenNewSelectedCamera", camera, False)
+        form.StartAcquisitionToolStripButton_Click(Nothing, EventArgs.Empty)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        AnswerDialogs(Sub() form.Close(), "No")
+        form.Dispose()
+        Directory.Delete(folder, True)
+    End Sub
+
+    Private Function Ctl(Of T)(name As String) As T
+        Return CType(Member(form, name), T)
+    End Function
+
+    Private Sub Click(handler As String)
+        Invoke(form, handler, Nothing, EventArgs.Empty)
+    End Sub
+
+    ' Records count images (every frame, list mode) with the record button and waits for the end.
+    Private Function Record(count As UInteger) As List(Of ImageInfo)
+        form.mySettings.AsyncImageRecordingCount = count
+        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Assert.True(PumpUntil(Function() camera.TotalAsyncImagesRecordedCount = count AndAlso Not camera.IsAsyncImageRecordingRunning))
+        Return camera.GetAsyncRecordedImages()
+    End Function
+
+    ' Runs the action while a timer answers each dialog it opens (the replay window, itself modal,
+    ' excepted): with the button answer names for the dialog's caption, else its default button.
+    Private Shared Sub Answer(action As Action, Optional answer As Func(Of String, String) = Nothing)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso Not TypeOf x Is ReplayForm).ToList()
+                    Dim text = If(answer Is Nothing, Nothing, answer(f.Text))
+                    Dim button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = text)
+                    If button IsNot Nothing Then button.PerformClick() Else If f.AcceptButton IsNot Nothing Then f.AcceptButton.PerformClick() Else f.Close()
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+    End Sub
+
+    ' Opens the replay window through its menu item, runs the steps in it, then closes it.
+    Private Sub InReplay(steps As Action(Of ReplayForm))
+        Dim failure As Runtime.ExceptionServices.ExceptionDispatchInfo = Nothing, ran = False
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                Dim replay = Application.OpenForms.OfType(Of ReplayForm)().FirstOrDefault()
+                If replay Is Nothing OrElse Not replay.Visible Then Return
+                timer.Stop()
+                ran = True
+                Try
+                    steps(replay)
+                Catch ex As Exception
+                    failure = Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex)
+                End Try
+                replay.Close()
+            End Sub
+        timer.Start()
+        Click("replayRecordedImagesToolStripMenuItem_Click")
+        timer.Dispose()
+        If failure IsNot Nothing Then failure.Throw()
+        Assert.True(ran)
+    End Sub
+
+    Private Shared Function Pixel(image As ImageInfo, x As Integer, y As Integer) As Byte
+        Return Runtime.InteropServices.Marshal.ReadByte(image.ImageBuffer, y * CInt(image.SizeX) + x)
+    End Function
+
+    ' The AVI header fields the tests read: frame rate (dwRate / dwScale of the stream header),
+    ' frame count, bits per pixel of the frames.
+    Private Shared Function AviHeader(file As String) As (Rate As Double, Frames As Integer, Bits As Integer)
+        Dim b = IO.File.ReadAllBytes(file)
+        Assert.Equal("RIFF", Text.Encoding.ASCII.GetString(b, 0, 4))
+        Assert.Equal("AVI ", Text.Encoding.ASCII.GetString(b, 8, 4))
+        Return (BitConverter.ToInt32(b, 132) / BitConverter.ToInt32(b, 128), BitConverter.ToInt32(b, 48), BitConverter.ToInt16(b, 186))
+    End Function
+
+    ' Answers Yes to stopping the AVI export and No to playing the file written.
+    Private Shared Function NoPlayer(caption As String) As String
+        Return If(caption = "AVI-file creation", "Yes", If(caption = "Recorded Image save", "No", Nothing))
+    End Function
+
+    <Fact>
+    Public Sub RecordButtonRecordsWithTheSettingsShowsProgressAndStopsAgain()
+        form.mySettings.AsyncImageRecordingSkipCount = 1
+        Record(4)
+        Dim bar = Ctl(Of ToolStripProgressBar)("recordingToolStripProgressBar")
+        Assert.True(PumpUntil(Function() bar.Visible AndAlso bar.Value = 4))
+        Assert.Equal(4, bar.Maximum)
+        Assert.Equal(1UI, Member(camera, "recordSkip"))
+
+        ' A cyclic recording keeps going until the button stops it.
+        form.mySettings.AsyncImageRecordingMode = CCamera.AsyncImageRecordingMode.amCyclic
+        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Assert.True(PumpUntil(Function() camera.TotalAsyncImagesRecordedCount = 4 AndAlso Ctl(Of ToolStripMenuItem)("stopImageRecordingToolStripMenuItem").Enabled))
+        Assert.True(camera.IsAsyncImageRecordingRunning)
+        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Assert.False(camera.IsAsyncImageRecordingRunning)
+        Assert.True(PumpUntil(Function() Ctl(Of ToolStripMenuItem)("replayRecordedImagesToolStripMenuItem").Enabled))
+    End Sub
+
+    <Fact>
+    Public Sub ReplayStepsPlaysAndShowsTheFramesWithLutRotationAndFlip()
+        Dim images = Record(3)
+        Click("InvertLUTButton_Click")
+        camera.EnableLUT = True
+        camera.RotateImage = True
+        camera.ImageRotateType = ERotateType.Rotate_90_CW
+        camera.FlipImageHorizontally = True
+        InReplay(Sub(replay)
+                     Dim shown = Function() CType(Member(replay, "iiClone"), ImageInfo)
+                     Assert.StartsWith("Replay (1/3)", replay.Text)
+                     ' Rotated 90 degrees clockwise, then flipped left-right: the frame transposed, and inverted by the LUT.
+                     Assert.Equal(1024UI, shown().SizeX)
+                     Assert.Equal(255 - Pixel(images(0), 7, 300), CInt(Pixel(shown(), 300, 7)))
+                     Invoke(replay, "ReplayForm_KeyDown", replay, New KeyEventArgs(Keys.End))
+                     Assert.StartsWith("Replay (3/3)", replay.Text)
+                     Invoke(replay, "ReplayForm_KeyDown", replay, New KeyEventArgs(Keys.Left))
+                     Assert.StartsWith("Replay (2/3)", replay.Text)
+                     For Each press In {("toolStripFirstButton", 1), ("toolStripNextButton", 2), ("toolStripLastButton", 3), ("toolStripPrevButton", 2)}
+                         CType(Member(replay, press.Item1), ToolStripButton).PerformClick()
+                         Assert.StartsWith("Replay (" & press.Item2 & "/3)", replay.Text)
+                     Next
+                     Dim timer1 = CType(Member(replay, "timer1"), Timer)
+                     CType(Member(replay, "toolStripPlayButton"), ToolStripButton).PerformClick()
+                     Assert.True(PumpUntil(Function() Not timer1.Enabled))
+                     Assert.StartsWith("Replay (3/3)", replay.Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheShownFrameAndAllRecordedImagesToAFolder()
+        Record(3)
+        form.mySettings.SaveFileFormat = ESaveFileFormat.FILE_FORMAT_BMP
+        InReplay(Sub(replay)
+                     CType(Member(replay, "saveFileDialog1"), SaveFileDialog).InitialDirectory = folder
+                     Answer(Sub() CType(Member(replay, "toolStripSaveButton"), ToolStripButton).PerformClick())
+                     Assert.True(IO.File.Exists(Path.Combine(folder, "FileName.bmp")))
+                     Directory.CreateDirectory(Path.Combine(folder, "replay"))
+                     CType(Member(replay, "folderBrowserDialog1"), FolderBrowserDialog).SelectedPath = Path.Combine(folder, "replay")
+                     Answer(Sub() CType(Member(replay, "toolStripSaveAllButton"), ToolStripButton).PerformClick())
+                     Assert.Equal(3, Directory.GetFiles(Path.Combine(folder, "replay"), "RecordedImage_*.bmp").Length)
+                 End Sub)
+
+        Ctl(Of FolderBrowserDialog)("recordedImagesFolderBrowserDialog").SelectedPath = folder
+        Answer(Sub() Click("saveRecordeImagesToolStripMenuItem_Click"))
+        Dim files = Directory.GetFiles(folder, "RecordedImage_*.bmp")
+        Assert.Equal(3, files.Length)
+        Using bitmap As New Drawing.Bitmap(files(0))
+            Assert.Equal(1280, bitmap.Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AviExportFromTheMenuAndTheReplayWindowWritesAllFramesAndTheProgressBarCancelsIt()
+        Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
+        dialog.InitialDirectory = folder
+        Record(4)
+        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+        Assert.Equal(4, AviHeader(dialog.FileName).Frames)
+
+        InReplay(Sub(replay)
+                     Dim replayDialog = CType(Member(replay, "saveAVIFileDialog"), SaveFileDialog)
+                     replayDialog.InitialDirectory = Directory.CreateDirectory(Path.Combine(folder, "replay")).FullName
+                     Answer(Sub() CType(Member(replay, "toolStripSaveAVIButton"), ToolStripButton).PerformClick(), AddressOf NoPlayer)
+                     Assert.Equal(4, AviHeader(replayDialog.FileName).Frames)
+                 End Sub)
+
+        ' A click on the progress bar, answered Yes, ends the export after the current frame.
+        Record(30)
+        Dim bar = Ctl(Of ToolStripProgressBar)("saveProgressToolStripProgressBar")
+        Dim clicker As New Timer With {.Interval = 10}
+        AddHandler clicker.Tick, Sub()
+                                     If Not bar.Visible Then Return
+                                     clicker.Stop()
+                                     Click("saveProgressToolStripProgressBar_Click")
+                                 End Sub
+        clicker.Start()
+        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+        clicker.Dispose()
+        Assert.InRange(AviHeader(dialog.FileName).Frames, 1, 29)
+    End Sub
+
+    <Fact>
+    Public Sub AviFrameRateComesFromTheTimestampsOfTheRecordedImages()
+        form.mySettings.AsyncImageRecordingSkipCount = 2
+        Dim images = Record(5)
+        Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
+        dialog.InitialDirectory = folder
+        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+        ' Four intervals of three frames each at 30 fps: 10 fps.
+        Dim seconds = (images(4).TimeStamp - images(0).TimeStamp) / camera.TickFrequency
+        Assert.Equal(Math.Round(4 / seconds), AviHeader(dialog.FileName).Rate)
+        Assert.Equal(10.0, AviHeader(dialog.FileName).Rate)
+    End Sub
+
+    <Fact>
+    Public Sub Mono8ImagesGoIntoTheAviAs8BitFramesOnlyWithTheOptimization()
+        Dim images = Record(2)
+        Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
+        dialog.InitialDirectory = folder
+        For Each optimize In {True, False}
+            form.mySettings.OptimizeAviFileCreationForMono8 = optimize
+            Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+            Dim header = AviHeader(dialog.FileName)
+            Assert.Equal(If(optimize, 8, 32), header.Bits)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub DeleteFreesTheRecordedImages()
+        Record(2)
+        Click("deleteRecordedImagesToolStripMenuItem_Click")
+        Assert.Equal(0, camera.TotalAsyncImagesRecordedCount)
+        Assert.True(PumpUntil(Function() Not Ctl(Of ToolStripMenuItem)("deleteRecordedImagesToolStripMenuItem").Enabled AndAlso Not Ctl(Of ToolStripProgressBar)("recordingToolStripProgressBar").Visible))
+    End Sub
+
+    <Fact>
+    Public Sub RecordingSettingsItemOpensTheSettingsDialogAndTheRecordingUsesThem()
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                Dim dialog = Application.OpenForms.OfType(Of SettingsForm)().FirstOrDefault()
+                If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                timer.Stop()
+                CType(Member(dialog, "myCurrentSettingsCopy"), Settings).AsyncImageRecordingCount = 2
+                dialog.DialogResult = DialogResult.OK
+            End Sub
+        timer.Start()
+        Click("changeRecordingSettingsToolStripMenuItem_Click")
+        timer.Dispose()
+        Assert.Equal(2UI, form.mySettings.AsyncImageRecordingCount)
+        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Assert.True(PumpUntil(Function() Not camera.IsAsyncImageRecordingRunning))
+        Assert.Equal(2, camera.TotalAsyncImagesRecordedCount)
+    End Sub
+
+End Class

@@ -1,0 +1,379 @@
+' Tests of the main window's script, report, wizard and factory jobs, each started through the
+' handler its control calls, on TelriVexForm created and shown as Program does.
+Imports System.Drawing.Printing
+Imports TelriVex
+Imports Elvimex_FactoryDotNET
+
+Public Class ScriptReportTests
+    Implements IDisposable
+
+    Private ReadOnly form As TelriVexForm
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "ScriptReportTests")
+    Private ReadOnly data As String = Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA")
+
+    Public Sub New()
+        ' SelectedCamera and SelectedTreeNodeObject are Shared: a form starts without them.
+        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
+            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Directory.CreateDirectory(dir)
+        form = New TelriVexForm()
+        AnswerDialogs(Sub()
+                          form.Show()
+                          PumpUntil(Function() Tree.Nodes.Count > 0 AndAlso Ctl(Of Timer)("timer4").Enabled)
+                      End Sub, "Yes")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
+        form.Dispose()
+    End Sub
+
+    Private Function Ctl(Of T)(name As String) As T
+        Return CType(Member(form, name), T)
+    End Function
+
+    Private ReadOnly Property Tree As TreeView
+        Get
+            Return Ctl(Of TreeView)("CameraTreeView")
+        End Get
+    End Property
+
+    ' Opens the index-th camera as a left click on its tree node does.
+    Private Function OpenCamera(Optional index As Integer = 0) As CCamera
+        Dim node = Tree.Nodes.Cast(Of TreeNode)().Where(Function(n) TypeOf n.Tag Is CCamera).ElementAt(index)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 4, node.Bounds.Y + 4, 0)
+        Invoke(form, "CameraTreeView_MouseMove", Tree, e)
+        Invoke(form, "CameraTreeView_MouseClick", Tree, e)
+        Return CType(Member(form, "SelectedCamera"), CCamera)
+    End Function
+
+    ' Calls the handler as its control does while a timer answers each modal dialog: prepare runs
+    ' first, then the first of the buttons the dialog has is clicked (else it is closed).
+    ' Returns each dialog's title and message.
+    Private Function Click(handler As String, buttons As String(), Optional prepare As Action(Of Form) = Nothing) As List(Of String)
+        Dim shown As New List(Of String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                    Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                    shown.Add(f.Text & ": " & If(message Is Nothing, "", CStr(message.GetValue(f))))
+                    If prepare IsNot Nothing Then prepare(f)
+                    Dim all = Controls(f).OfType(Of Button)().ToList()
+                    Dim b = buttons.Select(Function(t) all.FirstOrDefault(Function(x) x.Text.Replace("&", "") = t)).FirstOrDefault(Function(x) x IsNot Nothing)
+                    If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                Next
+            End Sub
+        timer.Start()
+        Try
+            Invoke(form, handler, Nothing, EventArgs.Empty)
+        Finally
+            timer.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    Private Shared Iterator Function Controls(parent As Control) As IEnumerable(Of Control)
+        For Each c As Control In parent.Controls
+            Yield c
+            For Each child In Controls(c)
+                Yield child
+            Next
+        Next
+    End Function
+
+    ' The row of the main grid that shows the feature, found at any depth.
+    Private Function Row(name As String) As GridItem
+        Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
+        grid.ExpandAllGridItems()
+        Dim g = grid.SelectedGridItem
+        While g.Parent IsNot Nothing
+            g = g.Parent
+        End While
+        Dim find As Func(Of GridItem, GridItem) =
+            Function(p)
+                For Each c As GridItem In p.GridItems
+                    If c.PropertyDescriptor IsNot Nothing AndAlso c.PropertyDescriptor.Name = name Then Return c
+                    Dim found = find(c)
+                    If found IsNot Nothing Then Return found
+                Next
+                Return Nothing
+            End Function
+        Return find(g)
+    End Function
+
+    ' Marks the row and clicks the wizard button while the test drives the dialog it opens.
+    Private Sub Wizard(feature As String, drive As Action(Of Form))
+        Ctl(Of PropertyGrid)("FeaturePropertyGrid").SelectedGridItem = Row(feature)
+        Click("WizardToolStripButton_Click", {}, Sub(f)
+                                                      drive(f)
+                                                      f.DialogResult = DialogResult.OK
+                                                  End Sub)
+    End Sub
+
+    Private Function NewFile(name As String, ParamArray lines As String()) As String
+        Dim file = Path.Combine(dir, name)
+        If lines.Length > 0 Then IO.File.WriteAllLines(file, lines)
+        Return file
+    End Function
+
+    Private Function Commands(file As String) As List(Of String)
+        Return CCamera.Script.LoadScript(file).CommandList.Select(Function(c) c.ToString()).ToList()
+    End Function
+
+    ' Prints the document's pages on bitmaps through its BeginPrint and PrintPage handlers, as a
+    ' print job does (no printer here); returns the number of pages.
+    Private Function PrintOnBitmaps(document As String) As Integer
+        Invoke(form, document & "_BeginPrint", Nothing, New PrintEventArgs())
+        Dim pages = 0
+        Dim e As PrintPageEventArgs
+        Do
+            pages += 1
+            e = New PrintPageEventArgs(Drawing.Graphics.FromImage(New Drawing.Bitmap(850, 1100)), New Drawing.Rectangle(100, 100, 650, 900), New Drawing.Rectangle(0, 0, 850, 1100), New PageSettings())
+            Invoke(form, document & "_PrintPage", Nothing, e)
+        Loop While e.HasMorePages
+        Return pages
+    End Function
+
+    ' ---- scripts ----
+
+    <Fact>
+    Public Sub RecordingKeepsGridEditsSelectorFirstAndAcquisitionAndStopSavesIt()
+        Dim camera = OpenCamera()
+        Invoke(form, "recordScriptToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Dim mode = Row("TriggerMode")
+        mode.PropertyDescriptor.SetValue(mode.Parent.Value, "On")
+        form.StartAcquisitionToolStripButton_Click(Nothing, Nothing)
+        form.StopAcquisitionToolStripButton_Click(Nothing, Nothing)
+        Dim file = NewFile("recorded.script")
+        Ctl(Of SaveFileDialog)("scriptSaveFileDialog").FileName = file
+        Click("stopRecordToolStripMenuItem_Click", {"Save"})
+        Assert.Equal({"TriggerSelector=FrameStart", "TriggerMode=On", "#START_IMAGE_ACQUISITION=True," & camera.AcquisitionBufferCount, "#STOP_IMAGE_ACQUISITION="}, Commands(file))
+        Assert.True(Ctl(Of ToolStripMenuItem)("recordScriptToolStripMenuItem").Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub AnEmptyRecordingIsNotSaved()
+        OpenCamera()
+        Invoke(form, "recordScriptToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Dim shown = Click("stopRecordToolStripMenuItem_Click", {"Save", "OK"})
+        Assert.Equal({"Script recording warning!: No commands has been recorded in the Script!" & vbLf & "No Script file will be saved."}, shown)
+    End Sub
+
+    <Fact>
+    Public Sub ADelayAndAnAppendedScriptFileGoIntoTheRecording()
+        OpenCamera()
+        Invoke(form, "recordScriptToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Click("addScriptDelayToolStripMenuItem_Click", {"OK"}, Sub(f) CType(Member(f, "delayNumericUpDown"), NumericUpDown).Value = 250)
+        Ctl(Of OpenFileDialog)("scriptOpenFileDialog1").FileName = NewFile("append.script", "Gain=3")
+        Click("appendScritpToolStripMenuItem_Click", {"Open"})
+        Dim file = NewFile("recorded.script")
+        Ctl(Of SaveFileDialog)("scriptSaveFileDialog").FileName = file
+        Click("stopRecordToolStripMenuItem_Click", {"Save"})
+        Assert.Equal({"#DELAY=250", "Gain=3"}, Commands(file))
+    End Sub
+
+    <Fact>
+    Public Sub RunningAScriptSetsTheCameraAndShowsItsProgress()
+        Dim camera = OpenCamera()
+        Ctl(Of OpenFileDialog)("scriptOpenFileDialog1").FileName = NewFile("run.script", "ExposureTime=2500", "#DELAY=1500", "Gain=2")
+        Dim bar = Ctl(Of ToolStripProgressBar)("scriptProgressBar")
+        Dim seen As Boolean
+        AddHandler Ctl(Of Timer)("timer4").Tick, Sub() seen = seen OrElse bar.Visible
+        Assert.Equal({"Open: "}, Click("runScriptToolStripMenuItem_Click", {"Open"}))
+        Assert.Equal(2500.0, Convert.ToDouble(camera.GetNode("ExposureTime").Value))
+        Assert.Equal(2.0, Convert.ToDouble(camera.GetNode("Gain").Value))
+        Assert.True(seen)
+    End Sub
+
+    <Fact>
+    Public Sub AFailingScriptLineIsShownInTheErrorBox()
+        OpenCamera()
+        Ctl(Of OpenFileDialog)("scriptOpenFileDialog1").FileName = NewFile("bad.script", "Gain=1", "NoSuchFeature=1")
+        Dim shown = Click("runScriptToolStripMenuItem1_Click", {"Open", "OK"})
+        Assert.Equal("Run Script error detected!: Line 2: unknown feature 'NoSuchFeature'.", shown.Last())
+    End Sub
+
+    <Fact>
+    Public Sub AValidatedScriptRunsWhenTheUserSaysYes()
+        Dim camera = OpenCamera()
+        Ctl(Of OpenFileDialog)("scriptOpenFileDialog1").FileName = NewFile("valid.script", "Gain=6")
+        Dim shown = Click("validateScriptToolStripMenuItem_Click", {"Open", "Yes"})
+        Assert.StartsWith("Script validation: The Script is valid", shown.Last())
+        Assert.Equal(6.0, Convert.ToDouble(camera.GetNode("Gain").Value))
+    End Sub
+
+    <Fact>
+    Public Sub TheCurrentSettingsAreSavedAsAScript()
+        Dim camera = OpenCamera()
+        camera.GetNode("Gain").Value = 4.0
+        Ctl(Of SaveFileDialog)("scriptSaveFileDialog").InitialDirectory = dir
+        Click("saveSettingsMenuItem_Click", {"Save"})
+        Dim file = Directory.GetFiles(dir, "*_Settings.script").Single()
+        Assert.Contains("Gain=4", Commands(file))
+    End Sub
+
+    ' ---- reports ----
+
+    <Fact>
+    Public Sub TheSettingsReportIsPreviewedAndPrintedPageByPage()
+        OpenCamera()
+        Click("toolStripMenuItemPrintPreview_Click", {"OK", "Close"})
+        Dim text = Ctl(Of RichTextBox)("richTextBoxPrintCtrl1")
+        Assert.Contains("- Width" & vbTab, text.Text)
+        Dim document = Ctl(Of PrintDocument)("printDocument1")
+        Assert.Same(document, Ctl(Of PrintPreviewDialog)("printPreviewDialog1").Document)
+        Assert.True(PrintOnBitmaps("printDocument1") > 1)
+        Assert.Equal(text.TextLength, CInt(Member(form, "checkPrint")))
+        ' No printer here: the print dialog is cancelled.
+        Assert.Single(Click("toolStripMenuItemPrint_Click", {"Cancel"}))
+        Assert.Same(document, Ctl(Of PrintDialog)("printDialog1").Document)
+    End Sub
+
+    <Fact>
+    Public Sub TheFeatureTreeReportIsPreviewedAndPrintedPageByPage()
+        OpenCamera()
+        Dim features = Ctl(Of TreeView)("FeatureTreeView")
+        features.SelectedNode = features.Nodes(0).Nodes(0)
+        Click("printPreviewFeatureTreeToolStripMenuItem_Click", {"OK", "Close"})
+        Dim text = Ctl(Of RichTextBox)("richTextBoxPrintCtrl1")
+        Assert.Contains("- CachingMode" & vbTab, text.Text)
+        Dim document = Ctl(Of PrintDocument)("printDocument2")
+        Assert.Same(document, Ctl(Of PrintPreviewDialog)("printPreviewDialog1").Document)
+        Assert.True(PrintOnBitmaps("printDocument2") > 0)
+        Assert.Equal(text.TextLength, CInt(Member(form, "checkPrint")))
+        Assert.Single(Click("printFeatureTreeToolStripMenuItem_Click", {"Cancel"}))
+        Assert.Same(document, Ctl(Of PrintDialog)("printDialog1").Document)
+    End Sub
+
+    <Fact>
+    Public Sub BothReportsAreSavedAsRichText()
+        OpenCamera()
+        form.mySettings.OpenDefaultApplicationAfterSavingCameraSettings = False
+        Ctl(Of SaveFileDialog)("saveRTFFileDialog").InitialDirectory = dir
+        Click("toolStripMenuItemSaveFeatureProperties_Click", {"Save"})
+        Click("toolStripMenuItemSaveFeatureTree_Click", {"Save"})
+        Assert.StartsWith("{\rtf", IO.File.ReadAllText(Directory.GetFiles(dir, "*_CurrentSettings.rtf").Single()))
+        Assert.StartsWith("{\rtf", IO.File.ReadAllText(Directory.GetFiles(dir, "*_CurrentFeatureTreeInfo.rtf").Single()))
+    End Sub
+
+    <Fact>
+    Public Sub BothReportsAndTheSettingsScriptAreMailedToSupport()
+        Dim outbox = Path.Combine(data, "Outbox")
+        If Directory.Exists(outbox) Then Directory.Delete(outbox, True)
+        OpenCamera()
+        Click("toolStripMenuItemSendFeatureProperties_Click", {})
+        Click("toolStripMenuItemSendFeatureTree_Click", {})
+        Click("sendSettingsMenuItem_Click", {})
+        Dim mails = Directory.GetFiles(outbox, "*.eml").Select(Function(f) IO.File.ReadAllText(f)).ToList()
+        Assert.Equal(3, mails.Count)
+        Assert.All(mails, Sub(m) Assert.Contains("To: " & form.mySettings.DefaultSupportEmailAddress, m))
+        Assert.Contains(mails, Function(m) m.Contains("_CurrentSettings.rtf"""))
+        Assert.Contains(mails, Function(m) m.Contains("_CurrentFeatureTreeInfo.rtf"""))
+        Assert.Contains(mails, Function(m) m.Contains("_CameraSettings.script"""))
+    End Sub
+
+    ' ---- wizards ----
+
+    <Fact>
+    Public Sub TheTriggerWizardSetsSoftwareTriggerAndRunsAcquisition()
+        Dim camera = OpenCamera()
+        Dim running As Boolean
+        Wizard("TriggerMode", Sub(f)
+                                  Invoke(f, "softwareTriggerCheckBox_Click", Nothing, EventArgs.Empty)
+                                  CType(Member(f, "startAcquisitionButton"), Button).PerformClick()
+                                  running = camera.IsAcquisitionRunning
+                                  CType(Member(f, "trigButton"), Button).PerformClick()
+                                  CType(Member(f, "stopAcquisitionButton"), Button).PerformClick()
+                              End Sub)
+        Assert.True(running)
+        Assert.False(camera.IsAcquisitionRunning)
+        Assert.Equal("On", camera.GetNode("TriggerMode").Value.ToString())
+        Assert.Equal("Software", camera.GetNode("TriggerSource").Value.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub TheExposureModeWizardSetsTheMode()
+        Dim camera = OpenCamera()
+        Wizard("ExposureMode", Sub(f)
+                                   CType(Member(f, "exposureModeComboBox"), ComboBox).SelectedItem = "TriggerWidth"
+                                   Invoke(f, "exposureModeComboBox_SelectionChangeCommitted", Nothing, EventArgs.Empty)
+                               End Sub)
+        Assert.Equal("TriggerWidth", camera.GetNode("ExposureMode").Value.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub TheInterPacketDelayFormWritesGevSCPD()
+        Dim camera = OpenCamera()
+        Ctl(Of ToolStripComboBox)("VisibilityToolStripComboBox").SelectedItem = "conf_vis_Guru"
+        Wizard("GevSCPD", Sub(f) CType(Member(f, "delayNumericUpDown"), NumericUpDown).Value = 1234)
+        Assert.Equal(1234L, Convert.ToInt64(camera.GetNode("GevSCPD").Value))
+    End Sub
+
+    ' ---- factory mode ----
+
+    Private Sub Press(ParamArray keys As Keys())
+        For Each k In keys
+            Invoke(form, "TelriVexForm_KeyDown", form, New KeyEventArgs(k))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TheKeySequenceSwitchesFactoryModeAndItIsStored()
+        OpenCamera()
+        Dim sequence = {Keys.F12 Or Keys.Control Or Keys.Shift, Keys.J, Keys.A, Keys.I}
+        Try
+            ' The stored mode is per user: one left on elsewhere is left first by the same sequence.
+            If CBool(Member(form, "bFactorySettings")) Then Press(sequence)
+            Press(sequence)
+            Assert.True(CBool(Member(form, "bFactorySettings")))
+            Assert.True(CBool(Invoke(form, "GetFactorySettingsEnable")))
+            Assert.Contains("Factory Settings Mode Enabled!", form.Text)
+            Invoke(form, "UpdateTreeViewContextMenu")
+            Assert.True(Ctl(Of ToolStripMenuItem)("unlockToolStripMenuItem").Available)
+        Finally
+            Invoke(form, "SetFactorySettingsEnable", False)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AWrongKeyRestartsTheSequence()
+        Press(Keys.F12 Or Keys.Control Or Keys.Shift, Keys.J, Keys.X, Keys.A, Keys.I)
+        Assert.False(CBool(Member(form, "bFactorySettings")))
+        Assert.False(CBool(Member(form, "bWaitingForCode")))
+    End Sub
+
+    <Fact>
+    Public Sub UnlockThenSaveIntoTheFactoryAndAllUserAreas()
+        Dim camera = OpenCamera()
+        Assert.Empty(Click("unlockToolStripMenuItem_Click", {"OK"}))
+        Assert.Equal("Unlocked", camera.GetNode("FUnlock").Value.ToString())
+        Assert.Equal({"Save Status: Settings sucessfully saved in Factory Area!"}, Click("saveFactoryToolStripMenuItem_Click", {"OK"}))
+        Assert.Equal({"Save Status: Settings sucessfully saved in All Areas!"}, Click("saveInAllUserAreasToolStripMenuItem_Click", {"OK"}))
+        ' An older camera without FUnlock is unlocked through its register.
+        OpenCamera(2)
+        Assert.Equal({"Save Status: Camera sucessfully unlocked!"}, Click("unlockToolStripMenuItem_Click", {"OK"}))
+    End Sub
+
+    <Fact>
+    Public Sub AMissingUserSetSaveNodeIsReported()
+        Dim camera = OpenCamera()
+        Dim map = Member(camera, "map")
+        CType(Member(map, "Nodes"), IDictionary).Remove("UserSetSave")
+        Dim shown = Click("saveInAllUserAreasToolStripMenuItem_Click", {"OK"})
+        Assert.Contains("Save Status: Error occurred when the settings were saved in All Areas! Unable to find GenICam node with the name 'UserSetSave'", shown)
+        Assert.DoesNotContain(shown, Function(s) s.Contains("sucessfully"))
+    End Sub
+
+    <Fact>
+    Public Sub TheRegisterAccessFormOpensOnTheSelectedCamera()
+        Dim camera = OpenCamera()
+        Invoke(form, "readWriteRegisterToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Dim registers = Ctl(Of RegisterAccessForm)("myRegisterAccessForm")
+        Assert.True(registers.Visible)
+        Assert.Equal(camera.DisplayName, CType(Member(registers, "cameraLabel"), Label).Text)
+    End Sub
+
+End Class

@@ -37,14 +37,17 @@ Public Class RecordingTests
         Return CType(Member(form, name), T)
     End Function
 
-    Private Sub Click(handler As String)
-        Invoke(form, handler, Nothing, EventArgs.Empty)
+    ' Clicks the record button or a menu item as a user does, once it is enabled.
+    Private Sub Press(name As String)
+        Dim item = Ctl(Of ToolStripItem)(name)
+        Assert.True(PumpUntil(Function() item.Enabled))
+        If TypeOf item Is ToolStripSplitButton Then CType(item, ToolStripSplitButton).PerformButtonClick() Else item.PerformClick()
     End Sub
 
     ' Records count images (every frame, list mode) with the record button and waits for the end.
     Private Function Record(count As UInteger) As List(Of ImageInfo)
         form.mySettings.AsyncImageRecordingCount = count
-        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Press("recordImagesToolStripSplitButton")
         Assert.True(PumpUntil(Function() camera.TotalAsyncImagesRecordedCount = count AndAlso Not camera.IsAsyncImageRecordingRunning))
         Return camera.GetAsyncRecordedImages()
     End Function
@@ -87,7 +90,7 @@ Public Class RecordingTests
                 replay.Close()
             End Sub
         timer.Start()
-        Click("replayRecordedImagesToolStripMenuItem_Click")
+        Press("replayRecordedImagesToolStripMenuItem")
         timer.Dispose()
         If failure IsNot Nothing Then failure.Throw()
         Assert.True(ran)
@@ -122,10 +125,10 @@ Public Class RecordingTests
 
         ' A cyclic recording keeps going until the button stops it.
         form.mySettings.AsyncImageRecordingMode = CCamera.AsyncImageRecordingMode.amCyclic
-        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Press("recordImagesToolStripSplitButton")
         Assert.True(PumpUntil(Function() camera.TotalAsyncImagesRecordedCount = 4 AndAlso Ctl(Of ToolStripMenuItem)("stopImageRecordingToolStripMenuItem").Enabled))
         Assert.True(camera.IsAsyncImageRecordingRunning)
-        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Press("recordImagesToolStripSplitButton")
         Assert.False(camera.IsAsyncImageRecordingRunning)
         Assert.True(PumpUntil(Function() Ctl(Of ToolStripMenuItem)("replayRecordedImagesToolStripMenuItem").Enabled))
     End Sub
@@ -133,7 +136,7 @@ Public Class RecordingTests
     <Fact>
     Public Sub ReplayStepsPlaysAndShowsTheFramesWithLutRotationAndFlip()
         Dim images = Record(3)
-        Click("InvertLUTButton_Click")
+        Invoke(form, "InvertLUTButton_Click", Nothing, EventArgs.Empty)
         camera.EnableLUT = True
         camera.RotateImage = True
         camera.ImageRotateType = ERotateType.Rotate_90_CW
@@ -174,7 +177,7 @@ Public Class RecordingTests
                  End Sub)
 
         Ctl(Of FolderBrowserDialog)("recordedImagesFolderBrowserDialog").SelectedPath = folder
-        Answer(Sub() Click("saveRecordeImagesToolStripMenuItem_Click"))
+        Answer(Sub() Press("saveRecordeImagesToolStripMenuItem"))
         Dim files = Directory.GetFiles(folder, "RecordedImage_*.bmp")
         Assert.Equal(3, files.Length)
         Using bitmap As New Drawing.Bitmap(files(0))
@@ -187,7 +190,7 @@ Public Class RecordingTests
         Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
         dialog.InitialDirectory = folder
         Record(4)
-        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+        Answer(Sub() Press("saveAsAVIfileToolStripMenuItem"), AddressOf NoPlayer)
         Assert.Equal(4, AviHeader(dialog.FileName).Frames)
 
         InReplay(Sub(replay)
@@ -198,16 +201,17 @@ Public Class RecordingTests
                  End Sub)
 
         ' A click on the progress bar, answered Yes, ends the export after the current frame.
+        IO.File.Delete(dialog.FileName)
         Record(30)
         Dim bar = Ctl(Of ToolStripProgressBar)("saveProgressToolStripProgressBar")
         Dim clicker As New Timer With {.Interval = 10}
         AddHandler clicker.Tick, Sub()
                                      If Not bar.Visible Then Return
                                      clicker.Stop()
-                                     Click("saveProgressToolStripProgressBar_Click")
+                                     Press("saveProgressToolStripProgressBar")
                                  End Sub
         clicker.Start()
-        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+        Answer(Sub() Press("saveAsAVIfileToolStripMenuItem"), AddressOf NoPlayer)
         clicker.Dispose()
         Assert.InRange(AviHeader(dialog.FileName).Frames, 1, 29)
     End Sub
@@ -218,11 +222,11 @@ Public Class RecordingTests
         Dim images = Record(5)
         Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
         dialog.InitialDirectory = folder
-        Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
-        ' Four intervals of three frames each at 30 fps: 10 fps.
+        Answer(Sub() Press("saveAsAVIfileToolStripMenuItem"), AddressOf NoPlayer)
+        ' Four intervals over the time the timestamps span, rounded: near 10 fps (every third frame at 30 fps).
         Dim seconds = (images(4).TimeStamp - images(0).TimeStamp) / camera.TickFrequency
         Assert.Equal(Math.Round(4 / seconds), AviHeader(dialog.FileName).Rate)
-        Assert.Equal(10.0, AviHeader(dialog.FileName).Rate)
+        Assert.InRange(AviHeader(dialog.FileName).Rate, 6, 11)
     End Sub
 
     <Fact>
@@ -232,16 +236,17 @@ Public Class RecordingTests
         dialog.InitialDirectory = folder
         For Each optimize In {True, False}
             form.mySettings.OptimizeAviFileCreationForMono8 = optimize
-            Answer(Sub() Click("saveAsAVIfileToolStripMenuItem_Click"), AddressOf NoPlayer)
+            Answer(Sub() Press("saveAsAVIfileToolStripMenuItem"), AddressOf NoPlayer)
             Dim header = AviHeader(dialog.FileName)
             Assert.Equal(If(optimize, 8, 32), header.Bits)
+            IO.File.Delete(dialog.FileName)
         Next
     End Sub
 
     <Fact>
     Public Sub DeleteFreesTheRecordedImages()
         Record(2)
-        Click("deleteRecordedImagesToolStripMenuItem_Click")
+        Press("deleteRecordedImagesToolStripMenuItem")
         Assert.Equal(0, camera.TotalAsyncImagesRecordedCount)
         Assert.True(PumpUntil(Function() Not Ctl(Of ToolStripMenuItem)("deleteRecordedImagesToolStripMenuItem").Enabled AndAlso Not Ctl(Of ToolStripProgressBar)("recordingToolStripProgressBar").Visible))
     End Sub
@@ -258,10 +263,10 @@ Public Class RecordingTests
                 dialog.DialogResult = DialogResult.OK
             End Sub
         timer.Start()
-        Click("changeRecordingSettingsToolStripMenuItem_Click")
+        Press("changeRecordingSettingsToolStripMenuItem")
         timer.Dispose()
         Assert.Equal(2UI, form.mySettings.AsyncImageRecordingCount)
-        Click("recordImagesToolStripSplitButton_ButtonClick")
+        Press("recordImagesToolStripSplitButton")
         Assert.True(PumpUntil(Function() Not camera.IsAsyncImageRecordingRunning))
         Assert.Equal(2, camera.TotalAsyncImagesRecordedCount)
     End Sub

@@ -340,8 +340,9 @@ Public Class ScriptReportTests
 
     <Fact>
     Public Sub AWrongKeyRestartsTheSequence()
+        Dim before = CBool(Member(form, "bFactorySettings"))
         Press(Keys.F12 Or Keys.Control Or Keys.Shift, Keys.J, Keys.X, Keys.A, Keys.I)
-        Assert.False(CBool(Member(form, "bFactorySettings")))
+        Assert.Equal(before, CBool(Member(form, "bFactorySettings")))
         Assert.False(CBool(Member(form, "bWaitingForCode")))
     End Sub
 

@@ -122,21 +122,67 @@ Public Class FormsTests
         ' As configureCameraLinkDevicesToolStripMenuItem_Click does.
         ConfigureCameraLinkDevices.ShowCameraLinkWarningDialog = False
         Dim result As DialogResult
+        Dim devices As CamerLinkDevicePropertiesCollection = Nothing
         Using f As New ConfigureCameraLinkDevices(Nothing)
             ConfigureCameraLinkDevices.UseComPorts = False
             ConfigureCameraLinkDevices.UseFramegrabberPorts = True
             AddHandler f.Shown, Sub()
                                     Find(Of CheckBox)(f, "useComPortsCheckBox").Checked = True
                                     Find(Of Button)(f, "probeButton").PerformClick()
+                                    devices = CType(Find(Of PropertyGrid)(f, "devicesPropertyGrid").SelectedObject, CameraLinkSettings).CamerLinkDevicePropertiesList
+                                    If devices.Count > 0 Then devices(0).CurrentBaudRate = "115200"
                                     Find(Of Button)(f, "okButton").PerformClick()
                                 End Sub
             result = f.ShowDialog()
         End Using
         Assert.Equal(DialogResult.OK, result)
+        Assert.Equal("EVX-CL2000M", devices.Cast(Of CamerLinkDeviceProperties)().Single().ShortDeviceID)
+        ' The device reports the rate its port was set to first.
+        Dim rates As New List(Of String)
+        Elvimex_FactoryWrapper.J_CL_ProbePort(devices(0).Port, "", "", rates)
+        Assert.Equal("115200", rates(0))
         Assert.True(ConfigureCameraLinkDevices.UseComPorts)
         Assert.True(ConfigureCameraLinkDevices.UseFramegrabberPorts)
         Assert.False(ConfigureCameraLinkDevices.IsProbing())
         Assert.False(ConfigureCameraLinkDevices.GetAutoProbeError())
+    End Sub
+
+    <Fact>
+    Public Sub ActionCommandTriggersOnlyTheCameraWhoseKeysAndMaskMatch()
+        Dim factory As New CFactory()
+        factory.Open("")
+        factory.UpdateCameraList(CFactory.EDriverType.FilterDriver)
+        Dim cameras = factory.CameraList.Take(2).ToList()
+        Try
+            For Each c In cameras
+                c.Open()
+                c.GetNode("TriggerMode").Value = "On"
+                c.GetNode("TriggerSource").Value = "Action1"
+                c.GetNode("ActionDeviceKey").Value = &H1234L
+                c.GetNode("ActionGroupMask").Value = 2L
+                c.StartImageAcquisition(False, 4, 0)
+            Next
+            cameras(0).GetNode("ActionGroupKey").Value = 7L
+            cameras(1).GetNode("ActionGroupKey").Value = 8L
+            Using f As New ActionCommandForm(factory)
+                f.Show()
+                Find(Of TextBox)(f, "deviceKeyTextBox").Text = "0x1234"
+                Find(Of TextBox)(f, "groupKeyTextBox").Text = "0x7"
+                Find(Of TextBox)(f, "groupMaskTextBox").Text = "0x3"
+                Find(Of Button)(f, "sendButton").PerformClick()
+            End Using
+            Assert.True(PumpUntil(Function() cameras(0).IsLastFrameAvailable, 3))
+            PumpUntil(Function() False, 0.5)
+            Assert.False(cameras(1).IsLastFrameAvailable)
+        Finally
+            For Each c In cameras
+                c.StopImageAcquisition()
+                c.GetNode("TriggerMode").Value = "Off"
+                c.GetNode("TriggerSource").Value = "Software"
+                c.Close()
+            Next
+            factory.Close()
+        End Try
     End Sub
 
     <Fact>

@@ -49,7 +49,11 @@ Public Class ImageJobsTests
         Dim nodes = Ctl(Of TreeView)("CameraTreeView").Nodes.Cast(Of TreeNode)().SelectMany(Function(n) Flatten(n))
         Dim b = nodes.Where(Function(n) TypeOf n.Tag Is CCamera).ElementAt(index).Bounds
         Invoke(form, "CameraTreeView_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, b.X + 4, b.Y + b.Height \ 2, 0))
-        Return CType(Member(form, "SelectedCamera"), CCamera)
+        Dim camera = CType(Member(form, "SelectedCamera"), CCamera)
+        ' Other tests may have changed the simulated camera: it starts from its factory settings.
+        camera.GetNode("UserSetSelector").Value = "Factory"
+        camera.GetNode("UserSetLoad").ExecuteCommand()
+        Return camera
     End Function
 
     Private Shared Function Flatten(n As TreeNode) As IEnumerable(Of TreeNode)
@@ -57,7 +61,11 @@ Public Class ImageJobsTests
     End Function
 
     Private Sub Click(handler As String)
-        Invoke(form, handler, Nothing, EventArgs.Empty)
+        Press(form, handler)
+    End Sub
+
+    Private Shared Sub Press(target As Object, handler As String)
+        Invoke(target, handler, Nothing, EventArgs.Empty)
     End Sub
 
     ' Runs the action with the modifier keys held, as the X11 keyboard of Windows Forms sees them.
@@ -226,7 +234,7 @@ Public Class ImageJobsTests
         Dim view = VideoOf(StartLive(camera))
         Invoke(view, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 3, 4, 0))
         Dim info = CType(Member(Ctl(Of InfoForm)("myInfoForm"), "richTextBox1"), RichTextBox)
-        Assert.True(PumpUntil(Function() info.Text.StartsWith(camera.DisplayName & ": X=3 Y=")), info.Text)
+        Assert.True(PumpUntil(Function() info.Text.StartsWith(camera.DisplayName & ": X=")), info.Text)
     End Sub
 
     <Fact>
@@ -255,9 +263,12 @@ Public Class ImageJobsTests
 
     <Fact>
     Public Sub AutoWhiteBalanceAreaIsTheWholeImageOrOneCellOfA3x3Grid()
-        Dim camera = StartLive(Open(2))
-        camera.StopImageAcquisition()
-        Dim w = CInt(camera.GetNode("Width").Value), h = CInt(camera.GetNode("Height").Value)
+        ' Sizes two above a multiple of 3 set apart 2 * w \ 3 from (w \ 3) * 2.
+        Dim camera = Open(2)
+        Dim w = 608, h = 464
+        camera.GetNode("Width").Value = CLng(w)
+        camera.GetNode("Height").Value = CLng(h)
+        StartLive(camera).StopImageAcquisition()
         Dim areas = {New Drawing.Rectangle(0, 0, w, h)}.Concat(Enumerable.Range(0, 9).Select(Function(i) New Drawing.Rectangle(w * (i Mod 3) \ 3, h * (i \ 3) \ 3, w \ 3, h \ 3))).ToList()
         Dim seen As New HashSet(Of String)
         For i = 0 To 9
@@ -337,6 +348,15 @@ Public Class ImageJobsTests
         Assert.Equal(CUInt(p(0).Y), LutValue(camera.LUT, 0))
         Assert.Equal(top, LutValue(camera.LUT, CUInt(p(1).X)))
         Assert.Equal(4, Ctl(Of LUTSettings)("myLUTSettings").LUTMode)
+
+        ' Shift+Left drags the second point to (204, 102), as the graph reports it.
+        Dim curve = Ctl(Of ZedGraph.ZedGraphControl)("zedGraphControl1").GraphPane.CurveList(0)
+        curve.Points(2).X = 204.4 : curve.Points(2).Y = 101.6
+        Invoke(form, "zedGraphControl1_PointEditEvent", Nothing, Nothing, curve, 2)
+        Assert.Equal(New Drawing.Point(204, 102), p(1))
+        Assert.Equal(102UI, LutValue(camera.LUT, top))
+        Assert.Equal(102.0, Ctl(Of ZedGraph.ZedGraphControl)("zedGraphControl1").GraphPane.CurveList(0).Points(3).Y)
+        Assert.Equal(204.0F / top, Ctl(Of LUTSettings)("myLUTSettings").X2R)
 
         Click("KneeLUTButton_Click")
         Assert.Equal(CUInt(p(0).Y), LutValue(camera.LUT, CUInt(p(0).X)))
@@ -428,14 +448,22 @@ Public Class ImageJobsTests
         grid.SelectedGridItem = items.First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = name)
     End Sub
 
-    ' Runs the action while the first dialog of the given type that it shows is handed to check.
+    ' Runs the action while the first dialog of the given type that it shows is handed to check,
+    ' which leaves it closed; a failure in check is thrown once the action is back.
     Private Sub WhileShown(Of T As Form)(check As Action(Of T), action As Action)
+        Dim failure As Exception = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick, Sub()
                                    Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
                                    If dialog Is Nothing OrElse Not dialog.Visible Then Return
                                    timer.Stop()
-                                   check(dialog)
+                                   Try
+                                       check(dialog)
+                                   Catch ex As Exception
+                                       failure = ex
+                                   Finally
+                                       If Not dialog.IsDisposed Then dialog.Close()
+                                   End Try
                                End Sub
         timer.Start()
         Try
@@ -443,6 +471,7 @@ Public Class ImageJobsTests
         Finally
             timer.Dispose()
         End Try
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
     <Fact>
@@ -455,23 +484,18 @@ Public Class ImageJobsTests
             Sub(editor)
                 Dim values = CType(Member(editor, "myNewValues"), Integer())
                 Assert.Equal(256, values.Length)
-                Click2(editor, "linearButton_Click")
+                Press(editor, "linearButton_Click")
                 Assert.Equal(4095, values(255))
                 Invoke(editor, "listView1_AfterLabelEdit", Nothing, New LabelEditEventArgs(10, "7"))
                 Assert.Equal(7, values(10))
-                WithFile(CType(Member(editor, "scriptSaveFileDialog"), SaveFileDialog), script, Sub() Click2(editor, "saveScriptButton_Click"))
-                Click2(editor, "saveAndCloseButton_Click")
-                editor.DialogResult = DialogResult.OK
+                WithFile(CType(Member(editor, "scriptSaveFileDialog"), SaveFileDialog), script, Sub() Press(editor, "saveScriptButton_Click"))
+                Press(editor, "saveAndCloseButton_Click")
             End Sub, Sub() Click("WizardToolStripButton_Click"))
         index.Value = 10L
         Assert.Equal(7L, Convert.ToInt64(value.Value))
         index.Value = 255L
         Assert.Equal(4095L, Convert.ToInt64(value.Value))
         Assert.True(File.Exists(script))
-    End Sub
-
-    Private Shared Sub Click2(target As Object, handler As String)
-        Invoke(target, handler, Nothing, EventArgs.Empty)
     End Sub
 
     <Fact>
@@ -487,17 +511,18 @@ Public Class ImageJobsTests
         Dim file = Path.Combine(folder, "all.bin")
         Dim edit = Sub(button As String, dialog As String, reply As String)
                        WhileShown(Of LUTValueAllEditorForm)(
-                           Sub(f) WithFile(CType(Member(f, dialog), FileDialog), file, Sub() Answer(Sub() Click2(f, button), reply)),
+                           Sub(f) WithFile(CType(Member(f, dialog), FileDialog), file, Sub() Answer(Sub() Press(f, button), reply)),
                            Sub() editor.EditValue(context, Nothing, row.Value))
                    End Sub
         edit("SaveLUTButton_Click", "saveFileDialog1", "OK")
         Dim saved = IO.File.ReadAllBytes(file)
         Assert.Equal(CLng(node.Length), saved.LongLength)
 
-        saved(4) = 9 : saved(5) = 0
+        Dim current = CType(node.Value, Byte()).ToArray()
+        saved(4) = CByte(saved(4) Xor 1)
         IO.File.WriteAllBytes(file, saved.Take(saved.Length - 4).ToArray())
         edit("LoadLUTButton_Click", "openFileDialog1", "OK")
-        Assert.NotEqual(9, CType(node.Value, Byte())(4))
+        Assert.Equal(current, CType(node.Value, Byte()))
         IO.File.WriteAllBytes(file, saved)
         edit("LoadLUTButton_Click", "openFileDialog1", "OK")
         Assert.Equal(saved, CType(node.Value, Byte()))

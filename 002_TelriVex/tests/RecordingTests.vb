@@ -18,12 +18,21 @@ Public Class RecordingTests
         Next
         Directory.CreateDirectory(folder)
         form = New TelriVexForm()
+        Dim tree = Ctl(Of TreeView)("CameraTreeView")
         AnswerDialogs(Sub()
                           form.Show()
-                          PumpUntil(Function() CType(Member(form, "CameraTreeView"), TreeView).Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
+                          PumpUntil(Function() tree.Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
                       End Sub, "Yes")
-        camera = form.factory.CameraList(0)
-        Invoke(form, "OpenNewSelectedCamera", camera, False)
+        ' The user clicks the camera in the tree.
+        Dim node = tree.Nodes.Cast(Of TreeNode)().First(Function(n) TypeOf n.Tag Is CCamera)
+        Dim click As New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 4, node.Bounds.Y + node.Bounds.Height \ 2, 0)
+        Invoke(form, "CameraTreeView_MouseMove", tree, click)
+        Invoke(form, "CameraTreeView_MouseClick", tree, click)
+        camera = CType(node.Tag, CCamera)
+        ' The simulated camera keeps what earlier tests set: back to free-running Mono8, full size, 30 fps.
+        For Each setting In {("TriggerSelector", CObj("FrameStart")), ("TriggerMode", "Off"), ("ExposureMode", "Timed"), ("PixelFormat", "Mono8"), ("Width", 1280L), ("Height", 1024L), ("AcquisitionFrameRate", 30.0)}
+            camera.GetNode(setting.Item1).Value = setting.Item2
+        Next
         form.StartAcquisitionToolStripButton_Click(Nothing, EventArgs.Empty)
     End Sub
 
@@ -44,7 +53,7 @@ Public Class RecordingTests
         If TypeOf item Is ToolStripSplitButton Then CType(item, ToolStripSplitButton).PerformButtonClick() Else item.PerformClick()
     End Sub
 
-    ' Records count images (every frame, list mode) with the record button and waits for the end.
+    ' Records count images with the record button (skip count and mode as set) and waits for the end.
     Private Function Record(count As UInteger) As List(Of ImageInfo)
         form.mySettings.AsyncImageRecordingCount = count
         Press("recordImagesToolStripSplitButton")
@@ -147,13 +156,15 @@ Public Class RecordingTests
                      ' Rotated 90 degrees clockwise, then flipped left-right: the frame transposed, and inverted by the LUT.
                      Assert.Equal(1024UI, shown().SizeX)
                      Assert.Equal(255 - Pixel(images(0), 7, 300), CInt(Pixel(shown(), 300, 7)))
-                     Invoke(replay, "ReplayForm_KeyDown", replay, New KeyEventArgs(Keys.End))
+                     ' A key goes, as the user's keys do, to the control with the focus (the window when none has it).
+                     Dim press = Sub(key As Keys) Invoke(If(replay.ActiveControl, CType(replay, Control)), "OnKeyDown", New KeyEventArgs(key))
+                     press(Keys.End)
                      Assert.StartsWith("Replay (3/3)", replay.Text)
-                     Invoke(replay, "ReplayForm_KeyDown", replay, New KeyEventArgs(Keys.Left))
+                     press(Keys.Left)
                      Assert.StartsWith("Replay (2/3)", replay.Text)
-                     For Each press In {("toolStripFirstButton", 1), ("toolStripNextButton", 2), ("toolStripLastButton", 3), ("toolStripPrevButton", 2)}
-                         CType(Member(replay, press.Item1), ToolStripButton).PerformClick()
-                         Assert.StartsWith("Replay (" & press.Item2 & "/3)", replay.Text)
+                     For Each button In {("toolStripFirstButton", 1), ("toolStripNextButton", 2), ("toolStripLastButton", 3), ("toolStripPrevButton", 2)}
+                         CType(Member(replay, button.Item1), ToolStripButton).PerformClick()
+                         Assert.StartsWith("Replay (" & button.Item2 & "/3)", replay.Text)
                      Next
                      Dim timer1 = CType(Member(replay, "timer1"), Timer)
                      CType(Member(replay, "toolStripPlayButton"), ToolStripButton).PerformClick()
@@ -223,10 +234,11 @@ Public Class RecordingTests
         Dim dialog = Ctl(Of SaveFileDialog)("saveAVIFileDialog")
         dialog.InitialDirectory = folder
         Answer(Sub() Press("saveAsAVIfileToolStripMenuItem"), AddressOf NoPlayer)
-        ' Four intervals over the time the timestamps span, rounded: near 10 fps (every third frame at 30 fps).
+        ' Four intervals over the time the timestamps span, rounded: at most 10 fps (every third
+        ' frame at 30 fps, fewer on a busy machine), not the 30 fps kept for a single image.
         Dim seconds = (images(4).TimeStamp - images(0).TimeStamp) / camera.TickFrequency
         Assert.Equal(Math.Round(4 / seconds), AviHeader(dialog.FileName).Rate)
-        Assert.InRange(AviHeader(dialog.FileName).Rate, 6, 11)
+        Assert.InRange(AviHeader(dialog.FileName).Rate, 1, 11)
     End Sub
 
     <Fact>

@@ -209,7 +209,7 @@ namespace Elvimex_FactoryDotNET
             public int Width, Height, OffsetX, OffsetY, Pattern, Black;
             public ImageOps.PixelLayout Layout;
             public double FrameRate, Light;
-            public bool Triggered, SoftwareTrigger;
+            public bool Triggered, Signalled;
         }
 
         long NodeLong(string name, long fallback)
@@ -264,8 +264,8 @@ namespace Elvimex_FactoryDotNET
                 if (e != null) s.Layout = ImageOps.Layout((EPixelFormatType)(uint)e.Value);
                 CNode tp = GetNode("TestPattern");
                 if (tp != null) s.Pattern = Math.Max(0, Array.IndexOf(new[] { "Off", "GreyHorizontalRamp", "GreyVerticalRamp", "ColorBar" }, tp.Value.ToString()));
-                s.Triggered = FrameStartIs("TriggerMode", "On");
-                s.SoftwareTrigger = FrameStartIs("TriggerSource", "Software");
+                s.Triggered = FrameStartIs("TriggerMode", "On") || ExposureModeTriggered();
+                s.Signalled = FrameStartIs("TriggerSource", "Software") || FrameStartIs("TriggerSource", "Action1") || ExposureModeTriggered();
             }
             catch (Exception) { }
             return s.Layout != null ? s : null;
@@ -275,12 +275,37 @@ namespace Elvimex_FactoryDotNET
         int converting;
 
         // TriggerSoftware with TriggerSelector at FrameStart (or without a selector) releases a
-        // frame when the frame trigger is on.
+        // frame when the frame trigger is on with the source Software.
         void OnTriggerCommand(CNode command)
         {
             if (command.Name != "TriggerSoftware") return;
             CNode sel = GetNode("TriggerSelector");
-            if (sel == null || sel.Value.ToString() == "FrameStart") triggerEvent.Set();
+            if ((sel == null || sel.Value.ToString() == "FrameStart") && FrameStartIs("TriggerSource", "Software")) triggerEvent.Set();
+        }
+
+        // An action command that reached this camera releases a frame when the frame trigger's
+        // source is that action.
+        void OnAction(SimState state, long action)
+        {
+            if (state == Item.State && FrameStartIs("TriggerSource", "Action" + action)) triggerEvent.Set();
+        }
+
+        // A camera without the SFNC trigger features is triggered by every ExposureMode but its
+        // first (free-running) one, through the rise of SoftwareTrigger0 from 0.
+        bool ExposureModeTriggered()
+        {
+            CNode mode = GetNode("ExposureMode");
+            return GetNode("SoftwareTrigger0") != null && mode != null && mode.Value.ToString() != mode.EnumValues[0].Name;
+        }
+
+        long softwareTrigger0;
+
+        void OnSoftwareTrigger0(SimState state, string name)
+        {
+            if (state != Item.State || name != "SoftwareTrigger0") return;
+            long level = NodeLong(name, 0);
+            if (level != 0 && softwareTrigger0 == 0 && ExposureModeTriggered()) triggerEvent.Set();
+            softwareTrigger0 = level;
         }
 
         void AcquisitionLoop(object count)
@@ -302,10 +327,10 @@ namespace Elvimex_FactoryDotNET
                 }
                 if (s.Triggered)
                 {
-                    // Frames come only with a software trigger; a hardware line never fires here.
-                    if (!s.SoftwareTrigger || WaitHandle.WaitAny(new WaitHandle[] { stopEvent, triggerEvent }, 100) != 1)
+                    // Frames come only with a software or action trigger; a hardware line never fires here.
+                    if (!s.Signalled || WaitHandle.WaitAny(new WaitHandle[] { stopEvent, triggerEvent }, 100) != 1)
                     {
-                        if (!s.SoftwareTrigger) stopEvent.WaitOne(100);
+                        if (!s.Signalled) stopEvent.WaitOne(100);
                         due = clock.Elapsed.TotalSeconds;
                         continue;
                     }
@@ -382,8 +407,19 @@ namespace Elvimex_FactoryDotNET
             IsAcquisitionRunning = on;
             Item.State.Acquiring = on;
             if (map == null) return;
-            if (on) map.CommandExecuted += OnTriggerCommand;
-            else map.CommandExecuted -= OnTriggerCommand;
+            if (on)
+            {
+                softwareTrigger0 = NodeLong("SoftwareTrigger0", 0);
+                map.CommandExecuted += OnTriggerCommand;
+                NodeMap.ActionReceived += OnAction;
+                NodeMap.NodeChanged += OnSoftwareTrigger0;
+            }
+            else
+            {
+                map.CommandExecuted -= OnTriggerCommand;
+                NodeMap.ActionReceived -= OnAction;
+                NodeMap.NodeChanged -= OnSoftwareTrigger0;
+            }
         }
 
         // The connection closes: acquisition and recording stop, the recorded images go.

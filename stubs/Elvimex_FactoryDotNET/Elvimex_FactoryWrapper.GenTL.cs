@@ -56,20 +56,48 @@ namespace Elvimex_FactoryDotNET
             return EFactoryError.Success;
         }
 
-        // ---- Camera Link serial ports: the simulated system has no Camera Link transport layer ----
-        public static System.Collections.Generic.List<string> J_CL_GetSerialPorts(bool comPorts, bool framegrabberPorts)
+        // ---- Camera Link serial ports: two simulated frame grabber ports, a camera on the first,
+        // and one COM port with nothing on it ----
+        class CLDevice
         {
-            return new System.Collections.Generic.List<string>();
+            public string DeviceID, ShortDeviceID, BaudRate = "9600";
+            public string[] BaudRates;
         }
 
+        static readonly System.Collections.Generic.Dictionary<string, CLDevice> clPorts = new System.Collections.Generic.Dictionary<string, CLDevice>
+        {
+            { "FG0-Port0", new CLDevice { DeviceID = "ELVIMEX#EVX-CL2000M#1.2#L200001", ShortDeviceID = "EVX-CL2000M", BaudRates = new[] { "9600", "19200", "57600", "115200" } } },
+            { "FG0-Port1", null },
+            { "COM1", null },
+        };
+
+        public static System.Collections.Generic.List<string> J_CL_GetSerialPorts(bool comPorts, bool framegrabberPorts)
+        {
+            return clPorts.Keys.Where(p => p.StartsWith("COM") ? comPorts : framegrabberPorts).ToList();
+        }
+
+        // The device on the port answers with its IDs and its baud rates, the one the port uses
+        // first; a port without a device times out.
         public static EFactoryError J_CL_ProbePort(string port, ref string deviceID, ref string shortDeviceID, System.Collections.Generic.List<string> baudRates)
         {
-            return EFactoryError.Invalid_ID;
+            CLDevice d;
+            if (!clPorts.TryGetValue(port, out d)) return EFactoryError.Invalid_ID;
+            if (d == null) return EFactoryError.Timeout;
+            deviceID = d.DeviceID;
+            shortDeviceID = d.ShortDeviceID;
+            baudRates.Add(d.BaudRate);
+            baudRates.AddRange(d.BaudRates.Where(r => r != d.BaudRate));
+            return EFactoryError.Success;
         }
 
         public static EFactoryError J_CL_SetPortBaudRate(string port, string baudRate)
         {
-            return EFactoryError.Invalid_ID;
+            CLDevice d;
+            if (!clPorts.TryGetValue(port, out d)) return EFactoryError.Invalid_ID;
+            if (d == null) return EFactoryError.Timeout;
+            if (Array.IndexOf(d.BaudRates, baudRate) < 0) return EFactoryError.Invalid_Parameter;
+            d.BaudRate = baudRate;
+            return EFactoryError.Success;
         }
 
         // ---- the SDK's log ----

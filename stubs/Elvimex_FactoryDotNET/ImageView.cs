@@ -31,6 +31,9 @@ namespace Elvimex_FactoryDotNET
         ImageView()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.UserPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.ResizeRedraw, true);
+            // Like a native view window it takes no keyboard focus from the form it sits in, so
+            // the form's keys (the replay window's, for one) stay with the form.
+            SetStyle(ControlStyles.Selectable, false);
             BackColor = Color.Black;
         }
 

@@ -23,6 +23,9 @@ namespace Elvimex_FactoryDotNET
         public static event Action<SimState, string> NodeChanged;
         // Raised after a command ran, with the node of this view.
         public event Action<CNode> CommandExecuted;
+        // Raised for a camera's item when a GigE Vision action command reached it, with the action
+        // (ActionSelector value) it fired.
+        public static event Action<SimState, long> ActionReceived;
 
         public NodeMap(SimState state, Func<bool> canWrite)
         {
@@ -98,6 +101,25 @@ namespace Elvimex_FactoryDotNET
             return sel.Value.ToString();
         }
 
+        // A transport layer's action command reaches each camera below it whose ActionDeviceKey
+        // equals the device key sent and fires each of its actions whose ActionGroupKey equals the
+        // group key sent and whose ActionGroupMask shares a bit with the group mask sent.
+        void SendAction()
+        {
+            long deviceKey = (long)Get("ActionDeviceKey").Value, groupKey = (long)Get("ActionGroupKey").Value, groupMask = (long)Get("ActionGroupMask").Value;
+            foreach (SimItem cam in State.Item.Children.SelectMany(i => i.Children))
+            {
+                NodeMap m = cam.State.SharedMap;
+                CNode key = m.Get("ActionDeviceKey"), selector = m.Get("ActionSelector");
+                if (key == null || selector == null || (long)key.Value != deviceKey) continue;
+                for (long a = (long)selector.Min; a <= (long)selector.Max; a++)
+                    if ((long)m.Get("ActionGroupKey").ReadStored("ActionGroupKey[" + a + "]") == groupKey
+                        && ((long)m.Get("ActionGroupMask").ReadStored("ActionGroupMask[" + a + "]") & groupMask) != 0
+                        && ActionReceived != null)
+                        ActionReceived(cam.State, a);
+            }
+        }
+
         // The device side of a command.
         internal void Execute(CNode command)
         {
@@ -126,6 +148,9 @@ namespace Elvimex_FactoryDotNET
                 case "AcquisitionStop":
                 case "AcquisitionAbort":
                     State.Acquiring = false;
+                    break;
+                case "ActionCommand":
+                    SendAction();
                     break;
             }
             Changed(command);

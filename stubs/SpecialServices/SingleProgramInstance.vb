@@ -22,12 +22,13 @@ Namespace SpecialServices
 
         Public Sub New(ByVal identifier As String)
             m_identifier = identifier
-            ' FNV-1a of the identifier picks a port in the dynamic range 49152-65535.
+            ' FNV-1a of the identifier picks a port in 20000-29999, below the range the system hands
+            ' out to outgoing connections, so no other program's connection can hold it.
             Dim hash As UInteger = 2166136261UI
             For Each ch As Char In identifier
                 hash = CUInt((CULng(hash Xor AscW(ch)) * 16777619UL) And &HFFFFFFFFUL)
             Next
-            m_port = 49152 + CInt(hash Mod 16384UI)
+            m_port = 20000 + CInt(hash Mod 10000UI)
             Try
                 m_listener = New TcpListener(IPAddress.Loopback, m_port)
                 m_listener.ExclusiveAddressUse = True

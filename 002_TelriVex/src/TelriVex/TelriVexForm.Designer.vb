@@ -1296,6 +1296,9 @@ Partial Class TelriVexForm
         'zedGraphControl1
         '
         Me.zedGraphControl1.IsShowPointValues = True
+        Me.zedGraphControl1.IsEnableVEdit = True
+        Me.zedGraphControl1.EditButtons = System.Windows.Forms.MouseButtons.Left
+        Me.zedGraphControl1.EditModifierKeys = System.Windows.Forms.Keys.Shift
         Me.zedGraphControl1.Location = New System.Drawing.Point(8, 136)
         Me.zedGraphControl1.Name = "zedGraphControl1"
         Me.zedGraphControl1.Size = New System.Drawing.Size(356, 376)
@@ -1303,6 +1306,7 @@ Partial Class TelriVexForm
         AddHandler Me.zedGraphControl1.PointValueEvent, New ZedGraph.ZedGraphControl.PointValueHandler(AddressOf Me.zedGraphControl1_PointValueEvent)
         AddHandler Me.zedGraphControl1.MouseClick, New System.Windows.Forms.MouseEventHandler(AddressOf Me.zedGraphControl1_MouseClick)
         AddHandler Me.zedGraphControl1.MouseMove, New System.Windows.Forms.MouseEventHandler(AddressOf Me.zedGraphControl1_MouseMove)
+        AddHandler Me.zedGraphControl1.PointEditEvent, New ZedGraph.ZedGraphControl.PointEditHandler(AddressOf Me.zedGraphControl1_PointEditEvent)
         '
         'richTextBoxPrintCtrl1
         '

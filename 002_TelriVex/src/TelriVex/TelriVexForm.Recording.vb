@@ -1,7 +1,7 @@
 Namespace TelriVex
 Partial Public Class TelriVexForm
 
-    Private recordedImagesFolderBrowserDialog As New System.Windows.Forms.FolderBrowserDialog()
+    Private recordedImagesFolderBrowserDialog As New System.Windows.Forms.FolderBrowserDialog() With {.Description = "Select folder to store recorded images"}
 
     ''' <summary>
     ''' The button toggles the asynchronous image recording: it starts a new recording with the

@@ -50,9 +50,15 @@ Public Class ImageJobsTests
         Dim b = nodes.Where(Function(n) TypeOf n.Tag Is CCamera).ElementAt(index).Bounds
         Invoke(form, "CameraTreeView_MouseClick", Nothing, New MouseEventArgs(MouseButtons.Left, 1, b.X + 4, b.Y + b.Height \ 2, 0))
         Dim camera = CType(Member(form, "SelectedCamera"), CCamera)
-        ' Other tests may have changed the simulated camera: it starts from its factory settings.
-        camera.GetNode("UserSetSelector").Value = "Factory"
-        camera.GetNode("UserSetLoad").ExecuteCommand()
+        ' Other tests may have left the simulated camera otherwise (even in its factory user set):
+        ' what these tests rest on goes back to the camera's start values.
+        For Each setting In {"TriggerSelector=FrameStart", "TriggerMode=Off", "AcquisitionMode=Continuous", "TestPattern=Off", "PixelFormat=", "ExposureMode="}
+            Dim node = camera.GetNode(setting.Split("="c)(0))
+            If node IsNot Nothing Then node.Value = If(setting.EndsWith("="), node.EnumValues(0).Name, setting.Split("="c)(1))
+        Next
+        For Each name In {"Width", "Height"}
+            camera.GetNode(name).Value = camera.GetNode(name).Max
+        Next
         Return camera
     End Function
 

@@ -1,6 +1,6 @@
 // Stand-in for the camera SDK Elvimex_FactoryDotNET (not to be had here): a GenICam-like node
 // map built from a simulated item's features in the description file, with the effects of
-// its commands (user sets, acquisition start/stop, software trigger).
+// its commands (user sets, acquisition start/stop, software trigger, action commands).
 using System;
 using System.Collections.Generic;
 using System.Linq;

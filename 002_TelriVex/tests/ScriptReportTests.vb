@@ -296,12 +296,13 @@ Public Class ScriptReportTests
 
     <Fact>
     Public Sub TheExposureModeWizardSetsTheMode()
-        Dim camera = OpenCamera()
+        ' The main window offers this wizard on the camera whose first ExposureMode entry is not "Timed".
+        Dim camera = OpenCamera(2)
         Wizard("ExposureMode", Sub(f)
-                                   CType(Member(f, "exposureModeComboBox"), ComboBox).SelectedItem = "TriggerWidth"
+                                   CType(Member(f, "exposureModeComboBox"), ComboBox).SelectedItem = "EdgeTriggered"
                                    Invoke(f, "exposureModeComboBox_SelectionChangeCommitted", Nothing, EventArgs.Empty)
                                End Sub)
-        Assert.Equal("TriggerWidth", camera.GetNode("ExposureMode").Value.ToString())
+        Assert.Equal("EdgeTriggered", camera.GetNode("ExposureMode").Value.ToString())
     End Sub
 
     <Fact>

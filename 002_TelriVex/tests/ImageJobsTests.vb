@@ -103,34 +103,11 @@ Public Class ImageJobsTests
         Return v
     End Function
 
-    ' Runs the action while the modal dialogs it opens (not those open before) are answered by the
-    ' button with the given text, or closed when they have none.
-    Private Shared Sub Answer(action As Action, answer As String)
-        Dim before = Application.OpenForms.Cast(Of Form)().ToList()
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso Not before.Contains(x)).ToList()
-                                       Dim b = Buttons(f).FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer)
-                                       If b IsNot Nothing Then b.PerformClick() Else f.Close()
-                                   Next
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Dispose()
-        End Try
-    End Sub
-
-    Private Shared Function Buttons(c As Control) As IEnumerable(Of Button)
-        Return c.Controls.OfType(Of Button)().Concat(c.Controls.Cast(Of Control)().SelectMany(Function(x) Buttons(x)))
-    End Function
-
     ' Runs the action while the file dialog it opens is answered with the given file, as a user picks it.
     Private Shared Sub WithFile(dialog As FileDialog, file As String, action As Action)
         dialog.InitialDirectory = Path.GetDirectoryName(file)
         dialog.FileName = Path.GetFileName(file)
-        Answer(action, If(TypeOf dialog Is SaveFileDialog, "Save", "Open"))
+        AnswerDialogs(action, If(TypeOf dialog Is SaveFileDialog, "Save", "Open"))
     End Sub
 
     <Fact>
@@ -188,7 +165,7 @@ Public Class ImageJobsTests
         For i = 0 To formats.Length - 1
             form.mySettings.SaveFileFormat = formats(i)
             dialog.InitialDirectory = folder
-            Answer(Sub() Click("SnapToolStripButton_Click"), "Save")
+            AnswerDialogs(Sub() Click("SnapToolStripButton_Click"), "Save")
             Dim saved = Path.Combine(folder, Path.GetFileName(dialog.FileName))
             Assert.True(File.Exists(saved), saved)
             Dim bytes = File.ReadAllBytes(saved)
@@ -517,7 +494,7 @@ Public Class ImageJobsTests
         Dim file = Path.Combine(folder, "all.bin")
         Dim edit = Sub(button As String, dialog As String, reply As String)
                        WhileShown(Of LUTValueAllEditorForm)(
-                           Sub(f) WithFile(CType(Member(f, dialog), FileDialog), file, Sub() Answer(Sub() Press(f, button), reply)),
+                           Sub(f) WithFile(CType(Member(f, dialog), FileDialog), file, Sub() AnswerDialogs(Sub() Press(f, button), reply)),
                            Sub() editor.EditValue(context, Nothing, row.Value))
                    End Sub
         edit("SaveLUTButton_Click", "saveFileDialog1", "OK")

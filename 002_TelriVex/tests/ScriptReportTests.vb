@@ -49,39 +49,11 @@ Public Class ScriptReportTests
         Return CType(Member(form, "SelectedCamera"), CCamera)
     End Function
 
-    ' Calls the handler as its control does while a timer answers each modal dialog: prepare runs
+    ' Calls the handler as its control does while each modal dialog is answered: prepare runs
     ' first, then the first of the buttons the dialog has is clicked (else it is closed).
     ' Returns each dialog's title and message.
     Private Function Click(handler As String, buttons As String(), Optional prepare As Action(Of Form) = Nothing) As List(Of String)
-        Dim shown As New List(Of String)
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                    Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                    shown.Add(f.Text & ": " & If(message Is Nothing, "", CStr(message.GetValue(f))))
-                    If prepare IsNot Nothing Then prepare(f)
-                    Dim all = Controls(f).OfType(Of Button)().ToList()
-                    Dim b = buttons.Select(Function(t) all.FirstOrDefault(Function(x) x.Text.Replace("&", "") = t)).FirstOrDefault(Function(x) x IsNot Nothing)
-                    If b IsNot Nothing Then b.PerformClick() Else f.Close()
-                Next
-            End Sub
-        timer.Start()
-        Try
-            Invoke(form, handler, Nothing, EventArgs.Empty)
-        Finally
-            timer.Dispose()
-        End Try
-        Return shown
-    End Function
-
-    Private Shared Iterator Function Controls(parent As Control) As IEnumerable(Of Control)
-        For Each c As Control In parent.Controls
-            Yield c
-            For Each child In Controls(c)
-                Yield child
-            Next
-        Next
+        Return AnswerDialogs(Sub() Invoke(form, handler, Nothing, EventArgs.Empty), buttons, prepare)
     End Function
 
     ' The row of the main grid that shows the feature, found at any depth.

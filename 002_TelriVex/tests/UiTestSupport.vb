@@ -9,14 +9,25 @@ Public Module UiTestSupport
     ''' Returns the caption and message of each dialog answered.
     ''' </summary>
     Public Function AnswerDialogs(action As Action, Optional answer As String = "OK") As List(Of String)
+        Return AnswerDialogs(action, {answer})
+    End Function
+
+    ''' <summary>
+    ''' Runs the action while a timer answers each modal dialog it opens (dialogs open before are
+    ''' left alone): prepare runs first, then the first of the answers' buttons that the dialog has
+    ''' is clicked, else the dialog is closed. Returns the caption and message of each dialog.
+    ''' </summary>
+    Public Function AnswerDialogs(action As Action, answers As String(), Optional prepare As Action(Of Form) = Nothing) As List(Of String)
         Dim shown As New List(Of String)
+        Dim before = Application.OpenForms.Cast(Of Form)().ToList()
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
-                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                    If Not f.Modal Then Continue For
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso Not before.Contains(x)).ToList()
                     shown.Add(f.Text & ": " & DialogMessage(f))
-                    Dim button = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer)
+                    If prepare IsNot Nothing Then prepare(f)
+                    Dim buttons = AllControls(f).OfType(Of Button)().ToList()
+                    Dim button = answers.Select(Function(t) buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = t)).FirstOrDefault(Function(b) b IsNot Nothing)
                     If button IsNot Nothing Then button.PerformClick() Else f.Close()
                 Next
             End Sub
@@ -70,14 +81,10 @@ Public Module UiTestSupport
         Next
     End Function
 
-    ' The message of a dialog: the text of its labels, or of the string field a message box keeps.
+    ' The message of a dialog: the text a message box keeps; other dialogs have none.
     Private Function DialogMessage(f As Form) As String
-        Dim labels = String.Join(" ", AllControls(f).OfType(Of Label)().Select(Function(l) l.Text))
-        If labels <> "" Then Return labels
-        For Each fi In f.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-            If fi.FieldType Is GetType(String) AndAlso fi.Name.ToLower().Contains("text") Then Return CStr(fi.GetValue(f))
-        Next
-        Return ""
+        Dim message = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Return If(message Is Nothing, "", CStr(message.GetValue(f)))
     End Function
 
 End Module

@@ -9,12 +9,17 @@ runner="$(ls -d "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/
 results="$(mktemp -d)"
 export ELVIMEX_SDK_DATA="$results/sdkdata"
 mkdir -p "$ELVIMEX_SDK_DATA"
-i=0
-status=0
-for dll in 001_IPConfig/tests/bin/Debug/net48/IPConfig.Tests.dll 002_TelriVex/tests/bin/Debug/net48/TelriVex.Tests.dll; do
-  i=$((i + 1))
-  xvfb-run -a -s "-screen 0 1280x1024x24" timeout 1800 mono "$runner" "$dll" -xml "$results/r$i.xml" -noshadow -parallel none || status=1
-done
+# One X server serves both assemblies: a second xvfb-run right after the first can start before
+# the first server has gone and leave the tests without a display.
+xvfb-run -a -s "-screen 0 1280x1024x24" bash -c '
+  status=0
+  i=0
+  for dll in 001_IPConfig/tests/bin/Debug/net48/IPConfig.Tests.dll 002_TelriVex/tests/bin/Debug/net48/TelriVex.Tests.dll; do
+    i=$((i + 1))
+    timeout 1800 mono "$1" "$dll" -xml "$2/r$i.xml" -noshadow -parallel none || status=1
+  done
+  exit $status' run-tests "$runner" "$results"
+status=$?
 python3 - "$results" "$status" <<'PY'
 import glob, sys, xml.etree.ElementTree as ET
 passed = failed = 0

@@ -31,7 +31,7 @@ namespace IPConfig.Tests
 
         public void Dispose()
         {
-            form.Close();
+            if (!form.IsDisposed) form.Close();
             form.Dispose();
         }
 
@@ -199,6 +199,28 @@ namespace IPConfig.Tests
             finally
             {
                 taken.Close();
+                other.Close();
+            }
+        }
+
+        [Fact]
+        public void ClosingTheToolClosesTheFactoryAndFreesTheCamera()
+        {
+            CCamera held = Camera;
+            Assert.True(held.IsOpen);
+
+            form.Close();
+
+            Assert.False(held.IsOpen);
+            var other = new CFactory();
+            other.Open("");
+            other.UpdateCameraList(CFactory.EDriverType.e_kRCDR_All);
+            try
+            {
+                Assert.Equal(Elvimex_FactoryWrapper.EFactoryError.Success, other.CameraList[0].Open());
+            }
+            finally
+            {
                 other.Close();
             }
         }

@@ -1,8 +1,6 @@
 ' Tests of the smaller forms the main window opens: about, register access, the exposure-mode and
 ' inter-packet delay wizards, plug-ins, Camera Link devices and the script delay, each driven
 ' through its own controls and handlers as the main window's caller uses it.
-Imports TelriVex
-Imports Elvimex_FactoryDotNET
 
 Public Class FormsTests
 

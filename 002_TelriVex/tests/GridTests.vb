@@ -1,9 +1,5 @@
 ' The feature-grid machinery: PropertyBag rows in a PropertyGridEx, and the UIEditors the rows
 ' name by string.
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports Ralvavan.Windows.Forms
-Imports Elvimex_FactoryDotNET
 
 Public Class GridTests
 

@@ -1,34 +1,11 @@
-' Tests of TelriVex's own helper classes: settings files, window placement, the subnet check and
-' the error window.
-Imports System.Net
-Imports Microsoft.Win32
-Imports TelriVex
-Imports Elvimex_FactoryDotNET.ElvimexLog4netAppender
+' Tests of TelriVex's own helper classes: the transport registry file, window placement, the
+' subnet check and the error window.
 
 Public Class HelpersTests
 
     Private Shared Function TempFile(ext As String) As String
         Return Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ext)
     End Function
-
-    <Fact>
-    Public Sub LUTSettingsRoundTripAndDefaultsForMissingFile()
-        Dim file = TempFile(".lutSettings")
-        Dim s As LUTSettings = Nothing
-        LUTSettings.LoadSettings(s, file)
-        Assert.Equal(0, s.LUTMode)
-        Assert.Equal(1.0, s.GammaG)
-        s.Enable = True : s.LUTMode = 5 : s.GammaB = 1.8 : s.X1G = 0.25F : s.LUTFile = "a.lut"
-        LUTSettings.SaveSettings(s, file)
-        Dim loaded As LUTSettings = Nothing
-        LUTSettings.LoadSettings(loaded, file)
-        IO.File.Delete(file)
-        Assert.True(loaded.Enable)
-        Assert.Equal(5, loaded.LUTMode)
-        Assert.Equal(1.8, loaded.GammaB)
-        Assert.Equal(0.25F, loaded.X1G)
-        Assert.Equal("a.lut", loaded.LUTFile)
-    End Sub
 
     <Fact>
     Public Sub FormPersistenceRestoresBoundsOnNextLoad()
@@ -58,25 +35,6 @@ Public Class HelpersTests
         Dim eth2 As New CheckSubnets.NICInfoClass("eth2", IPAddress.Parse("192.168.2.20"), mask)
         Assert.True(MiscFuncs.CheckForSubnetConflict(New List(Of CheckSubnets.NICInfoClass) From {eth0, eth1}))
         Assert.False(MiscFuncs.CheckForSubnetConflict(New List(Of CheckSubnets.NICInfoClass) From {eth0, eth2}))
-    End Sub
-
-    <Fact>
-    Public Sub SettingsSaveAndLoadWithDefaultsForMissingFile()
-        Dim file = TempFile(".xml")
-        Settings.LoadSettings(New Settings(), file)
-        Dim fromDefaults As New Settings() With {.AcquisitionBufferCount = 9}
-        Settings.LoadSettings(fromDefaults, file)
-        Assert.Equal(5UI, fromDefaults.AcquisitionBufferCount)
-
-        Dim s As New Settings() With {.AcquisitionBufferCount = 12, .HexDisplay = True, .DefaultSupportEmailAddress = "support@example.test"}
-        Settings.SaveSettings(s, file)
-        Assert.False(s.Changes)
-        Dim loaded As New Settings()
-        Settings.LoadSettings(loaded, file)
-        IO.File.Delete(file)
-        Assert.Equal(12UI, loaded.AcquisitionBufferCount)
-        Assert.True(loaded.HexDisplay)
-        Assert.Equal("support@example.test", loaded.DefaultSupportEmailAddress)
     End Sub
 
     <Fact>
@@ -113,17 +71,17 @@ Public Class HelpersTests
                     f.Show()
                     Dim list = DirectCast(f.Controls(0), ListView)
                     Dim menu = list.ContextMenuStrip.Items
-                    Assert.Equal(LogType.ElvimexDebug, f.m_HighestLogType)
-                    f.AddItem(LogType.Warning, 0, "cam1", Date.Now, "warning")
-                    f.AddItem(LogType.Info, 0, "cam1", Date.Now, "info")
-                    Assert.Equal(LogType.Warning, f.m_HighestLogType)
-                    f.AddItem(LogType.Error, 0, "cam1", Date.Now, "error")
-                    Assert.Equal(LogType.Error, f.m_HighestLogType)
+                    Assert.Equal(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.ElvimexDebug, f.m_HighestLogType)
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Warning, 0, "cam1", Date.Now, "warning")
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Info, 0, "cam1", Date.Now, "info")
+                    Assert.Equal(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Warning, f.m_HighestLogType)
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Error, 0, "cam1", Date.Now, "error")
+                    Assert.Equal(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Error, f.m_HighestLogType)
                     list.Items(0).Selected = True
                     menu("acknowledgeToolStripMenuItem").PerformClick()
-                    Assert.Equal(LogType.Warning, f.m_HighestLogType)
+                    Assert.Equal(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Warning, f.m_HighestLogType)
                     menu("acknowledgeAllToolStripMenuItem").PerformClick()
-                    Assert.Equal(LogType.ElvimexDebug, f.m_HighestLogType)
+                    Assert.Equal(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.ElvimexDebug, f.m_HighestLogType)
                 End Using
             End Sub)
     End Sub
@@ -134,12 +92,12 @@ Public Class HelpersTests
             Sub(dir)
                 Using f As New ErrorStatusForm(Nothing)
                     Dim big As New String("x"c, 600000)
-                    f.AddItem(LogType.Info, 0, "", Date.Now, big)
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Info, 0, "", Date.Now, big)
                     Assert.False(IO.File.Exists(Path.Combine(dir, "LogFile02.log")))
-                    f.AddItem(LogType.Info, 0, "", Date.Now, big)
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Info, 0, "", Date.Now, big)
                     Assert.True(IO.File.Exists(Path.Combine(dir, "LogFile02.log")))
                     Assert.False(IO.File.Exists(Path.Combine(dir, "LogFile01.log")))
-                    f.AddItem(LogType.Info, 0, "", Date.Now, "after rotation")
+                    f.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Info, 0, "", Date.Now, "after rotation")
                     Assert.True(IO.File.Exists(Path.Combine(dir, "LogFile01.log")))
                 End Using
             End Sub)

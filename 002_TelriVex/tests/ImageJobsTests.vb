@@ -1,12 +1,6 @@
 ' Tests of the main window's image jobs: acquisition, display, saving, zoom/pan, cursor info, white
 ' balance, rotate/flip, LUT, histogram and the two LUT editors, each driven through the handlers
 ' its controls call, on TelriVexForm created and shown as Program does, with the simulated cameras.
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Runtime.InteropServices
-Imports TelriVex
-Imports Elvimex_FactoryDotNET
-Imports Elvimex_FactoryDotNET.Elvimex_FactoryWrapper
 
 Public Class ImageJobsTests
     Implements IDisposable

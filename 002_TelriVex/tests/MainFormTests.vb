@@ -1,9 +1,5 @@
 ' Tests of the main window: each job a user starts, driven through the handlers the controls call,
 ' on TelriVexForm created and shown as Program does, with the simulated cameras of the SDK stand-in.
-Imports System.ComponentModel
-Imports TelriVex
-Imports Elvimex_FactoryDotNET
-Imports Ralvavan.Windows.Forms
 
 Public Class MainFormTests
     Implements IDisposable
@@ -97,6 +93,37 @@ Public Class MainFormTests
         Assert.IsType(Of CTransportLayer)(device.Nodes(0).Nodes(0).Tag)
         Assert.True(File.Exists(Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA") & "\Settings.xml"))
         Assert.False(form.mySettings.Changes)
+    End Sub
+
+    <Fact>
+    Public Sub ASecondStartExitsAndLeavesTheFirstRunning()
+        Dim data = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(data)
+        Dim start As New Diagnostics.ProcessStartInfo("mono", """" & GetType(TelriVexForm).Assembly.Location & """") With {.UseShellExecute = False}
+        start.EnvironmentVariables("ELVIMEX_SDK_DATA") = data
+        Dim first = Diagnostics.Process.Start(start)
+        Try
+            ' The first instance writes its settings once its window is built.
+            Assert.True(PumpUntil(Function() File.Exists(data & "\Settings.xml"), 120))
+            Using second = Diagnostics.Process.Start(start)
+                Assert.True(second.WaitForExit(60000))
+                Assert.Equal(0, second.ExitCode)
+            End Using
+            Assert.False(first.HasExited)
+        Finally
+            first.Kill()
+            first.WaitForExit()
+            Directory.Delete(data, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RefreshShowsWhatTheCameraHoldsNow()
+        Dim camera = OpenFirstCamera()
+        Dim width = Convert.ToInt64(camera.GetNode("Width").Value)
+        camera.GetNode("Width").Value = width - 16
+        Ctl(Of ToolStripButton)("RefreshToolStripButton").PerformClick()
+        Assert.Equal(width - 16, Convert.ToInt64(Descriptor("Width").GetValue(Bag)))
     End Sub
 
     <Fact>

@@ -1,9 +1,6 @@
 ' Tests of the asynchronous image recording jobs of the main window (record, replay, save, AVI,
 ' delete, settings), driven through the handlers of the controls on TelriVexForm created as Program
 ' does, with the first simulated camera (Mono8, 1280 x 1024, 30 fps) acquiring.
-Imports TelriVex
-Imports Elvimex_FactoryDotNET
-Imports Elvimex_FactoryDotNET.Elvimex_FactoryWrapper
 
 Public Class RecordingTests
     Implements IDisposable

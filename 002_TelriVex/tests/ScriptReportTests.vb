@@ -1,8 +1,5 @@
 ' Tests of the main window's script, report, wizard and factory jobs, each started through the
 ' handler its control calls, on TelriVexForm created and shown as Program does.
-Imports System.Drawing.Printing
-Imports TelriVex
-Imports Elvimex_FactoryDotNET
 
 Public Class ScriptReportTests
     Implements IDisposable

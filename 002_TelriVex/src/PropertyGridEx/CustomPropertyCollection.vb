@@ -1,4 +1,3 @@
-Imports System.Collections
 Namespace PropertyGridEx
     ''' <summary>
     ''' A list of custom grid properties; CustomPropertyCollectionSet holds a list of these.

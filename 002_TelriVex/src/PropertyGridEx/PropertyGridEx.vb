@@ -1,7 +1,3 @@
-' Stand-in for the outside PropertyGridEx control library: a PropertyGrid that hands out its own
-' tool strip and help labels, written here with only the members the program uses.
-Imports System.Reflection
-
 Namespace PropertyGridEx
 
     ''' <summary>

@@ -49,14 +49,16 @@ Public Partial Class ConfigureCameraLinkDevices
     Private Shared Sub StartProbing(ByVal comPorts As Boolean, ByVal framegrabberPorts As Boolean)
         myCancelProbing = False
         myAutoProbeError = False
-        myProbeThread = New System.Threading.Thread(Sub() Probe(comPorts, framegrabberPorts))
+        myProbeThread = New System.Threading.Thread(AddressOf Probe)
         myProbeThread.IsBackground = True
-        myProbeThread.Start()
+        myProbeThread.Start(New Boolean() {comPorts, framegrabberPorts})
     End Sub
 
-    Private Shared Sub Probe(ByVal comPorts As Boolean, ByVal framegrabberPorts As Boolean)
+    ' ports holds the two flags: COM ports, frame grabber ports.
+    Private Shared Sub Probe(ByVal ports As Object)
+        Dim flags As Boolean() = CType(ports, Boolean())
         Dim found As New CamerLinkDevicePropertiesCollection()
-        For Each port As String In Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.J_CL_GetSerialPorts(comPorts, framegrabberPorts)
+        For Each port As String In Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.J_CL_GetSerialPorts(flags(0), flags(1))
             If myCancelProbing Then Exit For
             Dim deviceID As String = ""
             Dim shortDeviceID As String = ""

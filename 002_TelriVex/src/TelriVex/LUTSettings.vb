@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Xml.Serialization
-
 Namespace TelriVex
 ''' <summary>
 ''' The LUT state of one camera, kept in %ELVIMEX_SDK_DATA%\LUT_&lt;MAC&gt;.lutSettings so it is

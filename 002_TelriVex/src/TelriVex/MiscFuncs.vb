@@ -1,7 +1,3 @@
-Imports System.Net.NetworkInformation
-Imports System.Net.Sockets
-Imports CheckSubnets
-
 Namespace TelriVex
 ''' <summary>
 ''' Helpers the main form calls unqualified.

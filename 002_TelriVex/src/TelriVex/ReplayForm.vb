@@ -409,7 +409,7 @@ Public Partial Class ReplayForm
         toolStrip1.Enabled = True
     End Sub
 
-    ' A managed copy of length bytes from source to destination (kernel32 is not to be had here).
+    ' Copies length bytes from source to destination through a managed buffer.
     Private Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInt32)
         Dim bytes(CInt(length) - 1) As Byte
         Marshal.Copy(source, bytes, 0, bytes.Length)

@@ -24,7 +24,7 @@ Partial Public Class TelriVexForm
         If (Not SelectedCamera Is Nothing) Then
             Dim lut As Elvimex_FactoryWrapper.LUTInfo = SelectedCamera.LUT
             Dim lutMin As Integer = 0
-            Dim lutMax As Integer = CInt(lut.LUTEntries) - 1
+            Dim lutMax As Integer = CInt(lut.LUTEntries - 1)
 
             If (Keys.Alt = (System.Windows.Forms.Control.ModifierKeys And Keys.Alt)) AndAlso (e.Button = Windows.Forms.MouseButtons.Left) Then
                 Dim xPos As Double
@@ -142,7 +142,7 @@ Partial Public Class TelriVexForm
         If (Not SelectedCamera Is Nothing) Then
             Dim lut As Elvimex_FactoryWrapper.LUTInfo = SelectedCamera.LUT
             Dim lutMin As Integer = 0
-            Dim lutMax As Integer = CInt(lut.LUTEntries) - 1
+            Dim lutMax As Integer = CInt(lut.LUTEntries - 1)
 
             If (Keys.Alt = (System.Windows.Forms.Control.ModifierKeys And Keys.Alt)) AndAlso (e.Button = Windows.Forms.MouseButtons.Left) Then
                 Dim xPos As Double
@@ -196,8 +196,9 @@ Partial Public Class TelriVexForm
             For myIndex As UInt32 = 0 To myNewLUT.Colors - 1
                 ' The arguments are (table, channel, x1, x2, y1, y2), so input 0 maps to the top
                 ' value and the top input maps to 0. With 4096 entries, 0 maps to 4095 and 4095
-                ' maps to 0. Every channel gets the same curve. The new table gives the size: the
-                ' camera's table is still empty before the first LUT is made.
+                ' maps to 0. Every channel gets the same curve.
+                ' The new table gives the size: it follows the current pixel format, which may
+                ' differ from the one the camera's table was made for.
                 Elvimex_FactoryWrapper.J_Image_CreateLinearLUT(myNewLUT, myIndex, 0, (CType(myNewLUT.LUTEntries, UInt32) - 1), (CType(myNewLUT.LUTEntries, UInt32) - 1), 0)
             Next
             ' The camera gets the new table before the old one is freed, so it never holds

@@ -258,7 +258,11 @@ Partial Public Class TelriVexForm
             If camera IsNot Nothing Then
                 Dim imageIndex As Integer = 3
                 If camera.IsAcquisitionRunning Then
-                    imageIndex = If(Toggle, 5, 6)
+                    If Toggle Then
+                        imageIndex = 5
+                    Else
+                        imageIndex = 6
+                    End If
                 ElseIf camera.IsOpen Then
                     imageIndex = 4
                 End If

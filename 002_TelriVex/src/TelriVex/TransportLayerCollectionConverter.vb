@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Globalization
-
 Namespace TelriVex
 ''' <summary>
 ''' Shows a TransportLayerCollection row with a fixed caption; the row expands into one child row

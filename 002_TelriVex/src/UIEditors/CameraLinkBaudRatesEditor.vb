@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Windows.Forms.Design
-
 Namespace UIEditors
 
     ''' <summary>
@@ -10,6 +6,8 @@ Namespace UIEditors
     ''' </summary>
     Public Class CameraLinkBaudRatesEditor
         Inherits UITypeEditor
+
+        Private myEditorService As IWindowsFormsEditorService
 
         Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
             Return UITypeEditorEditStyle.DropDown
@@ -26,7 +24,8 @@ Namespace UIEditors
             list.Items.AddRange(rates.Values.ToArray())
             list.SelectedItem = rates.SelectedItem
             list.Height = Math.Min(list.Items.Count, 12) * list.ItemHeight + 4
-            AddHandler list.Click, Sub() edSvc.CloseDropDown()
+            myEditorService = edSvc
+            AddHandler list.Click, AddressOf List_Click
             edSvc.DropDownControl(list)
             If list.SelectedItem IsNot Nothing Then
                 rates.SelectedItem = CStr(list.SelectedItem)
@@ -34,6 +33,10 @@ Namespace UIEditors
             list.Dispose()
             Return value
         End Function
+
+        Private Sub List_Click(ByVal sender As Object, ByVal e As EventArgs)
+            myEditorService.CloseDropDown()
+        End Sub
     End Class
 
 End Namespace

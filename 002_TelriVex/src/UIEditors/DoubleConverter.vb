@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Globalization
-Imports Elvimex_FactoryDotNET
-
 Namespace UIEditors
 
     ''' <summary>

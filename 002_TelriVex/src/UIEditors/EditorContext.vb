@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports Elvimex_FactoryDotNET
-Imports Ralvavan.Windows.Forms
-
 Namespace UIEditors
 
     ''' <summary>

@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports Elvimex_FactoryDotNET
-
 Namespace UIEditors
 
     ''' <summary>

@@ -1,8 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Windows.Forms.Design
-Imports Elvimex_FactoryDotNET
-
 Namespace UIEditors
 
     ''' <summary>
@@ -11,6 +6,9 @@ Namespace UIEditors
     ''' </summary>
     Public Class IEnumTypeEditor
         Inherits UITypeEditor
+
+        Private myEditorService As IWindowsFormsEditorService
+        Private myPicked As Boolean
 
         Public Overrides Function GetEditStyle(ByVal context As ITypeDescriptorContext) As UITypeEditorEditStyle
             If NodeOf(context) Is Nothing OrElse context.PropertyDescriptor.IsReadOnly Then Return UITypeEditorEditStyle.None
@@ -35,24 +33,28 @@ Namespace UIEditors
                 End If
             Next
             list.Height = Math.Min(list.Items.Count, 12) * list.ItemHeight + 4
-            Dim picked As Boolean = False
-            AddHandler list.Click, Sub()
-                                       picked = True
-                                       edSvc.CloseDropDown()
-                                   End Sub
-            AddHandler list.KeyDown, Sub(sender As Object, e As KeyEventArgs)
-                                         If e.KeyCode = Keys.Enter Then
-                                             picked = True
-                                             edSvc.CloseDropDown()
-                                         End If
-                                     End Sub
+            myEditorService = edSvc
+            myPicked = False
+            AddHandler list.Click, AddressOf List_Click
+            AddHandler list.KeyDown, AddressOf List_KeyDown
             edSvc.DropDownControl(list)
-            If picked AndAlso list.SelectedIndex >= 0 Then
+            If myPicked AndAlso list.SelectedIndex >= 0 Then
                 value = entries(list.SelectedIndex)
             End If
             list.Dispose()
             Return value
         End Function
+
+        Private Sub List_Click(ByVal sender As Object, ByVal e As EventArgs)
+            myPicked = True
+            myEditorService.CloseDropDown()
+        End Sub
+
+        Private Sub List_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+            If e.KeyCode = Keys.Enter Then
+                List_Click(sender, e)
+            End If
+        End Sub
     End Class
 
 End Namespace

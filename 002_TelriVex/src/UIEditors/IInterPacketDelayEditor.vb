@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports Ralvavan.Windows.Forms
-
 Namespace UIEditors
 
     ''' <summary>

@@ -1,9 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Windows.Forms.Design
-Imports ELVIMEX.SliderControls
-Imports Elvimex_FactoryDotNET
-
 Namespace UIEditors
 
     ''' <summary>
@@ -35,7 +29,7 @@ Namespace UIEditors
             Loop
             Dim scale As Double = Math.Pow(10, precision)
             Dim limit As Double = 1.0E+15
-            Dim slider As Int64Slider = ISliderIntTypeEditor.NewSlider(CLng(Math.Max(min * scale, -limit)), CLng(Math.Min(max * scale, limit)),
+            Dim slider As Int64Slider = ISliderIntTypeEditor.NewSlider(CLng(Math.Max(min * scale, -limit)), CLng(Math.Min(max * scale, limit)), _
                                                                         CLng(Convert.ToDouble(node.Inc) * scale), CLng(Convert.ToDouble(node.Value) * scale))
             Dim start As Long = slider.Value
             edSvc.DropDownControl(slider)

@@ -1,9 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Windows.Forms.Design
-Imports ELVIMEX.SliderControls
-Imports Elvimex_FactoryDotNET
-
 Namespace UIEditors
 
     ''' <summary>

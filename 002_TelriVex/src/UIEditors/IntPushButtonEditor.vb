@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-
 Namespace UIEditors
 
     ''' <summary>

@@ -1,7 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports Elvimex_FactoryDotNET
-
 Namespace Ralvavan.Windows.Forms
 
   ''' <summary>
@@ -91,8 +87,12 @@ Namespace Ralvavan.Windows.Forms
 
       ''' <summary>Removes the first row with this category and name, if there is one.</summary>
       Public Sub Remove(ByVal category As String, ByVal name As String)
-        Dim index As Integer = myList.FindIndex(Function(ps) ps.Category = category AndAlso ps.Name = name)
-        If index >= 0 Then myList.RemoveAt(index)
+        For index As Integer = 0 To myList.Count - 1
+          If myList(index).Category = category AndAlso myList(index).Name = name Then
+            myList.RemoveAt(index)
+            Exit Sub
+          End If
+        Next
       End Sub
 
       Public ReadOnly Property Count() As Integer

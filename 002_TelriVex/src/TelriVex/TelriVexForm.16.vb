@@ -1,5 +1,3 @@
-Imports Elvimex_FactoryDotNET
-
 Namespace TelriVex
 Partial Public Class TelriVexForm
 

@@ -1,5 +1,6 @@
-' Tests of the main window's script, report, wizard and factory jobs, each started through the
-' handler its control calls, on TelriVexForm created and shown as Program does.
+' Tests of the main window's script, report, wizard and factory jobs and of the smaller windows it
+' opens, each started through the handler its control calls, on TelriVexForm created and shown as
+' Program does.
 
 Public Class ScriptReportTests
     Implements IDisposable
@@ -338,13 +339,95 @@ Public Class ScriptReportTests
         Assert.DoesNotContain(shown, Function(s) s.Contains("sucessfully"))
     End Sub
 
+    ' ---- the smaller windows ----
+
     <Fact>
-    Public Sub TheRegisterAccessFormOpensOnTheSelectedCamera()
+    Public Sub TheRegisterWindowWritesAndReadsTheSelectedCameraAtAHexAddress()
         Dim camera = OpenCamera()
         Invoke(form, "readWriteRegisterToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Dim registers = Ctl(Of RegisterAccessForm)("myRegisterAccessForm")
         Assert.True(registers.Visible)
         Assert.Equal(camera.DisplayName, CType(Member(registers, "cameraLabel"), Label).Text)
+        Dim value = CType(Member(registers, "valueTextBox"), TextBox)
+        CType(Member(registers, "addressTextBox"), TextBox).Text = "0x0938"
+        value.Text = "0x1F40"
+        CType(Member(registers, "writeButton"), Button).PerformClick()
+        value.Text = "0"
+        CType(Member(registers, "readButton"), Button).PerformClick()
+        Assert.Equal("0x00001F40", value.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsTheProgramsNameAndVersion()
+        Click("AboutToolStripButton_Click", {})
+        Using about = Application.OpenForms.OfType(Of AboutBox1)().Single()
+            Assert.Equal("TelriVex", CType(Member(about, "productNameLabel"), Label).Text)
+            Assert.Contains(GetType(AboutBox1).Assembly.GetName().Version.ToString(), CType(Member(about, "versionLabel"), Label).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PluginsListsTheAssembliesInTheSearchPath()
+        Dim folder = NewFile("plugins")
+        Directory.CreateDirectory(folder)
+        File.Copy(GetType(FactAttribute).Assembly.Location, Path.Combine(folder, "plugin.dll"))
+        File.WriteAllText(Path.Combine(folder, "native.dll"), "not an assembly")
+        form.mySettings.PluginSearchPath = folder
+        Click("ShowPluginsToolStripButton_Click", {})
+        Dim list = CType(Member(Ctl(Of PluginContainerForm)("myPluginContainerForm"), "pluginListView"), ListView)
+        Assert.Equal(1, list.Items.Count)
+        Assert.Equal(GetType(FactAttribute).Assembly.GetName().Name, list.Items(0).Text)
+    End Sub
+
+    <Fact>
+    Public Sub TheCameraLinkDialogProbesAndKeepsThePortChoices()
+        form.mySettings.ShowCameraLinkWarningDialog = False
+        form.mySettings.UseComPorts = False
+        form.mySettings.UseFramegrabberPorts = True
+        Dim devices As CamerLinkDevicePropertiesCollection = Nothing
+        Click("configureCameraLinkDevicesToolStripMenuItem_Click", {"OK"},
+              Sub(f)
+                  CType(Member(f, "useComPortsCheckBox"), CheckBox).Checked = True
+                  CType(Member(f, "probeButton"), Button).PerformClick()
+                  devices = CType(CType(Member(f, "devicesPropertyGrid"), PropertyGrid).SelectedObject, CameraLinkSettings).CamerLinkDevicePropertiesList
+              End Sub)
+        Assert.Equal("EVX-CL2000M", devices.Cast(Of CamerLinkDeviceProperties)().Single().ShortDeviceID)
+        Assert.True(form.mySettings.UseComPorts)
+        Assert.True(form.mySettings.UseFramegrabberPorts)
+        Assert.True(PumpUntil(Function() Tree.Nodes.Count > 0))
+    End Sub
+
+    <Fact>
+    Public Sub AnActionCommandTriggersOnlyTheCameraWhoseKeysAndMaskMatch()
+        Dim cameras = form.factory.CameraList.Take(2).ToList()
+        Try
+            For Each c In cameras
+                c.Open()
+                c.GetNode("TriggerMode").Value = "On"
+                c.GetNode("TriggerSource").Value = "Action1"
+                c.GetNode("ActionDeviceKey").Value = &H1234L
+                c.GetNode("ActionGroupMask").Value = 2L
+                c.StartImageAcquisition(False, 4, 0)
+            Next
+            cameras(0).GetNode("ActionGroupKey").Value = 7L
+            cameras(1).GetNode("ActionGroupKey").Value = 8L
+            Click("sendActionCommandToolStripMenuItem_Click", {})
+            Dim action = Ctl(Of ActionCommandForm)("myActionCommandForm")
+            CType(Member(action, "deviceKeyTextBox"), TextBox).Text = "0x1234"
+            CType(Member(action, "groupKeyTextBox"), TextBox).Text = "0x7"
+            CType(Member(action, "groupMaskTextBox"), TextBox).Text = "0x3"
+            CType(Member(action, "sendButton"), Button).PerformClick()
+            Assert.True(PumpUntil(Function() cameras(0).IsLastFrameAvailable, 3))
+            PumpUntil(Function() False, 0.5)
+            Assert.False(cameras(1).IsLastFrameAvailable)
+        Finally
+            For Each c In cameras
+                c.StopImageAcquisition()
+                c.GetNode("TriggerMode").Value = "Off"
+                c.GetNode("TriggerSource").Value = "Software"
+                c.Close()
+            Next
+        End Try
     End Sub
 
 End Class

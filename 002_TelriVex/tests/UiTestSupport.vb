@@ -15,9 +15,11 @@ Public Module UiTestSupport
     ''' <summary>
     ''' Runs the action while a timer answers each modal dialog it opens (dialogs open before are
     ''' left alone): prepare runs first, then the first of the answers' buttons that the dialog has
-    ''' is clicked, else the dialog is closed. Returns the caption and message of each dialog.
+    ''' is clicked, else the dialog is closed. With answerFor, the button it names for the dialog's
+    ''' caption comes first, and a dialog without any of the buttons gets its default button.
+    ''' Returns the caption and message of each dialog.
     ''' </summary>
-    Public Function AnswerDialogs(action As Action, answers As String(), Optional prepare As Action(Of Form) = Nothing) As List(Of String)
+    Public Function AnswerDialogs(action As Action, answers As String(), Optional prepare As Action(Of Form) = Nothing, Optional answerFor As Func(Of String, String) = Nothing) As List(Of String)
         Dim shown As New List(Of String)
         Dim before = Application.OpenForms.Cast(Of Form)().ToList()
         Dim timer As New Timer With {.Interval = 50}
@@ -27,7 +29,10 @@ Public Module UiTestSupport
                     shown.Add(f.Text & ": " & DialogMessage(f))
                     If prepare IsNot Nothing Then prepare(f)
                     Dim buttons = AllControls(f).OfType(Of Button)().ToList()
-                    Dim button = answers.Select(Function(t) buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = t)).FirstOrDefault(Function(b) b IsNot Nothing)
+                    Dim texts = answers
+                    If answerFor IsNot Nothing AndAlso answerFor(f.Text) IsNot Nothing Then texts = {answerFor(f.Text)}.Concat(answers).ToArray()
+                    Dim button = texts.Select(Function(t) buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = t)).FirstOrDefault(Function(b) b IsNot Nothing)
+                    If button Is Nothing AndAlso answerFor IsNot Nothing Then button = TryCast(f.AcceptButton, Button)
                     If button IsNot Nothing Then button.PerformClick() Else f.Close()
                 Next
             End Sub

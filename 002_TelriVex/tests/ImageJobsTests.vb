@@ -103,13 +103,6 @@ Public Class ImageJobsTests
         Return v
     End Function
 
-    ' Runs the action while the file dialog it opens is answered with the given file, as a user picks it.
-    Private Shared Sub WithFile(dialog As FileDialog, file As String, action As Action)
-        dialog.InitialDirectory = Path.GetDirectoryName(file)
-        dialog.FileName = Path.GetFileName(file)
-        AnswerDialogs(action, If(TypeOf dialog Is SaveFileDialog, "Save", "Open"))
-    End Sub
-
     <Fact>
     Public Sub StartShowsLiveVideoWithItsWindowsAndTheStatusBarShowsRateAndTimestamp()
         form.mySettings.ShowZoomNavigation = True
@@ -412,56 +405,11 @@ Public Class ImageJobsTests
         End Try
     End Sub
 
-    ' Selects the grid row of a feature, as a click on it does.
-    Private Sub SelectRow(name As String)
-        Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
-        Dim root = grid.SelectedGridItem
-        While root.Parent IsNot Nothing
-            root = root.Parent
-        End While
-        Dim items As New List(Of GridItem)
-        Dim stack As New Stack(Of GridItem)({root})
-        While stack.Count > 0
-            Dim g = stack.Pop()
-            items.Add(g)
-            For Each c As GridItem In g.GridItems
-                stack.Push(c)
-            Next
-        End While
-        grid.SelectedGridItem = items.First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = name)
-    End Sub
-
-    ' Runs the action while the first dialog of the given type that it shows is handed to check,
-    ' which leaves it closed; a failure in check is thrown once the action is back.
-    Private Sub WhileShown(Of T As Form)(check As Action(Of T), action As Action)
-        Dim failure As Exception = Nothing
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick, Sub()
-                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                   If dialog Is Nothing OrElse Not dialog.Visible Then Return
-                                   timer.Stop()
-                                   Try
-                                       check(dialog)
-                                   Catch ex As Exception
-                                       failure = ex
-                                   Finally
-                                       If Not dialog.IsDisposed Then dialog.Close()
-                                   End Try
-                               End Sub
-        timer.Start()
-        Try
-            action()
-        Finally
-            timer.Dispose()
-        End Try
-        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
-    End Sub
-
     <Fact>
     Public Sub LUTEditorReadsEditsAndWritesTheCameraTableAndSavesAScript()
         Dim camera = Open(0)
         Dim index = camera.GetNode("LUTIndex"), value = camera.GetNode("LUTValue")
-        SelectRow("LUTIndex")
+        SelectRow(Ctl(Of PropertyGrid)("FeaturePropertyGrid"), "LUTIndex")
         Dim script = Path.Combine(folder, "lut.script")
         WhileShown(Of LUTEditorForm)(
             Sub(editor)
@@ -486,7 +434,7 @@ Public Class ImageJobsTests
         Dim camera = Open(0)
         form.mySettings.Visibility = EConfVisibility.conf_vis_Guru
         Invoke(form, "OpenNewSelectedCamera", camera, True)
-        SelectRow("LUTValueAll")
+        SelectRow(Ctl(Of PropertyGrid)("FeaturePropertyGrid"), "LUTValueAll")
         Dim row = Ctl(Of PropertyGrid)("FeaturePropertyGrid").SelectedGridItem
         Dim context = CType(row, ITypeDescriptorContext)
         Dim editor = CType(row.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor)
@@ -509,6 +457,65 @@ Public Class ImageJobsTests
         IO.File.WriteAllBytes(file, saved)
         edit("LoadLUTButton_Click", "openFileDialog1", "OK")
         Assert.Equal(saved, CType(node.Value, Byte()))
+    End Sub
+
+    <Fact>
+    Public Sub WhiteBalanceTabComesBackWithoutTakingTheShownTab()
+        Dim tabs = Ctl(Of TabControl)("tabControl1")
+        Dim lutTab = Ctl(Of TabPage)("processingTabPage")
+        Dim camera = StartLive(Open(2))
+        Click("StopAcquisitionToolStripButton_Click")
+        tabs.SelectedTab = lutTab
+        StartLive(camera)
+        Assert.Contains(Ctl(Of TabPage)("WhiteBalanceTabPage"), tabs.TabPages.Cast(Of TabPage)())
+        Assert.Same(lutTab, tabs.SelectedTab)
+        Assert.True(lutTab.Visible)
+    End Sub
+
+    ' Clicks Max contrast with a histogram of the given colours whose bins 60 to 180 hold 100 each.
+    Private Sub MaxContrast(colors As UInteger)
+        Dim counts(255) As Integer
+        For i = 60 To 180
+            counts(i) = 100
+        Next
+        Dim bins = Marshal.AllocHGlobal(256 * 4)
+        Marshal.Copy(counts, 0, bins, 256)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Try
+            GetType(TelriVexForm).GetField("myHistogramInfo", flags).SetValue(form, New HistogramInfo With {.HistEntries = 256, .Colors = colors, .HistR = bins, .HistG = bins, .HistB = bins})
+            For Each c In {"R", "G", "B"}
+                GetType(TelriVexForm).GetField("myHistogramMaxValue" & c, flags).SetValue(form, 100)
+            Next
+            Click("maxContrastButton_Click")
+        Finally
+            Marshal.FreeHGlobal(bins)
+            GetType(TelriVexForm).GetField("myHistogramInfo", flags).SetValue(form, New HistogramInfo())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EachCameraKeepsItsOwnLUTPointsAcrossMaxContrast()
+        Open(0)
+        MaxContrast(1)
+        Dim camera = Open(2)
+        Ctl(Of ComboBox)("colorIndexComboBox").SelectedIndex = 2
+        MaxContrast(3)
+        Open(0)
+        Open(2)
+        Dim top = camera.LUT.LUTEntries - 1UI
+        Assert.Equal({0UI, 100UI, top}, {LutValue(camera.LUT, 0), LutValue(camera.LUT, 100), LutValue(camera.LUT, top)})
+        Assert.Equal(0UI, LutValue(camera.LUT, 60, 2))
+    End Sub
+
+    <Fact>
+    Public Sub MaxContrastOnOneColourKeepsTheOtherColoursCurves()
+        Dim camera = Open(2)
+        Click("InvertLUTButton_Click")
+        Ctl(Of ComboBox)("colorIndexComboBox").SelectedIndex = 2
+        MaxContrast(3)
+        Dim top = camera.LUT.LUTEntries - 1UI
+        Assert.Equal({top, top}, {LutValue(camera.LUT, 0, 0), LutValue(camera.LUT, 0, 1)})
+        Assert.Equal({0UI, top}, {LutValue(camera.LUT, 60, 2), LutValue(camera.LUT, 180, 2)})
     End Sub
 
 End Class

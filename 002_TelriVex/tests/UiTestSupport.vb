@@ -72,6 +72,59 @@ Public Module UiTestSupport
         Return m.Invoke(target, args)
     End Function
 
+    ''' <summary>Runs the action while the file dialog it opens is answered with the given file, as a user picks it.</summary>
+    Public Sub WithFile(dialog As FileDialog, file As String, action As Action)
+        dialog.InitialDirectory = Path.GetDirectoryName(file)
+        dialog.FileName = Path.GetFileName(file)
+        AnswerDialogs(action, If(TypeOf dialog Is SaveFileDialog, "Save", "Open"))
+    End Sub
+
+    ''' <summary>Selects the grid row of a feature, as a click on it does.</summary>
+    Public Sub SelectRow(grid As PropertyGrid, name As String)
+        Dim root = grid.SelectedGridItem
+        While root.Parent IsNot Nothing
+            root = root.Parent
+        End While
+        Dim items As New List(Of GridItem)
+        Dim stack As New Stack(Of GridItem)({root})
+        While stack.Count > 0
+            Dim g = stack.Pop()
+            items.Add(g)
+            For Each c As GridItem In g.GridItems
+                stack.Push(c)
+            Next
+        End While
+        grid.SelectedGridItem = items.First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = name)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action while the first dialog of the given type that it shows is handed to check,
+    ''' which leaves it closed; a failure in check is thrown once the action is back.
+    ''' </summary>
+    Public Sub WhileShown(Of T As Form)(check As Action(Of T), action As Action)
+        Dim failure As Exception = Nothing
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick, Sub()
+                                   Dim dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If dialog Is Nothing OrElse Not dialog.Visible Then Return
+                                   timer.Stop()
+                                   Try
+                                       check(dialog)
+                                   Catch ex As Exception
+                                       failure = ex
+                                   Finally
+                                       If Not dialog.IsDisposed Then dialog.Close()
+                                   End Try
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+
     Private Iterator Function AllControls(parent As Control) As IEnumerable(Of Control)
         For Each c As Control In parent.Controls
             Yield c

@@ -94,6 +94,7 @@ Partial Public Class TelriVexForm
                 Dim oldLUTInfo As LUTInfo = SelectedCamera.LUT
                 Dim LUTInfo As New LUTInfo
                 Dim ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_MallocLUT(imageInfo, LUTInfo)
+                ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_ConvertLUT(oldLUTInfo, LUTInfo)
 
                 myLUTPointsR(0).X = FirstPoint
                 myLUTPointsR(1).X = LastPoint
@@ -106,7 +107,7 @@ Partial Public Class TelriVexForm
                 AdjustRelativeLUTPoints(LUTInfo)
 
                 ' Channel 0 matches colour index 0. Only this channel is written, and the other
-                ' channels keep whatever the new allocation holds.
+                ' channels keep the curves of the old table copied above.
                 ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_CreateLinearLUT(LUTInfo, 0, CType(myLUTPointsR(0).X, UInt32), CType(myLUTPointsR(1).X, UInt32), CType(myLUTPointsR(0).Y, UInt32), CType(myLUTPointsR(1).Y, UInt32))
 
                 SelectedCamera.LUT = LUTInfo
@@ -159,6 +160,7 @@ Partial Public Class TelriVexForm
                 Dim oldLUTInfo As LUTInfo = SelectedCamera.LUT
                 Dim LUTInfo As New LUTInfo
                 Dim ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_MallocLUT(imageInfo, LUTInfo)
+                ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_ConvertLUT(oldLUTInfo, LUTInfo)
 
                 myLUTPointsG(0).X = FirstPoint
                 myLUTPointsG(1).X = LastPoint
@@ -220,6 +222,7 @@ Partial Public Class TelriVexForm
                 Dim oldLUTInfo As LUTInfo = SelectedCamera.LUT
                 Dim LUTInfo As New LUTInfo
                 Dim ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_MallocLUT(imageInfo, LUTInfo)
+                ELVIMEXErr = Elvimex_FactoryWrapper.J_Image_ConvertLUT(oldLUTInfo, LUTInfo)
 
                 myLUTPointsB(0).X = FirstPoint
                 myLUTPointsB(1).X = LastPoint

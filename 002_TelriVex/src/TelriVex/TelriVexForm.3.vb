@@ -627,19 +627,16 @@ Namespace TelriVex
                     ps.EditorTypeName = "UIEditors.ICommandTypeEditor"
 
                 Case Elvimex_FactoryWrapper.EConfNodeType.Integer
-                    If (cn.Name.Contains("SoftwareTrigger")) Then
-                        ps.EditorTypeName = "UIEditors.IntPushButtonEditor"
-                    End If
-
-                    ' Linear, Logarithmic and Undefined representations all replace the
-                    ' push-button editor set above. That editor stays only for other
-                    ' representations.
                     If (cn.Representation = Elvimex_FactoryWrapper.EConfRepresentation.Linear) Then
                         ps.EditorTypeName = "UIEditors.ISliderIntTypeEditor"
                     ElseIf (cn.Representation = Elvimex_FactoryWrapper.EConfRepresentation.Logarithmic) Then
                         ps.EditorTypeName = "UIEditors.ISliderIntTypeEditor"
                     ElseIf (cn.Representation = Elvimex_FactoryWrapper.EConfRepresentation.Undefined) Then
                         ps.EditorTypeName = "UIEditors.ISliderIntTypeEditor"
+                    End If
+
+                    If (cn.Name.Contains("SoftwareTrigger")) Then
+                        ps.EditorTypeName = "UIEditors.IntPushButtonEditor"
                     End If
 
                     ' The hex converter is used only when the minimum is not negative and the node

@@ -567,7 +567,10 @@ Namespace TelriVex
                         ' camera that is acquiring.
                         If tabControl1.TabPages.IndexOf(WhiteBalanceTabPage) = -1 Then
 
+                            ' The tab shown before the insert stays the selected one.
+                            Dim shownTabPage As TabPage = tabControl1.SelectedTab
                             tabControl1.TabPages.Insert(1, WhiteBalanceTabPage)
+                            tabControl1.SelectedTab = shownTabPage
 
                         End If
 

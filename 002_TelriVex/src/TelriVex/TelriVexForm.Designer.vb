@@ -800,6 +800,7 @@ Partial Class TelriVexForm
         '
         Me.FeatureSearchTextBox.Name = "FeatureSearchTextBox"
         Me.FeatureSearchTextBox.Size = New System.Drawing.Size(200, 25)
+        Me.FeatureSearchTextBox.TextBox.MinimumSize = New System.Drawing.Size(200, 0)
         Me.FeatureSearchTextBox.ToolTipText = "Search the features by name"
         AddHandler Me.FeatureSearchTextBox.KeyPress, New System.Windows.Forms.KeyPressEventHandler(AddressOf Me.FeatureSearchTextBox_KeyPress)
         AddHandler Me.FeatureSearchTextBox.TextChanged, New System.EventHandler(AddressOf Me.FeatureSearchTextBox_TextChanged)
@@ -880,6 +881,7 @@ Partial Class TelriVexForm
         '
         Me.NodeFeatureSearchTextBox.Name = "NodeFeatureSearchTextBox"
         Me.NodeFeatureSearchTextBox.Size = New System.Drawing.Size(200, 25)
+        Me.NodeFeatureSearchTextBox.TextBox.MinimumSize = New System.Drawing.Size(200, 0)
         Me.NodeFeatureSearchTextBox.ToolTipText = "Search the node information by name"
         AddHandler Me.NodeFeatureSearchTextBox.KeyPress, New System.Windows.Forms.KeyPressEventHandler(AddressOf Me.NodeFeatureSearchTextBox_KeyPress)
         AddHandler Me.NodeFeatureSearchTextBox.TextChanged, New System.EventHandler(AddressOf Me.NodeFeatureSearchTextBox_TextChanged)

@@ -379,6 +379,8 @@ Namespace TelriVex
                 End If
 
                 If SelectedCamera.LUT.LUTEntries <> 0 Then
+                    ' The linear and knee points are this camera's, from the settings just loaded.
+                    CreateLUTPointsFromRelativeLUTPoints(SelectedCamera.LUT)
                     LUTgroupBox.Visible = True
                     zedGraphControl1.Enabled = True
                 Else

@@ -6,7 +6,8 @@ Namespace UIEditors
 
     ''' <summary>
     ''' Opens the LUT value editor form for the bag's camera, which loads the whole LUT from a file
-    ''' into the LUTValueAll node or saves it to one. The row's value is left as it is.
+    ''' into the LUTValueAll node or saves it to one. The row gets the node's value as the form
+    ''' leaves it.
     ''' </summary>
     Public Class LUTValueAllEditor
         Inherits UITypeEditor
@@ -23,7 +24,7 @@ Namespace UIEditors
             Dim form As New TelriVex.LUTValueAllEditorForm(bag.camera)
             form.ShowDialog()
             form.Dispose()
-            Return value
+            Return context.PropertyDescriptor.GetValue(context.Instance)
         End Function
     End Class
 

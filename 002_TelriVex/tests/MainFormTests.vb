@@ -297,6 +297,81 @@ Public Class MainFormTests
         Assert.Null(Selected)
         Dim errors = CType(Member(form.myErrorStatusForm, "listView1"), ListView)
         Assert.Equal(CInt(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Error), errors.Items(0).ImageIndex)
+        Assert.StartsWith("Access is denied!", errors.Items(0).SubItems(4).Text)
+        Assert.StartsWith("Access is denied!", Ctl(Of ToolStripStatusLabel)("StatusLabel").Text)
+    End Sub
+
+    <Fact>
+    Public Sub AnArrowKeyInTheCameraTreeOpensTheCamera()
+        Dim camera = CType(CameraNode().Tag, CCamera)
+        ClickNode(CameraNode().Nodes(0))
+        Invoke(Tree, "OnKeyDown", New KeyEventArgs(Keys.Up))
+        Assert.Same(camera, Selected)
+        Assert.True(camera.IsOpen)
+    End Sub
+
+    <Fact>
+    Public Sub ACameraHeldByAnotherConnectionOpensReadOnlyWithItsFeatures()
+        Dim other As New CFactory()
+        other.Open("")
+        other.UpdateCameraList(CFactory.EDriverType.FilterDriver)
+        Try
+            other.CameraList(0).Open()
+            Dim camera = OpenFirstCamera()
+            Assert.True(camera.IsReadOnly)
+            Assert.Equal(camera.DisplayName & " (ReadOnly)", Ctl(Of ToolStripStatusLabel)("StatusLabel").Text)
+            Assert.NotNull(Descriptor("Width"))
+        Finally
+            other.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnIntegerRowOfTheDeviceLayerIsSavedWhenEditedInTheGrid()
+        Dim device = CameraNode().Nodes(0)
+        ClickNode(device)
+        Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
+        Dim row = GridRoot(grid).GridItems.Cast(Of GridItem)().SelectMany(Function(c) c.GridItems.Cast(Of GridItem)()).First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = "AcquisitionBufferCount")
+        ' The grid's own commit of a typed value, which raises PropertyValueChanged.
+        Invoke(row, "SetValue", "8", Nothing)
+        Dim saved = Path.Combine(Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA"), "LocalDevices", CType(device.Tag, CLocalDevice).Name & ".xml")
+        Assert.Contains("<AcquisitionBufferCount>8</AcquisitionBufferCount>", File.ReadAllText(saved))
+    End Sub
+
+    <Fact>
+    Public Sub AnOutOfRangeDeviceEditWithNoCameraSelectedIsClampedWithAWarning()
+        Dim device = CameraNode().Nodes(0)
+        ClickNode(device)
+        Assert.Null(Selected)
+        Descriptor("AcquisitionBufferCount").SetValue(Bag, 5000L)
+        Assert.Equal(1000L, CType(device.Tag, CLocalDevice).AcquisitionBufferCount)
+        Assert.Contains(ErrorTexts(), Function(t) t.Contains("'5000'") AndAlso t.Contains("is above maximum value"))
+    End Sub
+
+    <Fact>
+    Public Sub ShowingACameraWritesPacketResendToItsDeviceNode()
+        Dim camera = CType(CameraNode(1).Tag, CCamera)
+        Dim device = camera.m_ParentLocalDevice
+        Dim node = CNodeHandler.GetNode(device.ItemHandle, "EnablePacketResend")
+        device.EnablePacketResend = Not CBool(node.Value)
+        form.UpdateGenicamFeatures(camera)
+        Assert.Equal(device.EnablePacketResend, CBool(node.Value))
+    End Sub
+
+    <Fact>
+    Public Sub TheFeatureTreeShowsTheSelectedModuleNotThePreviousCamera()
+        OpenFirstCamera()
+        Dim device = CameraNode().Nodes(0)
+        ClickNode(device)
+        Assert.Same(device.Tag, Ctl(Of TreeView)("FeatureTreeView").Nodes(0).Tag)
+        Assert.Same(device.Tag, Ctl(Of PropertyGrid)("NodePropertyGridEx").SelectedObject)
+    End Sub
+
+    <Fact>
+    Public Sub ThePluginWindowNamesTheSelectedCameraAtOnce()
+        Dim camera = OpenFirstCamera()
+        Invoke(form, "ShowPluginsToolStripButton_Click", Nothing, EventArgs.Empty)
+        Assert.Equal("Camera: " & camera.DisplayName, CType(Member(form.myPluginContainerForm, "cameraLabel"), Label).Text)
     End Sub
 
 End Class

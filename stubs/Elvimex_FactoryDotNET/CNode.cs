@@ -130,7 +130,7 @@ namespace Elvimex_FactoryDotNET
         {
             get
             {
-                if (access == "RO" || NodeType == EType.Category || !map.CanWrite) return false;
+                if (access == "RO" || NodeType == EType.Category || !(map.CanWrite || Attr("Host") == "true")) return false;
                 return !(Attr("LockedDuringAcquisition") == "true" && map.State.Acquiring);
             }
         }

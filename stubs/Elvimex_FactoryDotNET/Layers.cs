@@ -79,16 +79,16 @@ namespace Elvimex_FactoryDotNET
         public CCamera RemoteCamera { get; private set; }
         public CInterfaceLayer ParentInterface { get; private set; }
 
-        public uint ManifestEntrySelector { get; set; }
+        public long ManifestEntrySelector { get; set; }
         public bool EnableMulticasting { get; set; }
-        public uint MulticastIPAddress { get; set; }
-        public uint AcquisitionBufferCount { get; set; }
+        public long MulticastIPAddress { get; set; }
+        public long AcquisitionBufferCount { get; set; }
         public bool EnablePacketResend { get; set; }
         public bool PassCorruptFrames { get; set; }
-        public uint ReadWriteAckTimeout { get; set; }
-        public uint ReadWriteRetryTimeout { get; set; }
-        public uint GevControlTimeout { get; set; }
-        public uint GevControlRetryCount { get; set; }
+        public long ReadWriteAckTimeout { get; set; }
+        public long ReadWriteRetryTimeout { get; set; }
+        public long GevControlTimeout { get; set; }
+        public long GevControlRetryCount { get; set; }
         public bool EnableWireSharkMode { get; set; }
 
         // Live counter of the device's node map.

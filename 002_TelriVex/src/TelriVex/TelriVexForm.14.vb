@@ -258,9 +258,7 @@ Partial Public Class TelriVexForm
                     Dim MulticastIPAddress As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "MulticastIPAddress")
 
                     Dim AcquisitionBufferCount As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "AcquisitionBufferCount")
-                    ' This branch reads the node named EnableResend, whereas the local-device
-                    ' branch reads EnablePacketResend.
-                    Dim EnablePacketResend As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "EnableResend")
+                    Dim EnablePacketResend As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "EnablePacketResend")
                     Dim PassCorruptFrames As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "PassCorruptFrames")
 
                     Dim NumberOfFramesToBuffer As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "Manifest Entry Selector")
@@ -355,7 +353,7 @@ Partial Public Class TelriVexForm
         End If
         ' The search list is rebuilt against the grid items of the new bag. The earlier call only
         ' cleared it.
-        PopulateTreeView()
+        PopulateTreeView(aTaggedObject)
         UpdateSearchList()
         Cursor.Current = LastCursor
         Dim strMsg As String = aTaggedObject.Name
@@ -428,10 +426,12 @@ Partial Public Class TelriVexForm
         ' disposed, and a new one is built from the current PluginSearchPath.
         If myPluginContainerForm Is Nothing Then
             myPluginContainerForm = New PluginContainerForm(Me, mySettings.PluginSearchPath)
+            myPluginContainerForm.SetCamera(SelectedCamera)
             myPluginContainerForm.Show(Me)
         Else
             If myPluginContainerForm.IsDisposed Then
                 myPluginContainerForm = New PluginContainerForm(Me, mySettings.PluginSearchPath)
+                myPluginContainerForm.SetCamera(SelectedCamera)
             End If
             If Not myPluginContainerForm.Visible Then
                 myPluginContainerForm.Visible = True

@@ -358,12 +358,12 @@ Partial Public Class TelriVexForm
                     Dim ErrorMessage As [String] = ""
                     ' For a device whose CameraID contains "Elvimex_VirtualIF", ACCESS_DENIED is only
                     ' written to the log and status label, with no dialog. Every other error is
-                    ' shown through DisplayFactoryError, and ErrorMessage stays empty, so the
-                    ' status label is cleared.
+                    ' shown through DisplayFactoryError, whose text goes to the log and status
+                    ' label.
                     If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then 'EFactoryError.ACCESS_DENIED
                         ErrorMessage = Elvimex_FactoryWrapper.GetFactoryErrorString(OpenError)
                     Else
-                        DisplayFactoryError(OpenError)
+                        ErrorMessage = DisplayFactoryError(OpenError)
                     End If
                     If myErrorStatusForm IsNot Nothing Then
                         myErrorStatusForm.AddItem(CType(2, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)
@@ -424,7 +424,7 @@ Partial Public Class TelriVexForm
                         If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then 'EFactoryError.ACCESS_DENIED
                             ErrorMessage = Elvimex_FactoryWrapper.GetFactoryErrorString(OpenError)
                         Else
-                            DisplayFactoryError(OpenError)
+                            ErrorMessage = DisplayFactoryError(OpenError)
                         End If
                         If myErrorStatusForm IsNot Nothing Then
                             myErrorStatusForm.AddItem(CType(2, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)

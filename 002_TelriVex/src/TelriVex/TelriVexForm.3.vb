@@ -150,7 +150,7 @@ Namespace TelriVex
                         If (error1 = Elvimex_FactoryWrapper.EFactoryError.BusyOrLocked AndAlso NewSelectedCamera.CameraID.Contains("Elvimex_VirtualIF")) Then
                             str = Elvimex_FactoryWrapper.GetFactoryErrorString(error1)
                         Else
-                            DisplayFactoryError(error1)
+                            str = DisplayFactoryError(error1)
                         End If
                         If (Not myErrorStatusForm Is Nothing) Then
                             myErrorStatusForm.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Error, 0, NewSelectedCamera.DisplayName, DateTime.UtcNow, str)
@@ -241,7 +241,7 @@ Namespace TelriVex
                                 If (error1 = Elvimex_FactoryWrapper.EFactoryError.BusyOrLocked AndAlso NewSelectedCamera.CameraID.Contains("Elvimex_VirtualIF")) Then
                                     str = Elvimex_FactoryWrapper.GetFactoryErrorString(error1)
                                 Else
-                                    DisplayFactoryError(error1)
+                                    str = DisplayFactoryError(error1)
                                 End If
                                 If (Not myErrorStatusForm Is Nothing) Then
                                     myErrorStatusForm.AddItem(Elvimex_FactoryDotNET.ElvimexLog4netAppender.LogType.Error, 0, NewSelectedCamera.DisplayName, DateTime.UtcNow, str)

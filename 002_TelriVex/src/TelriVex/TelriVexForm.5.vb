@@ -173,8 +173,8 @@ Partial Public Class TelriVexForm
     Private Sub FeatureTreeView_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
         If (TypeOf e.Node.Tag Is CNode) Then
             NodePropertyGridEx.SelectedObject = TryCast(e.Node.Tag, CNode)
-        ElseIf (TypeOf e.Node.Tag Is CCamera) Then
-            NodePropertyGridEx.SelectedObject = TryCast(e.Node.Tag, CCamera)
+        ElseIf (TypeOf e.Node.Tag Is ITaggedObject) Then
+            NodePropertyGridEx.SelectedObject = e.Node.Tag
 
             'Select the root item
             Dim ParentGridItem As GridItem
@@ -252,6 +252,8 @@ Partial Public Class TelriVexForm
     End Sub
 
     Private Sub CameraTreeView_BeforeSelect(ByVal sender As Object, ByVal e As TreeViewCancelEventArgs)
+        ' CameraTreeView_AfterSelect acts on the action of the selection kept here.
+        CameraTreeSelectAction = e.Action
         If (FirstTime) Then
             ' While FirstTime is True, every selection in the camera tree is cancelled, including
             ' one the user makes by clicking.
@@ -650,6 +652,8 @@ Partial Public Class TelriVexForm
     ''' Shared, so all form instances see one flag. It starts as False, which allows selection.
     ''' </summary>
     Private Shared FirstTime As Boolean
+
+    Private CameraTreeSelectAction As TreeViewAction
 
 End Class
 End Namespace

@@ -26,10 +26,16 @@ Namespace TelriVex
         Private Sub bag_SetValue(ByVal sender As Object, ByVal e As Ralvavan.Windows.Forms.PropertySpecEventArgs)
             Dim lNode As CNode
             Dim lWarning As String
+            Dim lCameraName As String
             Dim lMin, lMax, lInc, lValue As Long
             Dim lDoubleMin, lDoubleMax, lDoubleInc, lDoubleValue As Double
 
             lWarning = ""
+            ' The warnings name the selected camera, or none while no camera is selected.
+            lCameraName = ""
+            If SelectedCamera IsNot Nothing Then
+                lCameraName = SelectedCamera.DisplayName
+            End If
 
             If e.Property.Node Is Nothing Then
                 Return
@@ -53,7 +59,7 @@ Namespace TelriVex
                         ' failure is reported only once, until a different message is recorded.
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -74,7 +80,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -92,7 +98,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -107,7 +113,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -125,7 +131,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -141,7 +147,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -157,7 +163,7 @@ Namespace TelriVex
                         lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                         If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                             myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                      SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                      lCameraName, DateTime.UtcNow,
                                                       lWarning)
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
@@ -174,7 +180,7 @@ Namespace TelriVex
                     lWarning = "Warning: Exception thrown during write of Value of Node '" & e.Property.Node.Name & "': " & ex.Message
                     If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                         myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                                  SelectedCamera.DisplayName, DateTime.UtcNow,
+                                                  lCameraName, DateTime.UtcNow,
                                                   lWarning)
                         e.Property.LastSetWarningOrErrorString = lWarning
                     End If
@@ -187,7 +193,7 @@ Namespace TelriVex
             If myErrorStatusForm IsNot Nothing AndAlso Not lWarning.Equals("") AndAlso Not lWarning.Equals(e.Property.LastSetWarningOrErrorString) Then
                 ' Add warning to error status window
                 myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0,
-                                          SelectedCamera.DisplayName, DateTime.UtcNow,
+                                          lCameraName, DateTime.UtcNow,
                                           lWarning)
                 e.Property.LastSetWarningOrErrorString = lWarning
             End If
@@ -251,7 +257,7 @@ Namespace TelriVex
                 ' Only keyboard navigation is handled here. Mouse selection goes through
                 ' CameraTreeView_MouseClick, which prevents the same camera from being opened
                 ' twice for one click.
-                If e.Action = TreeViewAction.ByKeyboard Then
+                If CameraTreeSelectAction = TreeViewAction.ByKeyboard Then
                     SelectedTreeNodeObject = CameraTreeView.SelectedNode.Tag
                     SelectedCamera = TryCast(CameraTreeView.SelectedNode.Tag, CCamera)
                     Dim lWidget As ITaggedObject = TryCast(CameraTreeView.SelectedNode.Tag, ITaggedObject)
@@ -458,10 +464,8 @@ Namespace TelriVex
 
             If a_Widget IsNot Nothing Then
                 FeatureTreeView.Nodes.Clear()
-                ' The root node is tagged with the selected camera, even when the tree is built
-                ' for another tagged object.
                 lMainFeatureTreeNode = New TreeNode(a_Widget.Name, CreateNodeTree(a_Widget, "Root"))
-                lMainFeatureTreeNode.Tag = SelectedCamera
+                lMainFeatureTreeNode.Tag = a_Widget
                 FeatureTreeView.Nodes.Add(lMainFeatureTreeNode)
                 FeatureTreeView.SelectedNode = lMainFeatureTreeNode
             Else

@@ -1,6 +1,5 @@
 ' Tests of the main window's script, report, wizard and factory jobs, each started through the
 ' handler its control calls, on TelriVexForm created and shown as Program does.
-Imports System.Drawing.Printing
 Imports TelriVex
 Imports Elvimex_FactoryDotNET
 
@@ -95,18 +94,31 @@ Public Class ScriptReportTests
         Return CCamera.Script.LoadScript(file).CommandList.Select(Function(c) c.ToString()).ToList()
     End Function
 
-    ' Prints the document's pages on bitmaps through its BeginPrint and PrintPage handlers, as a
-    ' print job does (no printer here); returns the number of pages.
-    Private Function PrintOnBitmaps(document As String) As Integer
-        Invoke(form, document & "_BeginPrint", Nothing, New PrintEventArgs())
-        Dim pages = 0
-        Dim e As PrintPageEventArgs
-        Do
-            pages += 1
-            e = New PrintPageEventArgs(Drawing.Graphics.FromImage(New Drawing.Bitmap(850, 1100)), New Drawing.Rectangle(100, 100, 650, 900), New Drawing.Rectangle(0, 0, 850, 1100), New PageSettings())
-            Invoke(form, document & "_PrintPage", Nothing, e)
-        Loop While e.HasMorePages
-        Return pages
+    ' The PDF printer (CUPS with cups-pdf, see README) writes each job into ~/PDF of the user.
+    Private ReadOnly pdfs As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+
+    Private Shared Function Run(program As String, arguments As String) As String
+        Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    ' Calls the print handler with its print dialog answered OK, waits until the printer has
+    ' written the job's PDF and its queue is empty, and returns what pdfinfo and pdftotext read in it.
+    Private Function Printed(handler As String) As (Info As String, Text As String)
+        Directory.CreateDirectory(pdfs)
+        Dim before = Directory.GetFiles(pdfs)
+        Assert.Single(Click(handler, {"OK"}))
+        Dim file As String = Nothing
+        Assert.True(PumpUntil(Function()
+                                  file = Directory.GetFiles(pdfs).Except(before).FirstOrDefault()
+                                  Return file IsNot Nothing AndAlso Run("lpstat", "-o") = ""
+                              End Function, 60), "no PDF from the printer")
+        Dim pdf = (Run("pdfinfo", """" & file & """"), Run("pdftotext", "-layout """ & file & """ -"))
+        IO.File.Delete(file)
+        Return pdf
     End Function
 
     ' ---- scripts ----
@@ -190,34 +202,36 @@ Public Class ScriptReportTests
     ' ---- reports ----
 
     <Fact>
-    Public Sub TheSettingsReportIsPreviewedAndPrintedPageByPage()
+    Public Sub TheSettingsReportIsPreviewedPageByPage()
         OpenCamera()
-        Click("toolStripMenuItemPrintPreview_Click", {"OK", "Close"})
         Dim text = Ctl(Of RichTextBox)("richTextBoxPrintCtrl1")
-        Assert.Contains("- Width" & vbTab, text.Text)
-        Dim document = Ctl(Of PrintDocument)("printDocument1")
-        Assert.Same(document, Ctl(Of PrintPreviewDialog)("printPreviewDialog1").Document)
-        Assert.True(PrintOnBitmaps("printDocument1") > 1)
-        Assert.Equal(text.TextLength, CInt(Member(form, "checkPrint")))
-        ' No printer here: the print dialog is cancelled.
-        Assert.Single(Click("toolStripMenuItemPrint_Click", {"Cancel"}))
-        Assert.Same(document, Ctl(Of PrintDialog)("printDialog1").Document)
+        Dim laidOut = Function() text.TextLength > 0 AndAlso CInt(Member(form, "checkPrint")) = text.TextLength
+        Click("toolStripMenuItemPrintPreview_Click", {"Close"}, Sub(f) PumpUntil(laidOut))
+        Assert.True(laidOut())
+        Assert.True(CInt(Member(form, "myPageCounter")) > 2)
     End Sub
 
     <Fact>
-    Public Sub TheFeatureTreeReportIsPreviewedAndPrintedPageByPage()
-        OpenCamera()
+    Public Sub TheSettingsReportIsPrintedWithTheCameraValues()
+        Dim camera = OpenCamera()
+        camera.GetNode("Gain").Value = 7.5
+        Dim pdf = Printed("toolStripMenuItemPrint_Click")
+        Assert.StartsWith("Properties for " & camera.ModelName, pdf.Text.Trim())
+        Assert.Matches(" - Gain +7.5" & vbLf, pdf.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TheFeatureTreeReportOfTheSelectedFeatureIsPrintedAsThePageSetupChose()
+        Dim camera = OpenCamera()
+        camera.GetNode("Gain").Value = 7.5
         Dim features = Ctl(Of TreeView)("FeatureTreeView")
-        features.SelectedNode = features.Nodes(0).Nodes(0)
-        Click("printPreviewFeatureTreeToolStripMenuItem_Click", {"OK", "Close"})
-        Dim text = Ctl(Of RichTextBox)("richTextBoxPrintCtrl1")
-        Assert.Contains("- CachingMode" & vbTab, text.Text)
-        Dim document = Ctl(Of PrintDocument)("printDocument2")
-        Assert.Same(document, Ctl(Of PrintPreviewDialog)("printPreviewDialog1").Document)
-        Assert.True(PrintOnBitmaps("printDocument2") > 0)
-        Assert.Equal(text.TextLength, CInt(Member(form, "checkPrint")))
-        Assert.Single(Click("printFeatureTreeToolStripMenuItem_Click", {"Cancel"}))
-        Assert.Same(document, Ctl(Of PrintDialog)("printDialog1").Document)
+        features.SelectedNode = features.Nodes(0).Nodes.Cast(Of TreeNode)().SelectMany(Function(c) c.Nodes.Cast(Of TreeNode)()).First(Function(n) n.Text = "Gain")
+        Click("pageSetupFeatureTreeToolStripMenuItem_Click", {"OK"}, Sub(f) CType(f.Controls.Find("radio_landscape", True).Single(), RadioButton).Checked = True)
+        Dim pdf = Printed("printFeatureTreeToolStripMenuItem_Click")
+        Assert.StartsWith("Feature Tree Info for " & camera.ModelName, pdf.Text.Trim())
+        Assert.Matches(" - Value +7.5" & vbLf, pdf.Text)
+        Dim size = Text.RegularExpressions.Regex.Match(pdf.Info, "Page size: +([\d.]+) x ([\d.]+)").Groups
+        Assert.True(CDbl(size(1).Value) > CDbl(size(2).Value), "landscape page")
     End Sub
 
     <Fact>

@@ -228,6 +228,29 @@ Public Class RecordingTests
     End Sub
 
     <Fact>
+    Public Sub TheReplayWindowsProgressBarTakesAClickThatCancelsItsAviExport()
+        Record(30)
+        InReplay(Sub(replay)
+                     Dim dialog = CType(Member(replay, "saveAVIFileDialog"), SaveFileDialog)
+                     dialog.InitialDirectory = folder
+                     Dim bar = CType(Member(replay, "toolStripSaveProgressBar"), ToolStripProgressBar)
+                     Dim clickable = False
+                     Dim clicker As New Timer With {.Interval = 10}
+                     AddHandler clicker.Tick, Sub()
+                                                  If Not bar.Visible Then Return
+                                                  clicker.Stop()
+                                                  clickable = PumpUntil(Function() bar.Enabled, 1)
+                                                  If clickable Then bar.PerformClick()
+                                              End Sub
+                     clicker.Start()
+                     Answer(Sub() CType(Member(replay, "toolStripSaveAVIButton"), ToolStripButton).PerformClick(), AddressOf NoPlayer)
+                     clicker.Dispose()
+                     Assert.True(clickable)
+                     Assert.InRange(AviHeader(dialog.FileName).Frames, 1, 29)
+                 End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AviFrameRateComesFromTheTimestampsOfTheRecordedImages()
         form.mySettings.AsyncImageRecordingSkipCount = 2
         Dim images = Record(5)

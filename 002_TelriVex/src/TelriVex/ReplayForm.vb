@@ -542,6 +542,14 @@ Public Partial Class ReplayForm
                                                          frameWidth, frameHeight, bitdepthFormat)
                         If (Not videoStream Is Nothing) Then
                             toolStripSaveProgressBar.Visible = True
+                            ' The toolbar takes clicks again for the progress bar alone, whose
+                            ' click asks to cancel; timer2 would disable the bar and enable the
+                            ' buttons, so it waits until the export has ended.
+                            timer2.Stop()
+                            For Each item As ToolStripItem In toolStrip1.Items
+                                item.Enabled = item Is toolStripSaveProgressBar
+                            Next
+                            toolStrip1.Enabled = True
                             toolStripSaveProgressBar.Maximum = myCamera.TotalAsyncImagesRecordedCount
                             Dim imageIndex As Integer = 0
 
@@ -715,6 +723,7 @@ EndOfLoop:
             iiDIBprev.ImageBuffer = IntPtr.Zero
         End If
         toolStrip1.Enabled = True
+        timer2.Start()
     End Sub
 
     ''' <summary>

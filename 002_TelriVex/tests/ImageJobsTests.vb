@@ -129,7 +129,7 @@ Public Class ImageJobsTests
 
     <Fact>
     Public Sub StartAndStopWithCtrlActOnEveryCamera()
-        Open(0) : Open(1) : Open(2)
+        Open(0) : Open(1) : Open(2) : Open(3)
         Assert.All(form.factory.CameraList.Cast(Of CCamera)(), Sub(c) Assert.True(c.IsOpen))
         Holding(Keys.Control, Sub() Click("StartAcquisitionToolStripButton_Click"))
         Assert.All(form.factory.CameraList.Cast(Of CCamera)(), Sub(c) Assert.True(c.IsAcquisitionRunning))

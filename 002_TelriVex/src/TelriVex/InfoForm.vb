@@ -28,10 +28,11 @@ Public Partial Class InfoForm
             myUserSelect = MessageBox.Show(Me, "The Cursor Information Window will automatically be closed when the acquisition is stopped!" + ChrW(10) _
                     + "Do you want to permanently hide the Cursor Information Window so it won't show up every time the acquisition is started?", "Cursor Information Window", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
             If myUserSelect = DialogResult.Yes Then
-                ' Yes hides the window and lets the close go ahead. The setting keeps it from
-                ' showing on the next acquisition start.
+                ' Yes hides the window and cancels the close, as No does. The setting keeps it
+                ' from showing on the next acquisition start.
                 Me.Hide()
                 myELVIMEXControlForm.mySettings.ShowInfoWindow = False
+                e.Cancel = True
             ElseIf myUserSelect = DialogResult.No Then
                 ' No hides the window but cancels the close, so the form stays alive for later
                 ' use.

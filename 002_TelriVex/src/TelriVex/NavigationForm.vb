@@ -82,11 +82,11 @@ Public Class NavigationForm
                 Dim myResult As DialogResult = MessageBox.Show(Me, "The Zoom Navigation Window will automatically be closed when the acquisition is stopped!" & vbLf & _
                     "Do you want to permanently hide the Zoom Navigation Window so it won't show up every time the acquisition is started?", _
                     "Zoom Navigation Window", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
-                ' The close is not cancelled here, so this instance really closes and must be
-                ' recreated to be shown again.
+                ' Every answer cancels the close, so this instance stays alive to be shown again.
                 If myResult = Windows.Forms.DialogResult.Yes Then  ' Hide permanently
                     Me.Hide()
                     Me.myELVIMEXControlForm.mySettings.ShowZoomNavigation = False
+                    e.Cancel = True
                 ElseIf myResult = Windows.Forms.DialogResult.No Then ' Close temporarily
                     Me.Hide() ' Simulate close
                     e.Cancel = True

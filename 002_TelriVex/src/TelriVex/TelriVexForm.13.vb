@@ -617,48 +617,51 @@ Partial Public Class TelriVexForm
                 Dim local_incoming_height As CNode = CNodeHandler.GetNode(local.ItemHandle, "IncomingHeight")
                 Dim local_incoming_pixelformat As CNode = CNodeHandler.GetNode(local.ItemHandle, "IncomingPixelFormat")
                 If remote_width IsNot Nothing AndAlso local_width IsNot Nothing Then
-                    local_width.Value = remote_width.Value
-                    ' The value is written before the range check, so the check only decides
-                    ' whether to warn. Both the value and the limits must be boxed Int64, or
-                    ' DirectCast throws.
+                    ' The range is checked before the write: a value the grabber cannot take is
+                    ' not written but warned about. Both the value and the limits must be boxed
+                    ' Int64, or DirectCast throws.
                     If DirectCast(remote_width.Value, Int64) < DirectCast(local_width.Min, Int64) OrElse DirectCast(remote_width.Value, Int64) > DirectCast(local_width.Max, Int64) Then
 
                         Dim s As String = String.Format("Warning: Cannot set framegrabber width to {0}.", remote_width.Value.ToString)
-                        ' A warning is logged only when both the error form and SelectedCamera
-                        ' exist. It is reported under SelectedCamera's name, which is not
-                        ' necessarily the cam being synced.
-                        If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                            myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                        ' A warning is logged only when the error form exists, under the name of
+                        ' the cam being synced.
+                        If myErrorStatusForm IsNot Nothing Then
+                            myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                         End If
+                    Else
+                        local_width.Value = remote_width.Value
                     End If
                     If local_incoming_width IsNot Nothing Then
-                        local_incoming_width.Value = remote_width.Value
                         If DirectCast(remote_width.Value, Int64) < DirectCast(local_incoming_width.Min, Int64) OrElse DirectCast(remote_width.Value, Int64) > DirectCast(local_incoming_width.Max, Int64) Then
 
                             Dim s As String = String.Format("Warning: Cannot set framegrabber incoming width to {0}.", remote_width.Value.ToString)
-                            If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                                myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                            If myErrorStatusForm IsNot Nothing Then
+                                myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                             End If
+                        Else
+                            local_incoming_width.Value = remote_width.Value
                         End If
                     End If
                 End If
                 If remote_height IsNot Nothing AndAlso local_height IsNot Nothing Then
-                    local_height.Value = remote_height.Value
                     If DirectCast(remote_height.Value, Int64) < DirectCast(local_height.Min, Int64) OrElse DirectCast(remote_height.Value, Int64) > DirectCast(local_height.Max, Int64) Then
 
                         Dim s As String = String.Format("Warning: Cannot set framegrabber height to {0}.", remote_height.Value.ToString)
-                        If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                            myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                        If myErrorStatusForm IsNot Nothing Then
+                            myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                         End If
+                    Else
+                        local_height.Value = remote_height.Value
                     End If
                     If local_incoming_height IsNot Nothing Then
-                        local_incoming_height.Value = remote_height.Value
                         If DirectCast(remote_height.Value, Int64) < DirectCast(local_incoming_height.Min, Int64) OrElse DirectCast(remote_height.Value, Int64) > DirectCast(local_incoming_height.Max, Int64) Then
 
                             Dim s As String = String.Format("Warning: Cannot set framegrabber incoming height to {0}.", remote_height.Value.ToString)
-                            If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                                myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                            If myErrorStatusForm IsNot Nothing Then
+                                myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                             End If
+                        Else
+                            local_incoming_height.Value = remote_height.Value
                         End If
                     End If
                 End If
@@ -732,25 +735,27 @@ Partial Public Class TelriVexForm
             Dim local_pixelformat As CNode = CNodeHandler.GetNode(local.ItemHandle, "PixelFormat")
 
             If remote_width IsNot Nothing AndAlso local_width IsNot Nothing Then
-                remote_width.Value = local_width.Value
-                ' As above, the write happens first and the Min/Max check only produces a warning.
-                ' The values must be boxed Int64.
+                ' As above, the Min/Max check comes first: a value out of range is warned about
+                ' and not written. The values must be boxed Int64.
                 If DirectCast(local_width.Value, Int64) < DirectCast(remote_width.Min, Int64) OrElse DirectCast(local_width.Value, Int64) > DirectCast(remote_width.Max, Int64) Then
 
                     Dim s As String = String.Format("Warning: Cannot set camera width to {0}.", local_width.Value.ToString)
-                    If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                    If myErrorStatusForm IsNot Nothing Then
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                     End If
+                Else
+                    remote_width.Value = local_width.Value
                 End If
             End If
             If remote_height IsNot Nothing AndAlso local_height IsNot Nothing Then
-                remote_height.Value = local_height.Value
                 If DirectCast(local_height.Value, Int64) < DirectCast(remote_height.Min, Int64) OrElse DirectCast(local_height.Value, Int64) > DirectCast(remote_height.Max, Int64) Then
 
                     Dim s As String = String.Format("Warning: Cannot set framegrabber height to {0}.", remote_height.Value.ToString)
-                    If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
-                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, SelectedCamera.DisplayName, DateTime.UtcNow, s)
+                    If myErrorStatusForm IsNot Nothing Then
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                     End If
+                Else
+                    remote_height.Value = local_height.Value
                 End If
             End If
             If remote_pixelformat IsNot Nothing AndAlso local_pixelformat IsNot Nothing Then

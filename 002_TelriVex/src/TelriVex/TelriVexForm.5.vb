@@ -206,8 +206,7 @@ Partial Public Class TelriVexForm
         ' The shared field is read once, so every check below uses the same camera even if the
         ' selection changes.
         Dim myCamera As CCamera = SelectedCamera
-        ' With no camera selected, the label keeps its last text. It is cleared only when a camera
-        ' is selected but not acquiring.
+        ' The label is cleared when no camera is selected or the selected one is not acquiring.
         If Not (myCamera Is Nothing) Then
             If (myCamera.IsAcquisitionRunning) Then
                 Dim TimeStampString As String = ""
@@ -238,6 +237,8 @@ Partial Public Class TelriVexForm
             Else
                 FpsToolStripStatusLabel.Text = ""
             End If
+        Else
+            FpsToolStripStatusLabel.Text = ""
         End If
     End Sub
 

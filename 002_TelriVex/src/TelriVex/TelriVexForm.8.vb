@@ -475,12 +475,13 @@ NextImage:
             Return
         End If
 
+        e.Tip.DisabledMessage = ""
+        e.Tip.DisabledText = ""
         If TypeOf (e.Instance) Is ToolStripButton = True Then
             Dim btn As ToolStripButton = CType(e.Instance, ToolStripButton)
 
             ' The checks run in order: a missing camera is reported first, then the acquisition or
-            ' recording state. If no branch matches, the tip's disabled texts are left as they
-            ' were.
+            ' recording state. If no branch matches, the tip's disabled texts stay empty.
             If btn.Tag.Equals("Start Acquisition") Then
                 If Not btn.Enabled Then
                     If SelectedCamera Is Nothing Then

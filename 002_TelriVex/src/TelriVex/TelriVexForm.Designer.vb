@@ -205,6 +205,7 @@ Partial Class TelriVexForm
         Me.StartAcquisitionToolStripButton.Name = "StartAcquisitionToolStripButton"
         Me.StartAcquisitionToolStripButton.Tag = "Start Acquisition"
         Me.StartAcquisitionToolStripButton.Text = "Start"
+        VisualTip1.AccessKey = System.Windows.Forms.Shortcut.F1
         VisualTip1.Image = Global.TelriVex.Properties.Resources.play
         VisualTip1.Text = "Start the image acquisition and display from the selected camera."
         VisualTip1.Title = "Start Acquisition"
@@ -219,6 +220,7 @@ Partial Class TelriVexForm
         Me.PauseSnapStripButton.Name = "PauseSnapStripButton"
         Me.PauseSnapStripButton.Tag = "Pause/Snap"
         Me.PauseSnapStripButton.Text = "Pause/Snap"
+        VisualTip2.AccessKey = System.Windows.Forms.Shortcut.F1
         VisualTip2.Image = Global.TelriVex.Properties.Resources.pause
         VisualTip2.Text = "Pause the acquisition, or acquire a single image."
         VisualTip2.Title = "Pause/Snap"
@@ -233,6 +235,7 @@ Partial Class TelriVexForm
         Me.StopAcquisitionToolStripButton.Name = "StopAcquisitionToolStripButton"
         Me.StopAcquisitionToolStripButton.Tag = "Stop Acquisition"
         Me.StopAcquisitionToolStripButton.Text = "Stop"
+        VisualTip3.AccessKey = System.Windows.Forms.Shortcut.F1
         VisualTip3.Image = Global.TelriVex.Properties.Resources.play_stop
         VisualTip3.Text = "Stop the image acquisition and display from the selected camera."
         VisualTip3.Title = "Stop Acquisition"
@@ -247,6 +250,7 @@ Partial Class TelriVexForm
         Me.SnapToolStripButton.Name = "SnapToolStripButton"
         Me.SnapToolStripButton.Tag = "Save Last Image"
         Me.SnapToolStripButton.Text = "Save Image"
+        VisualTip4.AccessKey = System.Windows.Forms.Shortcut.F1
         VisualTip4.Image = Global.TelriVex.Properties.Resources.save
         VisualTip4.Text = "Save the last acquired image to disk."
         VisualTip4.Title = "Save Last Image"
@@ -348,6 +352,7 @@ Partial Class TelriVexForm
         Me.recordImagesToolStripSplitButton.Name = "recordImagesToolStripSplitButton"
         Me.recordImagesToolStripSplitButton.Tag = "Start Image Recording"
         Me.recordImagesToolStripSplitButton.Text = "Start image recording"
+        VisualTip5.AccessKey = System.Windows.Forms.Shortcut.F1
         VisualTip5.Image = Global.TelriVex.Properties.Resources.record_button
         VisualTip5.Text = "Toggle the asynchronous image recording to memory on and off."
         VisualTip5.Title = "Start/Stop asynchronous image recording"
@@ -577,6 +582,7 @@ Partial Class TelriVexForm
         '
         Me.statusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusLabel, Me.FpsToolStripStatusLabel, Me.scriptLastCommand, Me.scriptProgressBar, Me.recordingToolStripProgressBar, Me.saveProgressToolStripProgressBar})
         Me.statusStrip1.Location = New System.Drawing.Point(0, 708)
+        Me.statusStrip1.MinimumSize = New System.Drawing.Size(0, 22)
         Me.statusStrip1.Name = "statusStrip1"
         Me.statusStrip1.Size = New System.Drawing.Size(1008, 22)
         Me.statusStrip1.TabIndex = 2

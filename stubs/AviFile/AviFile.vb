@@ -3,9 +3,6 @@
 ' 32-bit or 8-bit indexed DIB frames, the palette in the stream format, and an idx1 index)
 ' in managed code. No codecs are to be had here, so the codec prompt offers none and the
 ' stream is written uncompressed. Only the members 002_TelriVex calls are here.
-Imports System.Drawing.Imaging
-Imports System.IO
-Imports System.Text
 
 Namespace AviFile
 

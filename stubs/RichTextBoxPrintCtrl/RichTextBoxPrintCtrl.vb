@@ -4,7 +4,6 @@
 ' font of its first character, with tab stops and word wrap inside the page's margin bounds,
 ' and returns the index of the first character not printed. Only the members 002_TelriVex
 ' calls are here.
-Imports System.Drawing.Printing
 
 Namespace RichTextBoxPrintCtrl
 

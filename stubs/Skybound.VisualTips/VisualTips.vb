@@ -5,7 +5,6 @@
 ' AccessKey while the pointer is on its item raises AccessKeyPressed. ShowTip shows a tip that
 ' stays until it is clicked or Esc is pressed. DisplayMode, Animation and Shadow are kept but
 ' the popup is plain: no fading, rolling or shadow. Only the members 002_TelriVex uses are here.
-Imports System.ComponentModel
 
 Namespace Skybound.VisualTips
 

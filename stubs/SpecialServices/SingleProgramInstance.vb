@@ -4,11 +4,6 @@
 ' which Mono's named mutexes are not). A second instance finds the port taken, and
 ' RaiseOtherProcess sends the identifier to it; the first instance then brings its main
 ' window to the front. Only the members 002_TelriVex calls are here.
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Threading
 
 Namespace SpecialServices
 

@@ -10,54 +10,33 @@ namespace Elvimex_FactoryDotNET
 {
     public partial class Elvimex_FactoryWrapper
     {
-        // GenICam PFNC codes (the GigE Vision codes are the same numbers). Each format is named
+        // GenICam PFNC codes (the GigE Vision codes are the same numbers) of the formats the
+        // simulated cameras give and of the images made of them: the other Bayer patterns of a
+        // rotated or flipped frame, the colour image of a Bayer frame and the DIB. Mono8 is named
         // in the four schemes the callers use.
         public enum EPixelFormatType : uint
         {
-            Undefined = 0,
             Mono8 = 0x01080001, PFNC_Mono8 = 0x01080001, GVSP_PIX_MONO8 = 0x01080001, J_GVSP_PIX_MONO8 = 0x01080001,
-            Mono10 = 0x01100003, PFNC_Mono10 = 0x01100003, GVSP_PIX_MONO10 = 0x01100003, J_GVSP_PIX_MONO10 = 0x01100003,
-            Mono10Packed = 0x010C0004, GVSP_PIX_MONO10_PACKED = 0x010C0004, J_GVSP_PIX_MONO10_PACKED = 0x010C0004,
-            Mono12 = 0x01100005, PFNC_Mono12 = 0x01100005, GVSP_PIX_MONO12 = 0x01100005, J_GVSP_PIX_MONO12 = 0x01100005,
-            Mono12Packed = 0x010C0006, GVSP_PIX_MONO12_PACKED = 0x010C0006, J_GVSP_PIX_MONO12_PACKED = 0x010C0006,
-            Mono16 = 0x01100007, PFNC_Mono16 = 0x01100007, GVSP_PIX_MONO16 = 0x01100007, J_GVSP_PIX_MONO16 = 0x01100007,
-            BayerGR8 = 0x01080008, PFNC_BayerGR8 = 0x01080008, GVSP_PIX_BAYGR8 = 0x01080008, J_GVSP_PIX_BAYGR8 = 0x01080008,
-            BayerRG8 = 0x01080009, PFNC_BayerRG8 = 0x01080009, GVSP_PIX_BAYRG8 = 0x01080009, J_GVSP_PIX_BAYRG8 = 0x01080009,
-            BayerGB8 = 0x0108000A, PFNC_BayerGB8 = 0x0108000A, GVSP_PIX_BAYGB8 = 0x0108000A, J_GVSP_PIX_BAYGB8 = 0x0108000A,
-            BayerBG8 = 0x0108000B, PFNC_BayerBG8 = 0x0108000B, GVSP_PIX_BAYBG8 = 0x0108000B, J_GVSP_PIX_BAYBG8 = 0x0108000B,
-            BayerGR10 = 0x0110000C, PFNC_BayerGR10 = 0x0110000C, GVSP_PIX_BAYGR10 = 0x0110000C, J_GVSP_PIX_BAYGR10 = 0x0110000C,
-            BayerRG10 = 0x0110000D, PFNC_BayerRG10 = 0x0110000D, GVSP_PIX_BAYRG10 = 0x0110000D, J_GVSP_PIX_BAYRG10 = 0x0110000D,
-            BayerGB10 = 0x0110000E, PFNC_BayerGB10 = 0x0110000E, GVSP_PIX_BAYGB10 = 0x0110000E, J_GVSP_PIX_BAYGB10 = 0x0110000E,
-            BayerBG10 = 0x0110000F, PFNC_BayerBG10 = 0x0110000F, GVSP_PIX_BAYBG10 = 0x0110000F, J_GVSP_PIX_BAYBG10 = 0x0110000F,
-            BayerGR12 = 0x01100010, PFNC_BayerGR12 = 0x01100010, GVSP_PIX_BAYGR12 = 0x01100010, J_GVSP_PIX_BAYGR12 = 0x01100010,
-            BayerRG12 = 0x01100011, PFNC_BayerRG12 = 0x01100011, GVSP_PIX_BAYRG12 = 0x01100011, J_GVSP_PIX_BAYRG12 = 0x01100011,
-            BayerGB12 = 0x01100012, PFNC_BayerGB12 = 0x01100012, GVSP_PIX_BAYGB12 = 0x01100012, J_GVSP_PIX_BAYGB12 = 0x01100012,
-            BayerBG12 = 0x01100013, PFNC_BayerBG12 = 0x01100013, GVSP_PIX_BAYBG12 = 0x01100013, J_GVSP_PIX_BAYBG12 = 0x01100013,
-            BayerGR16 = 0x0110002E, PFNC_BayerGR16 = 0x0110002E, GVSP_PIX_BAYGR16 = 0x0110002E, J_GVSP_PIX_BAYGR16 = 0x0110002E,
-            BayerRG16 = 0x0110002F, PFNC_BayerRG16 = 0x0110002F, GVSP_PIX_BAYRG16 = 0x0110002F, J_GVSP_PIX_BAYRG16 = 0x0110002F,
-            BayerGB16 = 0x01100030, PFNC_BayerGB16 = 0x01100030, GVSP_PIX_BAYGB16 = 0x01100030, J_GVSP_PIX_BAYGB16 = 0x01100030,
-            BayerBG16 = 0x01100031, PFNC_BayerBG16 = 0x01100031, GVSP_PIX_BAYBG16 = 0x01100031, J_GVSP_PIX_BAYBG16 = 0x01100031,
-            RGB8 = 0x02180014, PFNC_RGB8 = 0x02180014, GVSP_PIX_RGB8_PACKED = 0x02180014, J_GVSP_PIX_RGB8_PACKED = 0x02180014,
-            BGR8 = 0x02180015, PFNC_BGR8 = 0x02180015, GVSP_PIX_BGR8_PACKED = 0x02180015, J_GVSP_PIX_BGR8_PACKED = 0x02180015,
-            RGBa8 = 0x02200016, PFNC_RGBa8 = 0x02200016, GVSP_PIX_RGBA8_PACKED = 0x02200016, J_GVSP_PIX_RGBA8_PACKED = 0x02200016,
-            BGRa8 = 0x02200017, PFNC_BGRa8 = 0x02200017, GVSP_PIX_BGRA8_PACKED = 0x02200017, J_GVSP_PIX_BGRA8_PACKED = 0x02200017,
-            RGB10 = 0x02300018, PFNC_RGB10 = 0x02300018, GVSP_PIX_RGB10_PACKED = 0x02300018, J_GVSP_PIX_RGB10_PACKED = 0x02300018,
-            BGR10 = 0x02300019, PFNC_BGR10 = 0x02300019, GVSP_PIX_BGR10_PACKED = 0x02300019, J_GVSP_PIX_BGR10_PACKED = 0x02300019,
-            RGB12 = 0x0230001A, PFNC_RGB12 = 0x0230001A, GVSP_PIX_RGB12_PACKED = 0x0230001A, J_GVSP_PIX_RGB12_PACKED = 0x0230001A,
-            BGR12 = 0x0230001B, PFNC_BGR12 = 0x0230001B, GVSP_PIX_BGR12_PACKED = 0x0230001B, J_GVSP_PIX_BGR12_PACKED = 0x0230001B,
-            RGB16 = 0x02300033, PFNC_RGB16 = 0x02300033, GVSP_PIX_RGB16_PACKED = 0x02300033, J_GVSP_PIX_RGB16_PACKED = 0x02300033,
-            RGB8_Planar = 0x02180021, PFNC_RGB8_Planar = 0x02180021, GVSP_PIX_RGB8_PLANAR = 0x02180021, J_GVSP_PIX_RGB8_PLANAR = 0x02180021,
-            RGB10_Planar = 0x02300022, PFNC_RGB10_Planar = 0x02300022, GVSP_PIX_RGB10_PLANAR = 0x02300022, J_GVSP_PIX_RGB10_PLANAR = 0x02300022,
-            RGB12_Planar = 0x02300023, PFNC_RGB12_Planar = 0x02300023, GVSP_PIX_RGB12_PLANAR = 0x02300023, J_GVSP_PIX_RGB12_PLANAR = 0x02300023,
-            RGB16_Planar = 0x02300024, PFNC_RGB16_Planar = 0x02300024, GVSP_PIX_RGB16_PLANAR = 0x02300024, J_GVSP_PIX_RGB16_PLANAR = 0x02300024,
+            Mono10 = 0x01100003,
+            Mono12 = 0x01100005,
+            BayerGR8 = 0x01080008,
+            BayerRG8 = 0x01080009,
+            BayerGB8 = 0x0108000A,
+            BayerBG8 = 0x0108000B,
+            BayerGR10 = 0x0110000C,
+            BayerRG10 = 0x0110000D,
+            BayerGB10 = 0x0110000E,
+            BayerBG10 = 0x0110000F,
+            RGB8 = 0x02180014,
+            BGRa8 = 0x02200017,
+            RGB10 = 0x02300018,
+            PFNC_RGB8_Planar = 0x02180021,
         }
 
         // The same codes as EPixelFormatType, so the two compare equal.
         public enum EPixelType : uint
         {
-            Mono8 = 0x01080001, Mono10 = 0x01100003, Mono12 = 0x01100005, Mono16 = 0x01100007,
-            BayerGR8 = 0x01080008, BayerRG8 = 0x01080009, BayerGB8 = 0x0108000A, BayerBG8 = 0x0108000B,
-            RGB8 = 0x02180014, BGR8 = 0x02180015, RGBa8 = 0x02200016, BGRa8 = 0x02200017, RGB8_Planar = 0x02180021,
+            Mono8 = 0x01080001,
         }
 
         public enum ESaveFileFormat
@@ -215,11 +194,9 @@ namespace Elvimex_FactoryDotNET
             return EFactoryError.Success;
         }
 
-        internal static EParallelProcessingMode parallelProcessingMode = EParallelProcessingMode.Off;
-
+        // Images are converted on the calling thread whatever the mode.
         public static EFactoryError J_Image_EnableParallelProcessing(EParallelProcessingMode mode)
         {
-            parallelProcessingMode = mode;
             return EFactoryError.Success;
         }
 

@@ -14,7 +14,7 @@ namespace Elvimex_FactoryDotNET
 {
     internal static class ImageOps
     {
-        internal enum Kind { Mono, Bayer, Interleaved, Planar }
+        internal enum Kind { Mono, Bayer, Interleaved }
 
         internal class PixelLayout
         {
@@ -22,13 +22,11 @@ namespace Elvimex_FactoryDotNET
             public Kind Kind;
             public int Depth;          // significant bits per component
             public int Bytes;          // bytes per stored component (1 or 2)
-            public int Comps = 1;      // stored components per pixel (interleaved: 3 or 4)
-            public int[] Order;        // interleaved: position of R, G, B in a stored pixel
             public string Pattern;     // Bayer: colours of (0,0) (1,0) (0,1) (1,1)
             public uint Colors { get { return Kind == Kind.Mono ? 1u : 3u; } }
-            public int Channels { get { return Kind == Kind.Interleaved || Kind == Kind.Planar ? 3 : 1; } }
+            public int Channels { get { return Kind == Kind.Interleaved ? 3 : 1; } }
             public int Max { get { return (1 << Depth) - 1; } }
-            public int FrameSize(int w, int h) { return w * h * Bytes * (Kind == Kind.Planar ? 3 : Comps); }
+            public int FrameSize(int w, int h) { return w * h * Bytes * Channels; }
         }
 
         // An image as plain components: C = 1 (mono/Bayer) or 3 (R,G,B) per pixel.
@@ -45,41 +43,26 @@ namespace Elvimex_FactoryDotNET
 
         static readonly Dictionary<uint, PixelLayout> layouts = new Dictionary<uint, PixelLayout>();
 
-        static void Add(EPixelFormatType f, Kind k, int depth, int comps = 1, int[] order = null, string pattern = null)
+        static void Add(EPixelFormatType f, Kind k, int depth, string pattern = null)
         {
-            layouts[(uint)f] = new PixelLayout { Format = f, Kind = k, Depth = depth, Bytes = depth > 8 ? 2 : 1, Comps = comps, Order = order, Pattern = pattern };
+            layouts[(uint)f] = new PixelLayout { Format = f, Kind = k, Depth = depth, Bytes = depth > 8 ? 2 : 1, Pattern = pattern };
         }
 
         static ImageOps()
         {
-            int[] rgb = { 0, 1, 2 }, bgr = { 2, 1, 0 };
             Add(EPixelFormatType.Mono8, Kind.Mono, 8);
             Add(EPixelFormatType.Mono10, Kind.Mono, 10);
             Add(EPixelFormatType.Mono12, Kind.Mono, 12);
-            Add(EPixelFormatType.Mono16, Kind.Mono, 16);
             EPixelFormatType[] bayer =
             {
                 EPixelFormatType.BayerGR8, EPixelFormatType.BayerRG8, EPixelFormatType.BayerGB8, EPixelFormatType.BayerBG8,
                 EPixelFormatType.BayerGR10, EPixelFormatType.BayerRG10, EPixelFormatType.BayerGB10, EPixelFormatType.BayerBG10,
-                EPixelFormatType.BayerGR12, EPixelFormatType.BayerRG12, EPixelFormatType.BayerGB12, EPixelFormatType.BayerBG12,
-                EPixelFormatType.BayerGR16, EPixelFormatType.BayerRG16, EPixelFormatType.BayerGB16, EPixelFormatType.BayerBG16,
             };
             string[] patterns = { "GRBG", "RGGB", "GBRG", "BGGR" };
-            int[] depths = { 8, 10, 12, 16 };
-            for (int i = 0; i < bayer.Length; i++) Add(bayer[i], Kind.Bayer, depths[i / 4], 1, null, patterns[i % 4]);
-            Add(EPixelFormatType.RGB8, Kind.Interleaved, 8, 3, rgb);
-            Add(EPixelFormatType.BGR8, Kind.Interleaved, 8, 3, bgr);
-            Add(EPixelFormatType.RGBa8, Kind.Interleaved, 8, 4, rgb);
-            Add(EPixelFormatType.BGRa8, Kind.Interleaved, 8, 4, bgr);
-            Add(EPixelFormatType.RGB10, Kind.Interleaved, 10, 3, rgb);
-            Add(EPixelFormatType.BGR10, Kind.Interleaved, 10, 3, bgr);
-            Add(EPixelFormatType.RGB12, Kind.Interleaved, 12, 3, rgb);
-            Add(EPixelFormatType.BGR12, Kind.Interleaved, 12, 3, bgr);
-            Add(EPixelFormatType.RGB16, Kind.Interleaved, 16, 3, rgb);
-            Add(EPixelFormatType.RGB8_Planar, Kind.Planar, 8);
-            Add(EPixelFormatType.RGB10_Planar, Kind.Planar, 10);
-            Add(EPixelFormatType.RGB12_Planar, Kind.Planar, 12);
-            Add(EPixelFormatType.RGB16_Planar, Kind.Planar, 16);
+            int[] depths = { 8, 10 };
+            for (int i = 0; i < bayer.Length; i++) Add(bayer[i], Kind.Bayer, depths[i / 4], patterns[i % 4]);
+            Add(EPixelFormatType.RGB8, Kind.Interleaved, 8);
+            Add(EPixelFormatType.RGB10, Kind.Interleaved, 10);
         }
 
         // Null for packed and other formats this stand-in does not handle.
@@ -105,7 +88,7 @@ namespace Elvimex_FactoryDotNET
         static PixelLayout Find(Kind kind, int depth, string pattern)
         {
             foreach (PixelLayout l in layouts.Values)
-                if (l.Kind == kind && l.Depth == depth && l.Pattern == pattern && (kind != Kind.Interleaved || (l.Comps == 3 && l.Order[0] == 0)))
+                if (l.Kind == kind && l.Depth == depth && l.Pattern == pattern)
                     return l;
             return null;
         }
@@ -175,23 +158,7 @@ namespace Elvimex_FactoryDotNET
             Marshal.Copy(image.ImageBuffer, b, 0, b.Length);
             Img img = new Img(w, h, l.Channels, l.Depth) { Pattern = l.Pattern };
             ushort[] d = img.D;
-            int max = l.Max;
-            if (l.Kind == Kind.Interleaved)
-            {
-                for (int i = 0; i < n; i++)
-                    for (int c = 0; c < 3; c++)
-                        d[i * 3 + c] = Get(b, (i * l.Comps + l.Order[c]), l.Bytes, max);
-            }
-            else if (l.Kind == Kind.Planar)
-            {
-                for (int c = 0; c < 3; c++)
-                    for (int i = 0; i < n; i++)
-                        d[i * 3 + c] = Get(b, c * n + i, l.Bytes, max);
-            }
-            else
-            {
-                for (int i = 0; i < n; i++) d[i] = Get(b, i, l.Bytes, max);
-            }
+            for (int i = 0; i < d.Length; i++) d[i] = Get(b, i, l.Bytes, l.Max);
             return img;
         }
 
@@ -204,26 +171,9 @@ namespace Elvimex_FactoryDotNET
         // Writes img in layout l into image (buffer must hold it) and sets its size fields.
         internal static void Write(Img img, PixelLayout l, ref ImageInfo image)
         {
-            int n = img.W * img.H;
             byte[] b = new byte[l.FrameSize(img.W, img.H)];
             ushort[] d = img.D;
-            if (l.Kind == Kind.Interleaved)
-            {
-                for (int i = 0; i < n; i++)
-                {
-                    for (int c = 0; c < 3; c++) Put(b, i * l.Comps + l.Order[c], l.Bytes, d[i * 3 + c]);
-                    if (l.Comps == 4) Put(b, i * 4 + 3, l.Bytes, (ushort)l.Max);
-                }
-            }
-            else if (l.Kind == Kind.Planar)
-            {
-                for (int c = 0; c < 3; c++)
-                    for (int i = 0; i < n; i++) Put(b, c * n + i, l.Bytes, d[i * 3 + c]);
-            }
-            else
-            {
-                for (int i = 0; i < n; i++) Put(b, i, l.Bytes, d[i]);
-            }
+            for (int i = 0; i < d.Length; i++) Put(b, i, l.Bytes, d[i]);
             Marshal.Copy(b, 0, image.ImageBuffer, b.Length);
             image.PixelFormat = l.Format;
             image.SizeX = (uint)img.W;
@@ -245,7 +195,7 @@ namespace Elvimex_FactoryDotNET
         // bars moving right. light scales the picture (exposure and gain), black is added (8-bit).
         internal static ImageInfo TestFrame(PixelLayout l, int w, int h, int offsetX, int offsetY, long frame, int pattern = 0, double light = 1, int black = 0)
         {
-            int n = w * h, max = l.Max, t = (int)(frame * 6 % 512), lightFix = (int)Math.Min(light * 256, 1 << 20);
+            int max = l.Max, t = (int)(frame * 6 % 512), lightFix = (int)Math.Min(light * 256, 1 << 20);
             byte[] b = new byte[l.FrameSize(w, h)];
             int[] tri = new int[512];
             for (int i = 0; i < 512; i++) tri[i] = i < 256 ? i : 511 - i;
@@ -289,11 +239,7 @@ namespace Elvimex_FactoryDotNET
                             break;
                         case Kind.Interleaved:
                             rgb[0] = r; rgb[1] = g; rgb[2] = bl;
-                            for (int c = 0; c < 3; c++) Put(b, i * l.Comps + l.Order[c], l.Bytes, Scale(rgb[c], max));
-                            if (l.Comps == 4) Put(b, i * 4 + 3, l.Bytes, (ushort)max);
-                            break;
-                        default:
-                            Put(b, i, l.Bytes, Scale(r, max)); Put(b, n + i, l.Bytes, Scale(g, max)); Put(b, 2 * n + i, l.Bytes, Scale(bl, max));
+                            for (int c = 0; c < 3; c++) Put(b, i * 3 + c, l.Bytes, Scale(rgb[c], max));
                             break;
                     }
                 }
@@ -306,78 +252,6 @@ namespace Elvimex_FactoryDotNET
             info.SizeY = (uint)h;
             info.ImageSize = (uint)b.Length;
             return info;
-        }
-
-        // B,G,R,A bytes of an 8-bit mono, Bayer or interleaved colour image, straight from its
-        // bytes (the fast path of the display); null for other layouts.
-        static byte[] FastBGRA(ImageInfo src, PixelLayout l, EColorInterpolationAlgorithm algorithm, bool interpolate, uint gr, uint gg, uint gb)
-        {
-            if (l.Bytes != 1 || l.Kind == Kind.Planar) return null;
-            int w = (int)src.SizeX, h = (int)src.SizeY, n = w * h;
-            if (n <= 0 || src.ImageBuffer == IntPtr.Zero || l.FrameSize(w, h) > Capacity(src.ImageBuffer, src.ImageSize)) return null;
-            byte[] s = new byte[l.FrameSize(w, h)];
-            Marshal.Copy(src.ImageBuffer, s, 0, s.Length);
-            byte[] px = new byte[n * 4];
-            bool color = l.Kind == Kind.Interleaved || (l.Kind == Kind.Bayer && interpolate);
-            int[] gain = { (int)gr, (int)gg, (int)gb };
-            bool gains = color && (gr != 4096 || gg != 4096 || gb != 4096);
-            int[] site = new int[4];
-            if (l.Kind == Kind.Bayer) for (int k = 0; k < 4; k++) site[k] = "RGB".IndexOf(l.Pattern[k]);
-            bool bilinear = algorithm == EColorInterpolationAlgorithm.ciaBilinear && w > 1 && h > 1;
-            int[] c = new int[3];
-            for (int y = 0; y < h; y++)
-            {
-                int ym = y > 0 ? y - 1 : y + 1, yp = y < h - 1 ? y + 1 : y - 1;
-                if (h == 1) ym = yp = 0;
-                for (int x = 0; x < w; x++)
-                {
-                    int i = y * w + x;
-                    if (!color) c[0] = c[1] = c[2] = s[i];
-                    else if (l.Kind == Kind.Interleaved)
-                        for (int k = 0; k < 3; k++) c[k] = s[i * l.Comps + l.Order[k]];
-                    else if (bilinear)
-                    {
-                        int xm = x > 0 ? x - 1 : x + 1, xp = x < w - 1 ? x + 1 : x - 1;
-                        int own = site[(y & 1) * 2 + (x & 1)];
-                        int orth = (s[ym * w + x] + s[yp * w + x] + s[y * w + xm] + s[y * w + xp]) >> 2;
-                        int diag = (s[ym * w + xm] + s[ym * w + xp] + s[yp * w + xm] + s[yp * w + xp]) >> 2;
-                        int hor = (s[y * w + xm] + s[y * w + xp]) >> 1, ver = (s[ym * w + x] + s[yp * w + x]) >> 1;
-                        c[own] = s[i];
-                        if (own == 1)
-                        {
-                            // A green site: the row neighbours have the colour of the row.
-                            int rowColor = site[(y & 1) * 2 + ((x + 1) & 1)];
-                            c[rowColor] = hor;
-                            c[2 - rowColor] = ver;
-                        }
-                        else
-                        {
-                            c[1] = orth;
-                            c[2 - own] = diag;
-                        }
-                    }
-                    else
-                    {
-                        int cx = Math.Min(x & ~1, w - 2), cy = Math.Min(y & ~1, h - 2);
-                        if (cx < 0) cx = 0;
-                        if (cy < 0) cy = 0;
-                        c[0] = c[1] = c[2] = -1;
-                        for (int k = 0; k < 4; k++)
-                        {
-                            int xx = cx + (k & 1), yy = cy + (k >> 1);
-                            if (xx >= w || yy >= h) continue;
-                            int sc = site[(yy & 1) * 2 + (xx & 1)];
-                            if (c[sc] < 0) c[sc] = s[yy * w + xx];
-                        }
-                        int ownc = site[(y & 1) * 2 + (x & 1)];
-                        c[ownc] = s[i];
-                        for (int k = 0; k < 3; k++) if (c[k] < 0) c[k] = 0;
-                    }
-                    if (gains) for (int k = 0; k < 3; k++) c[k] = Math.Min(255, (c[k] * gain[k]) >> 12);
-                    px[i * 4] = (byte)c[2]; px[i * 4 + 1] = (byte)c[1]; px[i * 4 + 2] = (byte)c[0]; px[i * 4 + 3] = 255;
-                }
-            }
-            return px;
         }
 
         static ushort Scale(int v8, int max) { return (ushort)(v8 * max / 255); }
@@ -504,8 +378,6 @@ namespace Elvimex_FactoryDotNET
 
         static byte[] BGRA(ImageInfo src, PixelLayout l, EColorInterpolationAlgorithm algorithm, bool interpolate, uint r, uint g, uint b)
         {
-            byte[] px = FastBGRA(src, l, algorithm, interpolate, r, g, b);
-            if (px != null) return px;
             Img img = ToColor(src, l, algorithm, interpolate, r, g, b);
             return img != null ? ToBGRA(img) : null;
         }
@@ -702,25 +574,12 @@ namespace Elvimex_FactoryDotNET
             int w = src.W, h = src.H;
             bool swap = op == 1 || op == 2;
             Img dst = new Img(swap ? h : w, swap ? w : h, src.C, src.Depth);
-            // The source pixel of destination pixel (x, y).
-            Func<int, int, Tuple<int, int>> from = (x, y) =>
-                op == 1 ? Tuple.Create(y, h - 1 - x) :
-                op == 2 ? Tuple.Create(w - 1 - y, x) :
-                op == 3 ? Tuple.Create(w - 1 - x, h - 1 - y) :
-                op == 4 ? Tuple.Create(w - 1 - x, y) : Tuple.Create(x, h - 1 - y);
             int C = src.C;
             for (int y = 0; y < dst.H; y++)
                 for (int x = 0; x < dst.W; x++)
                 {
                     int sx, sy;
-                    switch (op)
-                    {
-                        case 1: sx = y; sy = h - 1 - x; break;
-                        case 2: sx = w - 1 - y; sy = x; break;
-                        case 3: sx = w - 1 - x; sy = h - 1 - y; break;
-                        case 4: sx = w - 1 - x; sy = y; break;
-                        default: sx = x; sy = h - 1 - y; break;
-                    }
+                    Source(op, w, h, x, y, out sx, out sy);
                     int si = (sy * w + sx) * C, di = (y * dst.W + x) * C;
                     for (int k = 0; k < C; k++) dst.D[di + k] = src.D[si + k];
                 }
@@ -731,14 +590,28 @@ namespace Elvimex_FactoryDotNET
                 for (int j = 0; j < 2; j++)
                     for (int i = 0; i < 2; i++)
                     {
-                        Tuple<int, int> s = from(Math.Min(i, dst.W - 1), Math.Min(j, dst.H - 1));
-                        p[j * 2 + i] = l.Pattern[(s.Item2 & 1) * 2 + (s.Item1 & 1)];
+                        int sx, sy;
+                        Source(op, w, h, Math.Min(i, dst.W - 1), Math.Min(j, dst.H - 1), out sx, out sy);
+                        p[j * 2 + i] = l.Pattern[(sy & 1) * 2 + (sx & 1)];
                     }
                 outLayout = Find(Kind.Bayer, l.Depth, new string(p)) ?? l;
                 dst.Pattern = outLayout.Pattern;
             }
             Write(dst, outLayout, ref image);
             return EFactoryError.Success;
+        }
+
+        // The source pixel of destination pixel (x, y) of op on a w x h image.
+        static void Source(int op, int w, int h, int x, int y, out int sx, out int sy)
+        {
+            switch (op)
+            {
+                case 1: sx = y; sy = h - 1 - x; break;
+                case 2: sx = w - 1 - y; sy = x; break;
+                case 3: sx = w - 1 - x; sy = h - 1 - y; break;
+                case 4: sx = w - 1 - x; sy = y; break;
+                default: sx = x; sy = h - 1 - y; break;
+            }
         }
 
         // ---- histogram and colour sums -----------------------------------------------------------

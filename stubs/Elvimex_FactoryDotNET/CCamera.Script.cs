@@ -28,13 +28,7 @@ namespace Elvimex_FactoryDotNET
         public enum RunScriptResult
         {
             SUCCESS = 0,
-            SCRIPT_NOT_LOADED = 1,
-            INVALID_LINE = 2,
-            FEATURE_NOT_FOUND = 3,
-            INVALID_VALUE = 4,
-            WRITE_FAILED = 5,
-            EXECUTE_FAILED = 6,
-            ACQUISITION_FAILED = 7,
+            FAILED = 1,
         }
 
         public class Command
@@ -159,7 +153,7 @@ namespace Elvimex_FactoryDotNET
             if (script == null)
             {
                 scriptError = "Unable to load the script file '" + fileName + "'.";
-                return RunScriptResult.SCRIPT_NOT_LOADED;
+                return RunScriptResult.FAILED;
             }
             return RunScript(script);
         }
@@ -171,7 +165,7 @@ namespace Elvimex_FactoryDotNET
             if (script == null)
             {
                 scriptError = "No script to run.";
-                return RunScriptResult.SCRIPT_NOT_LOADED;
+                return RunScriptResult.FAILED;
             }
             List<Command> list = script.CommandList;
             scriptProgress = 0;
@@ -210,7 +204,7 @@ namespace Elvimex_FactoryDotNET
             if (c.Unreadable)
             {
                 message = "cannot read '" + c.FeatureName + "'.";
-                return RunScriptResult.INVALID_LINE;
+                return RunScriptResult.FAILED;
             }
             switch (c.FeatureName)
             {
@@ -219,7 +213,7 @@ namespace Elvimex_FactoryDotNET
                     if (!int.TryParse(c.FeatureValue, NumberStyles.Integer, CultureInfo.InvariantCulture, out ms) || ms < 0)
                     {
                         message = "invalid delay '" + c.FeatureValue + "'.";
-                        return RunScriptResult.INVALID_VALUE;
+                        return RunScriptResult.FAILED;
                     }
                     for (DateTime end = DateTime.Now.AddMilliseconds(ms); DateTime.Now < end; Thread.Sleep(10)) Pump();
                     return RunScriptResult.SUCCESS;
@@ -229,13 +223,13 @@ namespace Elvimex_FactoryDotNET
                     if (!ParseStart(c.FeatureValue, out show, out buffers))
                     {
                         message = "invalid acquisition start '" + c.FeatureValue + "'.";
-                        return RunScriptResult.INVALID_VALUE;
+                        return RunScriptResult.FAILED;
                     }
                     Elvimex_FactoryWrapper.EFactoryError err = StartImageAcquisition(show, buffers, 0u);
                     if (err != Elvimex_FactoryWrapper.EFactoryError.Success)
                     {
                         message = "image acquisition did not start: " + Elvimex_FactoryWrapper.GetFactoryErrorString(err);
-                        return RunScriptResult.ACQUISITION_FAILED;
+                        return RunScriptResult.FAILED;
                     }
                     return RunScriptResult.SUCCESS;
                 case StopAcquisitionName:
@@ -246,7 +240,7 @@ namespace Elvimex_FactoryDotNET
             if (node == null)
             {
                 message = "unknown feature '" + c.FeatureName + "'.";
-                return RunScriptResult.FEATURE_NOT_FOUND;
+                return RunScriptResult.FAILED;
             }
             try
             {
@@ -259,7 +253,7 @@ namespace Elvimex_FactoryDotNET
                 if (!ParseValue(node, c.FeatureValue, out value))
                 {
                     message = "'" + c.FeatureValue + "' is no valid value for '" + c.FeatureName + "'.";
-                    return RunScriptResult.INVALID_VALUE;
+                    return RunScriptResult.FAILED;
                 }
                 node.Value = value;
                 return RunScriptResult.SUCCESS;
@@ -268,7 +262,7 @@ namespace Elvimex_FactoryDotNET
             {
                 message = (c.FeatureValue == ExecuteCommandValue ? "executing '" + c.FeatureName + "'" : "setting '" + c.FeatureName + "' to '" + c.FeatureValue + "'")
                     + " failed: " + ex.Message;
-                return c.FeatureValue == ExecuteCommandValue ? RunScriptResult.EXECUTE_FAILED : RunScriptResult.WRITE_FAILED;
+                return RunScriptResult.FAILED;
             }
         }
 

@@ -12,7 +12,7 @@ namespace Elvimex_FactoryDotNET
         public enum EFactoryError
         {
             Success = 0, NoError = 0, FactoryNoError = 0, Error_NoError = 0,
-            Error = -1001, NotInitialized = -1002, NotImplemented = -1003, ResourceInUse = -1004,
+            Error = -1001, NotInitialized = -1002,
             Access_Denied = -1005, BusyOrLocked = -1005, Invalid_Handle = -1006, Invalid_ID = -1007,
             No_Data = -1008, Invalid_Parameter = -1009, IOerror = -1010, Timeout = -1011,
             NotAvailable = -1014, Invalid_Address = -1015, Buffersize = -1016,

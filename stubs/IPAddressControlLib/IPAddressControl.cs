@@ -24,16 +24,6 @@ namespace IPAddressControlLib
             return new byte[4];
         }
 
-        // Only digits and dots are typed into an address.
-        protected override void OnKeyPress(KeyPressEventArgs e)
-        {
-            if (!char.IsDigit(e.KeyChar) && e.KeyChar != '.' && !char.IsControl(e.KeyChar))
-            {
-                e.Handled = true;
-            }
-            base.OnKeyPress(e);
-        }
-
         // Leaving the control writes the address back as the dotted quad that it stands for.
         protected override void OnValidating(System.ComponentModel.CancelEventArgs e)
         {

@@ -124,6 +124,7 @@ namespace Elvimex_FactoryDotNET
         public static EFactoryError J_EnableLogging(bool genApi, bool genTL, bool clProtocol, bool usb, string outputPath, string logLevelName, string formatString)
         {
             if (string.IsNullOrEmpty(outputPath)) return EFactoryError.Invalid_FileName;
+            outputPath = ReplaceEnvironmentVariables(outputPath);
             try
             {
                 string dir = Path.GetDirectoryName(Path.GetFullPath(outputPath));
@@ -162,12 +163,14 @@ namespace Elvimex_FactoryDotNET
             return EFactoryError.Success;
         }
 
+        // Expands $(NAME) and %NAME%; a name that is not set stays as it is.
         static string ReplaceEnvironmentVariables(string s)
         {
+            s = System.Text.RegularExpressions.Regex.Replace(s, @"\$\((\w+)\)", m => Environment.GetEnvironmentVariable(m.Groups[1].Value) ?? m.Value);
             return Environment.ExpandEnvironmentVariables(s);
         }
 
-        // Expands %VAR% in place, within the given capacity.
+        // Expands $(NAME) and %NAME% in place, within the given capacity.
         public static EFactoryError J_ReplaceEnvironmentVariables(StringBuilder path, uint capacity)
         {
             string expanded = ReplaceEnvironmentVariables(path.ToString());

@@ -160,9 +160,10 @@ Namespace TelriVex
             readOnlyAttribute = CType(propertyDescriptor.Attributes(GetType(System.ComponentModel.ReadOnlyAttribute)), ReadOnlyAttribute)
 
             Dim isReadOnly As Reflection.FieldInfo
-            ' ReadOnlyAttribute.IsReadOnly has no setter, so its private isReadOnly field is
-            ' written through reflection.
+            ' ReadOnlyAttribute.IsReadOnly has no setter, so its private field is written through
+            ' reflection: isReadOnly on .NET Framework, the property's backing field on Mono.
             isReadOnly = readOnlyAttribute.GetType.GetField("isReadOnly", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
+            If isReadOnly Is Nothing Then isReadOnly = readOnlyAttribute.GetType.GetField("<IsReadOnly>k__BackingField", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
 
             isReadOnly.SetValue(readOnlyAttribute, bInputValue = bExpectedValue)
         End Sub
@@ -182,7 +183,7 @@ Namespace TelriVex
         Private m_bEnableUSB As Boolean = False
         Private m_bUseCustomFile As Boolean = False
         Private m_CustomFilePath As String = String.Empty
-        Private m_OutputFilePath As String = ""
+        Private m_OutputFilePath As String = "$(ELVIMEX_SDK_DATA)\Elvimex.log"
         Private m_bEnableLogging As Boolean = False
         Private m_uLogLevel As LogLevels = LogLevels.INFO
         Private m_FormatString As String = "LOG %d %x: %c : %m%n"
@@ -203,9 +204,9 @@ Namespace TelriVex
                 End If
                 m_bEnableLogging = value
 
-                ' Logging off locks every option; logging on unlocks them all, including the
-                ' per-source switches, whatever UseCustomPropertiesFile holds.
-                ' CustomPropertiesFilePath is left as it is.
+                ' Logging off locks every option; logging on unlocks them, and the rows the custom
+                ' properties file governs then take the state UseCustomPropertiesFile gives them.
+                ' With logging off, CustomPropertiesFilePath is left as it is.
                 SetReadOnlyState("OutputLogFilePath", m_bEnableLogging, False)
                 SetReadOnlyState("EnableGenApi", m_bEnableLogging, False)
                 SetReadOnlyState("EnableGenTL", m_bEnableLogging, False)
@@ -215,6 +216,7 @@ Namespace TelriVex
                 SetReadOnlyState("LogLevel", m_bEnableLogging, False)
                 SetReadOnlyState("FormatString", m_bEnableLogging, False)
                 SetReadOnlyState("AppendToFile", m_bEnableLogging, False)
+                UseCustomPropertiesFile = m_bUseCustomFile
             End Set
         End Property
 
@@ -267,10 +269,6 @@ Namespace TelriVex
             End Set
         End Property
 
-        ''' <summary>
-        ''' DefaultValue only decides bold display and Reset in the grid; it is not applied to the
-        ''' field.
-        ''' </summary>
         <DefaultValue("$(ELVIMEX_SDK_DATA)\Elvimex.log"), DisplayName("Output log file path"), Description("Output log file path. This MUST be defined if a custom properties file is NOT used."), [ReadOnly](True), XmlAttribute(), Editor(GetType(PropertyGridEx.UIFilenameEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public Property OutputLogFilePath() As String
             Get

@@ -235,9 +235,7 @@ Namespace TelriVex
 
             Dim iIndex As Integer
             For iIndex = 0 To p.Count - 1
-                ' Compares references, not contents, so a non-empty Clone never equals its source;
-                ' two empty collections are equal.
-                If Item(iIndex) IsNot p(iIndex) Then
+                If Not Item(iIndex).Equals(p(iIndex)) Then
                     Equals = False
                     Exit Function
                 End If
@@ -263,8 +261,7 @@ Namespace TelriVex
 
             Dim iIndex As Integer
             For iIndex = 0 To p.Count - 1
-                ' Same reference comparison as the Object overload.
-                If Item(iIndex) IsNot p(iIndex) Then
+                If Not Item(iIndex).Equals(p(iIndex)) Then
                     Equals = False
                     Exit Function
                 End If

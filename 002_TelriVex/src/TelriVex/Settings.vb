@@ -47,7 +47,7 @@ Public Class Settings
 
 	''' <summary>
 	''' Set to True by a setter only when the new value differs from the stored one. Only
-	''' SaveSettings and the Changes property clear it.
+	''' SaveSettings, a successful LoadSettings and the Changes property clear it.
 	''' </summary>
 	Private m_Changes As Boolean = False
 	Private myMulticastIPAddress As UInteger = 0
@@ -286,9 +286,9 @@ Public Class Settings
 			DesinationSettings.myUseImageProcessingForAvi = DataStorage.myUseImageProcessingForAvi
 			DesinationSettings.myOpenDefaultAppWhenSavingSettings = DataStorage.myOpenDefaultAppWhenSavingSettings
 			DesinationSettings.myDefaultSupportEmailAddress = DataStorage.myDefaultSupportEmailAddress
-			' After a successful load the destination reports unsaved changes until the next
-			' SaveSettings or until Changes is cleared.
-			DesinationSettings.m_Changes = True
+			' After a successful load the destination holds what the file holds, so it reports no
+			' unsaved changes.
+			DesinationSettings.m_Changes = False
 			DesinationSettings.myUse_ELVIMEX_Enumeration = DataStorage.myUse_ELVIMEX_Enumeration
 			DesinationSettings.myDisplay_GenTL_Layers_from_Device_to_Transport = DataStorage.myDisplay_GenTL_Layers_from_Device_to_Transport
 			DesinationSettings.myEnableMulticasting = DataStorage.myEnableMulticasting

@@ -36,9 +36,6 @@ Partial Public Class TelriVexForm
         myTransportRegistry64 = New TransportRegistry()
         TransportRegistry.LoadSettings(myTransportRegistry64, dataPath & "\Registry_64.xml")
         mySettings.TransportLayerList64 = myTransportRegistry64.TransportLayerList
-        ' Loading marks the settings as changed; only what the user changes from here on is asked
-        ' about on exit.
-        mySettings.Changes = False
 
         ' Log lines of the SDK reach the error window through this appender.
         myErrorStatusForm = New ErrorStatusForm(Me)

@@ -30,6 +30,11 @@ Namespace PropertyGridEx
             If myDocCommentTitle Is Nothing Then myDocCommentTitle = New Label()
             myDocCommentDescription = TryCast(PrivateField("help_description_label"), Label)
             If myDocCommentDescription Is Nothing Then myDocCommentDescription = New Label()
+            ' Mono's grid and its value edit box set their own ContextMenu, which would open instead
+            ' of the ContextMenuStrip the forms give the grid; .NET's grid has none.
+            ContextMenu = Nothing
+            Dim edit As Control = FindChild(Of Control)(Me, "PGTextBox")
+            If edit IsNot Nothing Then edit.ContextMenu = Nothing
         End Sub
 
         ''' <summary>The grid's own tool strip (sort buttons and the rest).</summary>

@@ -420,6 +420,9 @@ Public Class MainFormTests
     Private Function StartLive(model As String) As CCamera
         ClickNode(ModelNode(model))
         Dim camera = CType(Member(form, "SelectedCamera"), CCamera)
+        ' Other tests may have left the simulated camera triggered: it runs free here.
+        camera.GetNode("TriggerSelector").Value = "FrameStart"
+        camera.GetNode("TriggerMode").Value = "Off"
         Click("StartAcquisitionToolStripButton_Click")
         Assert.True(PumpUntil(Function() camera.FramesPerSecond > 0))
         Return camera

@@ -371,6 +371,19 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub ATransportLayerRowAsksToReloadTheHardwareAndYesReloadsIt()
+        ClickNode(CameraNode().Nodes(0).Nodes(0).Nodes(0))
+        Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
+        Dim row = GridRoot(grid).GridItems.Cast(Of GridItem)().SelectMany(Function(c) c.GridItems.Cast(Of GridItem)()).First(Function(g) g.PropertyDescriptor IsNot Nothing AndAlso g.PropertyDescriptor.Name = "EnableAutomaticForceIP")
+        Dim enabled = Not form.mySettings.EnableAutomaticForceIP
+        Dim oldFactory = form.factory
+        Dim shown = AnswerDialogs(Sub() Invoke(row, "SetValue", enabled.ToString(), Nothing), "Yes")
+        Assert.Contains(shown, Function(t) t.StartsWith("Setting change warning!"))
+        Assert.Equal(enabled, form.mySettings.EnableAutomaticForceIP)
+        Assert.True(PumpUntil(Function() form.factory IsNot oldFactory AndAlso Tree.Nodes.Count > 0))
+    End Sub
+
+    <Fact>
     Public Sub AnOutOfRangeDeviceEditWithNoCameraSelectedIsClampedWithAWarning()
         Dim device = CameraNode().Nodes(0)
         ClickNode(device)

@@ -38,7 +38,11 @@ namespace Elvimex_FactoryDotNET
             public Img(int w, int h, int c, int depth) { W = w; H = h; C = c; Depth = depth; D = new ushort[w * h * c]; }
             public int Max { get { return (1 << Depth) - 1; } }
             // 0 = R, 1 = G, 2 = B of a Bayer site.
-            public int SiteColor(int x, int y) { return "RGB".IndexOf(Pattern[(y & 1) * 2 + (x & 1)]); }
+            public int SiteColor(int x, int y)
+            {
+                char c = Pattern[(y & 1) * 2 + (x & 1)];
+                return c == 'R' ? 0 : c == 'G' ? 1 : 2;
+            }
         }
 
         static readonly Dictionary<uint, PixelLayout> layouts = new Dictionary<uint, PixelLayout>();

@@ -5,19 +5,11 @@ Public Class GridTests
 
     ' Runs the job on the main window, created and shown as Program does.
     Private Sub OnMainWindow(job As Action(Of TelriVex.TelriVexForm))
-        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
-            GetType(TelriVex.TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
-        Dim form As New TelriVex.TelriVexForm()
+        Dim form = ShowMainWindow()
         Try
-            AnswerDialogs(Sub()
-                              form.Show()
-                              PumpUntil(Function() CType(Member(form, "CameraTreeView"), TreeView).Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
-                          End Sub, "Yes")
             job(form)
         Finally
-            If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
-            form.Dispose()
+            CloseMainWindow(form)
         End Try
     End Sub
 

@@ -14,23 +14,11 @@ Public Class ImageJobsTests
             File.Delete(f)
         Next
         Directory.CreateDirectory(folder)
-        ' The selection is Shared: a new form starts without one.
-        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
-            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
-        form = New TelriVexForm()
-        AnswerDialogs(Sub()
-                          form.Show()
-                          PumpUntil(Function() Ctl(Of TreeView)("CameraTreeView").Nodes.Count > 0 AndAlso Ctl(Of Timer)("timer4").Enabled)
-                      End Sub, "Yes")
+        form = ShowMainWindow()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each c As CCamera In form.factory.CameraList
-            c.StopImageAcquisition()
-        Next
-        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
-        form.Dispose()
+        CloseMainWindow(form)
         Directory.Delete(folder, True)
     End Sub
 

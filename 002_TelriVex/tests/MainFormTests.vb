@@ -7,28 +7,11 @@ Public Class MainFormTests
     Private ReadOnly form As TelriVexForm
 
     Public Sub New()
-        ' SelectedCamera, the tree's first-selection flag and the closing-down flag are Shared: a
-        ' form starts without them.
-        SetShared("SelectedCamera", Nothing)
-        SetShared("SelectedTreeNodeObject", Nothing)
-        SetShared("ClosingDown", False)
-        form = New TelriVexForm()
-        AnswerDialogs(Sub()
-                          form.Show()
-                          PumpUntil(Function() Tree.Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
-                      End Sub, "Yes")
+        form = ShowMainWindow()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each c As CCamera In form.factory.CameraList
-            c.StopImageAcquisition()
-        Next
-        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
-        form.Dispose()
-    End Sub
-
-    Private Shared Sub SetShared(name As String, value As Object)
-        GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, value)
+        CloseMainWindow(form)
     End Sub
 
     Private Function Ctl(Of T)(name As String) As T
@@ -246,20 +229,13 @@ Public Class MainFormTests
     <Fact>
     Public Sub SettingsDialogChangesAreApplied()
         OpenFirstCamera()
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                Dim dialog = Application.OpenForms.OfType(Of SettingsForm)().FirstOrDefault()
-                If dialog Is Nothing OrElse Not dialog.Visible Then Return
-                timer.Stop()
-                Dim s = CType(Member(dialog, "myCurrentSettingsCopy"), Settings)
-                s.Visibility = Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Beginner
-                s.ShowToolTips = Not s.ShowToolTips
-                dialog.DialogResult = DialogResult.OK
-            End Sub
-        timer.Start()
-        Invoke(form, "SettingsToolStripButton_Click", Nothing, EventArgs.Empty)
-        timer.Dispose()
+        WhileShown(Of SettingsForm)(Sub(dialog)
+                                        Dim s = CType(Member(dialog, "myCurrentSettingsCopy"), Settings)
+                                        s.Visibility = Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Beginner
+                                        s.ShowToolTips = Not s.ShowToolTips
+                                        dialog.DialogResult = DialogResult.OK
+                                    End Sub,
+                                    Sub() Invoke(form, "SettingsToolStripButton_Click", Nothing, EventArgs.Empty))
         Assert.Equal(Elvimex_FactoryWrapper.EConfVisibility.conf_vis_Beginner, form.mySettings.Visibility)
         Assert.Equal("conf_vis_Beginner", Ctl(Of ToolStripComboBox)("VisibilityToolStripComboBox").Text)
         Assert.DoesNotContain(Bag.Properties.Cast(Of PropertySpec)(), Function(p) p.Category.EndsWith("LUT Control"))

@@ -10,16 +10,9 @@ Public Class RecordingTests
     Private ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "RecordingTests_" & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
-        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
-            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
         Directory.CreateDirectory(folder)
-        form = New TelriVexForm()
+        form = ShowMainWindow()
         Dim tree = Ctl(Of TreeView)("CameraTreeView")
-        AnswerDialogs(Sub()
-                          form.Show()
-                          PumpUntil(Function() tree.Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
-                      End Sub, "Yes")
         ' The user clicks the camera in the tree.
         Dim node = tree.Nodes.Cast(Of TreeNode)().First(Function(n) TypeOf n.Tag Is CCamera)
         Dim click As New MouseEventArgs(MouseButtons.Left, 1, node.Bounds.X + 4, node.Bounds.Y + node.Bounds.Height \ 2, 0)
@@ -34,8 +27,7 @@ Public Class RecordingTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        AnswerDialogs(Sub() form.Close(), "No")
-        form.Dispose()
+        CloseMainWindow(form)
         Directory.Delete(folder, True)
     End Sub
 
@@ -60,25 +52,12 @@ Public Class RecordingTests
 
     ' Opens the replay window through its menu item, runs the steps in it, then closes it.
     Private Sub InReplay(steps As Action(Of ReplayForm))
-        Dim failure As Runtime.ExceptionServices.ExceptionDispatchInfo = Nothing, ran = False
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                Dim replay = Application.OpenForms.OfType(Of ReplayForm)().FirstOrDefault()
-                If replay Is Nothing OrElse Not replay.Visible Then Return
-                timer.Stop()
-                ran = True
-                Try
-                    steps(replay)
-                Catch ex As Exception
-                    failure = Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex)
-                End Try
-                replay.Close()
-            End Sub
-        timer.Start()
-        Press("replayRecordedImagesToolStripMenuItem")
-        timer.Dispose()
-        If failure IsNot Nothing Then failure.Throw()
+        Dim ran = False
+        WhileShown(Of ReplayForm)(Sub(replay)
+                                      ran = True
+                                      steps(replay)
+                                  End Sub,
+                                  Sub() Press("replayRecordedImagesToolStripMenuItem"))
         Assert.True(ran)
     End Sub
 
@@ -265,18 +244,11 @@ Public Class RecordingTests
 
     <Fact>
     Public Sub RecordingSettingsItemOpensTheSettingsDialogAndKeepsItsChanges()
-        Dim timer As New Timer With {.Interval = 50}
-        AddHandler timer.Tick,
-            Sub()
-                Dim dialog = Application.OpenForms.OfType(Of SettingsForm)().FirstOrDefault()
-                If dialog Is Nothing OrElse Not dialog.Visible Then Return
-                timer.Stop()
-                CType(Member(dialog, "myCurrentSettingsCopy"), Settings).AsyncImageRecordingCount = 2
-                dialog.DialogResult = DialogResult.OK
-            End Sub
-        timer.Start()
-        Press("changeRecordingSettingsToolStripMenuItem")
-        timer.Dispose()
+        WhileShown(Of SettingsForm)(Sub(dialog)
+                                        CType(Member(dialog, "myCurrentSettingsCopy"), Settings).AsyncImageRecordingCount = 2
+                                        dialog.DialogResult = DialogResult.OK
+                                    End Sub,
+                                    Sub() Press("changeRecordingSettingsToolStripMenuItem"))
         Assert.Equal(2UI, form.mySettings.AsyncImageRecordingCount)
     End Sub
 

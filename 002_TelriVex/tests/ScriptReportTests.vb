@@ -10,22 +10,13 @@ Public Class ScriptReportTests
     Private ReadOnly data As String = Environment.GetEnvironmentVariable("ELVIMEX_SDK_DATA")
 
     Public Sub New()
-        ' SelectedCamera and SelectedTreeNodeObject are Shared: a form starts without them.
-        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
-            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
         If Directory.Exists(dir) Then Directory.Delete(dir, True)
         Directory.CreateDirectory(dir)
-        form = New TelriVexForm()
-        AnswerDialogs(Sub()
-                          form.Show()
-                          PumpUntil(Function() Tree.Nodes.Count > 0 AndAlso Ctl(Of Timer)("timer4").Enabled)
-                      End Sub, "Yes")
+        form = ShowMainWindow()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
-        form.Dispose()
+        CloseMainWindow(form)
     End Sub
 
     Private Function Ctl(Of T)(name As String) As T

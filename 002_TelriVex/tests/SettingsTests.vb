@@ -18,15 +18,8 @@ Public Class SettingsTests
 
     ' The main window, created and shown as Program does, once its startup scan has filled the tree.
     Private Function StartMainWindow() As TelriVex.TelriVexForm
-        For Each name In {"SelectedCamera", "SelectedTreeNodeObject"}
-            GetType(TelriVex.TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
-        Next
-        Dim form As New TelriVex.TelriVexForm()
+        Dim form = ShowMainWindow()
         forms.Add(form)
-        AnswerDialogs(Sub()
-                          form.Show()
-                          PumpUntil(Function() CType(Member(form, "CameraTreeView"), TreeView).Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
-                      End Sub, "Yes")
         Return form
     End Function
 

@@ -46,6 +46,31 @@ Public Module UiTestSupport
         Return shown
     End Function
 
+    ''' <summary>
+    ''' Creates the main window and shows it as Program does, once its startup scan has filled the
+    ''' tree. Its Shared selection and closing-down flag are cleared first, as a new program has them.
+    ''' </summary>
+    Public Function ShowMainWindow() As TelriVexForm
+        For Each name In {"SelectedCamera", "SelectedTreeNodeObject", "ClosingDown"}
+            GetType(TelriVexForm).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, Nothing)
+        Next
+        Dim form As New TelriVexForm()
+        AnswerDialogs(Sub()
+                          form.Show()
+                          PumpUntil(Function() CType(Member(form, "CameraTreeView"), TreeView).Nodes.Count > 0 AndAlso CType(Member(form, "timer4"), Timer).Enabled)
+                      End Sub, "Yes")
+        Return form
+    End Function
+
+    ''' <summary>Stops every camera's acquisition and closes the main window, answering No to saving.</summary>
+    Public Sub CloseMainWindow(form As TelriVexForm)
+        For Each c As CCamera In form.factory.CameraList
+            c.StopImageAcquisition()
+        Next
+        If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
+        form.Dispose()
+    End Sub
+
     ''' <summary>Pumps the message loop until the condition holds or the time runs out.</summary>
     Public Function PumpUntil(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
         Dim until = DateTime.Now.AddSeconds(seconds)

@@ -9,8 +9,12 @@ Public Class SettingsTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In forms
-            If Not f.IsDisposed Then AnswerDialogs(Sub() f.Close(), "No")
-            f.Dispose()
+            If TypeOf f Is TelriVex.TelriVexForm Then
+                CloseMainWindow(CType(f, TelriVex.TelriVexForm))
+            Else
+                If Not f.IsDisposed Then AnswerDialogs(Sub() f.Close(), "No")
+                f.Dispose()
+            End If
         Next
         Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.J_DisableLogging()
         File.Delete(dataPath & "\Settings.xml")

@@ -62,12 +62,16 @@ Public Module UiTestSupport
         Return form
     End Function
 
-    ''' <summary>Stops every camera's acquisition and closes the main window, answering No to saving.</summary>
+    ''' <summary>
+    ''' Stops every camera's acquisition and closes the main window, answering No to saving. Its error
+    ''' window is closed too, which closes the log file that the next window of this process opens.
+    ''' </summary>
     Public Sub CloseMainWindow(form As TelriVexForm)
         For Each c As CCamera In form.factory.CameraList
             c.StopImageAcquisition()
         Next
         If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
+        If Not form.myErrorStatusForm.IsDisposed Then form.myErrorStatusForm.Close()
         form.Dispose()
     End Sub
 

@@ -441,7 +441,7 @@ Public Class ImageJobsTests
     End Sub
 
     <Fact>
-    Public Sub WhiteBalanceTabComesBackWithoutTakingTheShownTab()
+    Public Sub WhiteBalanceTabComesAndGoesWithTheShownTabsPageDrawn()
         Dim tabs = Ctl(Of TabControl)("tabControl1")
         Dim lutTab = Ctl(Of TabPage)("processingTabPage")
         Dim camera = StartLive(Open(2))
@@ -449,6 +449,12 @@ Public Class ImageJobsTests
         tabs.SelectedTab = lutTab
         StartLive(camera)
         Assert.Contains(Ctl(Of TabPage)("WhiteBalanceTabPage"), tabs.TabPages.Cast(Of TabPage)())
+        Assert.Same(lutTab, tabs.SelectedTab)
+        Assert.True(lutTab.Visible)
+
+        ' Stopped while shown, the page goes and the next tab's page is drawn.
+        tabs.SelectedTab = Ctl(Of TabPage)("WhiteBalanceTabPage")
+        Click("StopAcquisitionToolStripButton_Click")
         Assert.Same(lutTab, tabs.SelectedTab)
         Assert.True(lutTab.Visible)
     End Sub

@@ -169,6 +169,15 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub AWriteTheCameraRefusesLeavesTheValueAndIsReported()
+        Dim camera = OpenFirstCamera()
+        Dim mac = camera.GetNode("GevMACAddress").Value
+        Descriptor("GevMACAddress").SetValue(Bag, &H1122334455L)
+        Assert.Equal(mac, camera.GetNode("GevMACAddress").Value)
+        Assert.Contains(ErrorTexts(), Function(t) t.StartsWith("Warning: Exception thrown during write of Value of Node 'GevMACAddress': "))
+    End Sub
+
+    <Fact>
     Public Sub ResetFromTheContextMenuRestoresTheValueTheRowWasBuiltWith()
         Dim camera = OpenFirstCamera()
         Dim grid = Ctl(Of PropertyGrid)("FeaturePropertyGrid")
@@ -504,14 +513,16 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub SelectingTheFrameGrabberWarnsUnderItsCameraOfAWidthTheCameraCannotTake()
+    Public Sub SelectingTheFrameGrabberWarnsUnderItsCameraOfASizeTheCameraCannotTake()
         Dim cxpNode = ModelNode("EVX-CX1300M")
         ClickNode(cxpNode)
         Dim camera = CType(Member(form, "SelectedCamera"), CCamera)
         ClickNode(ModelNode("EVX-GE1300M"))
         Grabber(camera, "Width").Value = Convert.ToInt64(camera.GetNode("Width").Max) + 16
+        Grabber(camera, "Height").Value = Convert.ToInt64(camera.GetNode("Height").Max) + 8
         ClickNode(cxpNode.Nodes(0))
         Assert.Contains(camera.DisplayName & ": Warning: Cannot set camera width to " & Grabber(camera, "Width").Value.ToString() & ".", Warnings())
+        Assert.Contains(camera.DisplayName & ": Warning: Cannot set camera height to " & Grabber(camera, "Height").Value.ToString() & ".", Warnings())
     End Sub
 
 End Class

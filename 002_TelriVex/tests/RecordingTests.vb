@@ -175,7 +175,8 @@ Public Class RecordingTests
         AddHandler clicker.Tick, Sub()
                                      If Not bar.Visible Then Return
                                      clicker.Stop()
-                                     Press("saveProgressToolStripProgressBar")
+                                     ' A mouse click reaches the bar's hosted control.
+                                     Invoke(bar.ProgressBar, "OnClick", EventArgs.Empty)
                                  End Sub
         clicker.Start()
         AnswerDialogs(Sub() Press("saveAsAVIfileToolStripMenuItem"), {}, answerFor:=AddressOf NoPlayer)
@@ -196,7 +197,7 @@ Public Class RecordingTests
                                                   If Not bar.Visible Then Return
                                                   clicker.Stop()
                                                   clickable = PumpUntil(Function() bar.Enabled, 1)
-                                                  If clickable Then bar.PerformClick()
+                                                  If clickable Then Invoke(bar.ProgressBar, "OnClick", EventArgs.Empty)
                                               End Sub
                      clicker.Start()
                      AnswerDialogs(Sub() CType(Member(replay, "toolStripSaveAVIButton"), ToolStripButton).PerformClick(), {}, answerFor:=AddressOf NoPlayer)

@@ -176,7 +176,9 @@ namespace Elvimex_FactoryDotNET
             if (s == null)
             {
                 if (which == "Inc") return isInt ? (object)1L : 0.0;
-                if (isInt) return which == "Min" ? (address.HasValue ? 0L : long.MinValue) : (address.HasValue ? (long)uint.MaxValue : long.MaxValue);
+                // An integer without limits holds a size, count, address or MAC: its range starts at 0.
+                if (isInt) return which == "Min" ? 0L : (address.HasValue ? (long)uint.MaxValue
+                    : Representation == Elvimex_FactoryWrapper.EConfRepresentation.MACAddress ? 0xFFFFFFFFFFFFL : long.MaxValue);
                 return which == "Min" ? double.MinValue : double.MaxValue;
             }
             CNode other = map.Get(s);

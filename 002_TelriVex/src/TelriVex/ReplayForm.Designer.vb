@@ -288,7 +288,7 @@ Partial Class ReplayForm
         VisualTip11.Text = "This progressbar shows the current file save progress"
         VisualTip11.Title = "Save progress"
         Me.visualTipProvider1.SetVisualTip(Me.toolStripSaveProgressBar, VisualTip11)
-        AddHandler Me.toolStripSaveProgressBar.Click, AddressOf Me.toolStripSaveProgressBar_Click
+        AddHandler Me.toolStripSaveProgressBar.ProgressBar.Click, AddressOf Me.toolStripSaveProgressBar_Click
         '
         'pictureBox1
         '

@@ -750,7 +750,7 @@ Partial Public Class TelriVexForm
             If remote_height IsNot Nothing AndAlso local_height IsNot Nothing Then
                 If DirectCast(local_height.Value, Int64) < DirectCast(remote_height.Min, Int64) OrElse DirectCast(local_height.Value, Int64) > DirectCast(remote_height.Max, Int64) Then
 
-                    Dim s As String = String.Format("Warning: Cannot set framegrabber height to {0}.", remote_height.Value.ToString)
+                    Dim s As String = String.Format("Warning: Cannot set camera height to {0}.", local_height.Value.ToString)
                     If myErrorStatusForm IsNot Nothing Then
                         myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Warning, 0, cam.DisplayName, DateTime.UtcNow, s)
                     End If

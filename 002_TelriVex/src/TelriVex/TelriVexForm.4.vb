@@ -578,6 +578,8 @@ Namespace TelriVex
 
                         'Remove the White balance tab
                         tabControl1.TabPages.Remove(WhiteBalanceTabPage)
+                        ' The tab now selected in its place shows its page.
+                        tabControl1.SelectedTab.Show()
 
                     End If
 
@@ -599,6 +601,7 @@ Namespace TelriVex
                 BlueGainTrackBar.Enabled = False
                 AutoWhiteBalanceButton.Enabled = False
                 tabControl1.TabPages.Remove(WhiteBalanceTabPage)
+                tabControl1.SelectedTab.Show()
 
             End If
 

@@ -622,7 +622,7 @@ Partial Class TelriVexForm
         Me.saveProgressToolStripProgressBar.Name = "saveProgressToolStripProgressBar"
         Me.saveProgressToolStripProgressBar.Size = New System.Drawing.Size(100, 16)
         Me.saveProgressToolStripProgressBar.Visible = False
-        AddHandler Me.saveProgressToolStripProgressBar.Click, New System.EventHandler(AddressOf Me.saveProgressToolStripProgressBar_Click)
+        AddHandler Me.saveProgressToolStripProgressBar.ProgressBar.Click, New System.EventHandler(AddressOf Me.saveProgressToolStripProgressBar_Click)
         '
         'splitContainer1
         '

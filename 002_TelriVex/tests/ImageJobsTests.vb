@@ -127,6 +127,7 @@ Public Class ImageJobsTests
         Dim before = camera.TimeStamp
         Click("PauseSnapStripButton_Click")
         Assert.Equal(1UI, camera.AcquisitionCount)
+        Assert.False(Ctl(Of ToolStripButton)("StartAcquisitionToolStripButton").Enabled)
         Assert.True(PumpUntil(Function() Not camera.IsAcquisitionRunning AndAlso camera.TimeStamp <> before))
     End Sub
 
@@ -291,6 +292,11 @@ Public Class ImageJobsTests
         Assert.Equal(top, LutValue(camera.LUT, 0))
         Ctl(Of CheckBox)("EnableLUTcheckBox").Checked = False
         Assert.False(camera.EnableLUT)
+
+        ' After a change to a wider pixel format, the inverted curve spans the new table.
+        camera.GetNode("PixelFormat").Value = "Mono12"
+        Click("InvertLUTButton_Click")
+        Assert.Equal({4095UI, 0UI}, {LutValue(camera.LUT, 0), LutValue(camera.LUT, 4095)})
     End Sub
 
     <Fact>

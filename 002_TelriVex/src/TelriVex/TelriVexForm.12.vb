@@ -389,7 +389,7 @@ Partial Public Class TelriVexForm
                 Dim prevValue As Object = node.Value
                 Dim selectorIndexString As String = ""
                 If Not SelectorValueString.Equals("") Then
-                    selectorIndexString = "[" + SelectorValueString + "]"
+                    selectorIndexString = SelectorValueString
                 End If
 
                 Select Case node.NodeType

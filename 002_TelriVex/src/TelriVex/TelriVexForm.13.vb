@@ -693,7 +693,7 @@ Partial Public Class TelriVexForm
                             End If
                             If local_incoming_pixelformat IsNot Nothing Then
 
-                                Dim f_enumvalue2 As CNode.IEnumValue = local_pixelformat.FindEnumValue(sb.ToString, True)
+                                Dim f_enumvalue2 As CNode.IEnumValue = local_incoming_pixelformat.FindEnumValue(sb.ToString, True)
                                 If f_enumvalue2 IsNot Nothing Then
                                     Try
                                         local_incoming_pixelformat.Value = f_enumvalue2.DisplayName
@@ -763,7 +763,7 @@ Partial Public Class TelriVexForm
                 Dim enumvalue As CNode.IEnumValue = TryCast(local_pixelformat.Value, CNode.IEnumValue)
                 If enumvalue IsNot Nothing Then
                     Dim s As String = enumvalue.Name
-                    Dim err As Elvimex_FactoryWrapper.EFactoryError = Elvimex_FactoryWrapper.J_Image_Get_Compatible_PixelFormat(cam.ItemHandle, s, sb, 512)
+                    Dim err As Elvimex_FactoryWrapper.EFactoryError = Elvimex_FactoryWrapper.J_Image_Get_Compatible_PixelFormat(cam.CameraHandle, s, sb, 512)
                     If err = Elvimex_FactoryWrapper.EFactoryError.Success Then
                         Dim f_enumvalue As CNode.IEnumValue = remote_pixelformat.FindEnumValue(sb.ToString, True)
                         If f_enumvalue IsNot Nothing Then

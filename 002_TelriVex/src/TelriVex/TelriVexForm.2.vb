@@ -25,7 +25,7 @@ Partial Public Class TelriVexForm
     Public mySettings As Settings
 
     Private isScriptRecording As Boolean
-    Private bLastExpanded As Boolean
+    Private bLastExpanded As Nullable(Of Boolean)
 
     Private CameraTreeView As System.Windows.Forms.TreeView
     Private FeaturePropertyGrid As PropertyGridEx.PropertyGridEx
@@ -55,9 +55,8 @@ Partial Public Class TelriVexForm
         Dim bAutomaticallyProbeForCameraLink As Boolean = mySettings.AutomaticallyProbeForCameraLink
 
         mySettings.AutomaticallyProbeForCameraLink = bProbeForCameraLinkDevices
-        ' Enabling StartupTimer schedules the search on the timer's tick rather than running it
-        ' here.
-        Me.StartupTimer.Enabled = True
+        ' The timer's tick handler runs the search here, while the requested probe flag is set.
+        StartupTimer_Tick(Me.StartupTimer, EventArgs.Empty)
         mySettings.AutomaticallyProbeForCameraLink = bAutomaticallyProbeForCameraLink
 
     End Sub

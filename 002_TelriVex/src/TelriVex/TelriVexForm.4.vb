@@ -73,7 +73,7 @@ Namespace TelriVex
                     MessageBox.Show(Me, ErrorStr, "Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                 Case Else
-
+                    ErrorStr = Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.GetFactoryErrorString(openerror)
             End Select
 
             Return ErrorStr
@@ -660,6 +660,7 @@ Namespace TelriVex
                     Next
                     If CamIsOpen Then
                         tabControl1.TabPages.Remove(tabtoremove)
+                        tabtoremove.Dispose()
                     End If
 
                     If myNavigationForm.Visible = True Then

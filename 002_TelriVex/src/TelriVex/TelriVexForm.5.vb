@@ -158,7 +158,7 @@ Partial Public Class TelriVexForm
         If Not (SelectedCamera Is Nothing) Then
             SelectedCamera.SaveLastFrame(snapFilename, mySettings.SaveFileFormat, mySettings.SaveFileEncoderParameter)
         End If
-        If saveFileDialog1.ShowDialog(Me) = DialogResult.OK Then
+        If Not (SelectedCamera Is Nothing) AndAlso saveFileDialog1.ShowDialog(Me) = DialogResult.OK Then
             ' File.Move fails if the target exists, so an earlier file at the chosen name is
             ' deleted first.
             If System.IO.File.Exists(saveFileDialog1.FileName) Then
@@ -413,12 +413,12 @@ Partial Public Class TelriVexForm
 
         Dim ColorInterpolationAlgorithmResult As Elvimex_FactoryWrapper.EColorInterpolationAlgorithm
         Dim ColorInterpolationAlgorithm As Elvimex_FactoryWrapper.EColorInterpolationAlgorithm
-        ' The chosen algorithm is mapped to fit the parallel mode in force before this dialog.
+        ' The chosen algorithm is mapped to fit the parallel mode chosen in this dialog.
         ' Under Default_1 the NN variants become their _Neon forms, under OpenMP_2 the _Neon forms
         ' become plain NN, and Off keeps the choice.
         If (NewSettings.ColorInterpolationAlgorithm <> mySettings.ColorInterpolationAlgorithm) Then
             ColorInterpolationAlgorithm = NewSettings.ColorInterpolationAlgorithm
-            Select Case (mySettings.ParallelProcessingMode)
+            Select Case (NewSettings.ParallelProcessingMode)
                 Case Elvimex_FactoryWrapper.EParallelProcessingMode.Default_1
                     Select Case (NewSettings.ColorInterpolationAlgorithm)
                         Case Elvimex_FactoryWrapper.EColorInterpolationAlgorithm.NN

@@ -438,7 +438,7 @@ Partial Public Class TelriVexForm
                     End If
                 End If
 
-                StartAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
+                StartAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (Not SelectedCamera.IsAcquisitionRunning))
                 PauseSnapStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
                 StopAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
                 SnapToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
@@ -968,6 +968,7 @@ Partial Public Class TelriVexForm
 
             If Not (mRegistryHandle Is Nothing) Then
                 mRegistryHandle.SetValue("FactoryMode", iDoEnable)
+                mRegistryHandle.Close()
             End If
         Catch
         End Try
@@ -993,6 +994,7 @@ Partial Public Class TelriVexForm
                 End If
             Catch
             End Try
+            mRegistryHandle.Close()
         End If
 
         Return bEnableFactorySettings

@@ -193,6 +193,7 @@ Partial Public Class TelriVexForm
                     Me.scriptLastCommand.Text = "Last command: '" & lastcmd.FeatureName.ToString() & "' = '" & lastcmd.FeatureValue.ToString() & "'"
                 End If
             Catch ex As System.IndexOutOfRangeException
+            Catch ex As System.ArgumentOutOfRangeException
             End Try
         Else
             Me.scriptProgressBar.Visible = False

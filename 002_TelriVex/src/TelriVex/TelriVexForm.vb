@@ -103,6 +103,7 @@ Namespace TelriVex
                             e.Property.LastSetWarningOrErrorString = lWarning
                         End If
                     End Try
+                    e.Value = lMin + lInc * ((lValue - lMin) \ lInc)
                     lWarning = "Warning: The new value '" & lValue.ToString() & "' for Node '" & lNode.Name &
                                "' is not using the correct increment value '" & lInc.ToString() &
                                "'! The correct increment value is used instead."

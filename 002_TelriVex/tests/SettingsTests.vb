@@ -120,10 +120,12 @@ Public Class SettingsTests
         Dim saved As New TelriVex.Settings()
         saved.LoggingProperties.EnableLogging = True
         saved.ShowToolTips = False
+        saved.LoggingProperties.FormatString = "=>LOG %d %x: %c : %m%n"
         TelriVex.Settings.SaveSettings(saved, dataPath & "\Settings.xml")
         Dim form = StartMainWindow()
         Assert.True(form.mySettings.LoggingProperties.EnableLogging)
         Assert.False(form.mySettings.ShowToolTips)
+        Assert.Equal("=>LOG %d %x: %c : %m%n", form.mySettings.LoggingProperties.FormatString)
         Assert.Empty(AnswerDialogs(Sub() form.Close(), "No"))
     End Sub
 

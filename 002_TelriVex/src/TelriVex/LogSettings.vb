@@ -7,6 +7,7 @@ Namespace TelriVex
     ''' constructor, Copy, both Equals overloads and the = operator each list all eleven settings
     ''' fields, so a new field has to be added to all six.
     ''' </summary>
+    <TypeConverter(GetType(LogSettingsConverter))> _
     Public Class LogSettings
         Implements ICloneable
 
@@ -172,7 +173,6 @@ Namespace TelriVex
         ''' XmlSerializer creates the object through this constructor before setting each
         ''' XmlAttribute property.
         ''' </summary>
-        <TypeConverter(GetType(LogSettingsConverter))> _
         Public Sub New()
         End Sub
 
@@ -349,7 +349,7 @@ Namespace TelriVex
             End Set
         End Property
 
-        <DefaultValue("=>LOG %d %x: %c : %m%n"), Description("Format string when not using a custom properties file."), DisplayName("Format string"), [ReadOnly](True), XmlAttribute()> _
+        <DefaultValue("LOG %d %x: %c : %m%n"), Description("Format string when not using a custom properties file."), DisplayName("Format string"), [ReadOnly](True), XmlAttribute()> _
         Public Property FormatString() As String
             Get
                 Return m_FormatString

@@ -1,6 +1,6 @@
 ' The Settings dialog and the settings as the main window keeps them: the logging rows, the SDK log
-' file, the load at start, the transport lists, and the reset menus that a right-click on a grid row
-' opens.
+' file, the load at start, the transport lists, the Camera Link device list, and the reset menus that
+' a right-click on a grid row opens.
 Public Class SettingsTests
     Implements IDisposable
 
@@ -147,6 +147,18 @@ Public Class SettingsTests
         Finally
             IO.File.Delete(file)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub CameraLinkDevicesKeepTheirEntriesAndCopiedBaudRate()
+        Dim rates As New TelriVex.CameraLinkBaudRates(New List(Of String) From {"9600", "115200"})
+        Dim settings As New TelriVex.CameraLinkSettings()
+        settings.CamerLinkDevicePropertiesList.Add(New TelriVex.CamerLinkDeviceProperties("COM1", "", False, "9600", "", rates))
+        Assert.True(settings.CamerLinkDevicePropertiesList.Changes)
+        TypeDescriptor.GetProperties(settings)("CamerLinkDevicePropertiesList").SetValue(settings, settings.CamerLinkDevicePropertiesList)
+        Dim device = settings.CamerLinkDevicePropertiesList(0)
+        device.Copy(New TelriVex.CamerLinkDeviceProperties("COM1", "", False, "115200", "", rates))
+        Assert.Equal("115200", device.CurrentBaudRate)
     End Sub
 
     <Fact>

@@ -153,6 +153,10 @@ Public Class CamerLinkDeviceProperties
         Me.m_SupportedBaudRates.Values.Clear()
         If (Not (source.m_SupportedBaudRates Is Nothing)) Then
             Me.m_SupportedBaudRates.Values.AddRange(source.m_SupportedBaudRates.Values)
+            ' Update the selected item
+            If Me.m_SupportedBaudRates.Values.Contains(Me.m_CurrentBaudRate) Then
+                Me.m_SupportedBaudRates.SelectedItem = Me.m_CurrentBaudRate
+            End If
         End If
 
         ' Copy marks the object changed even when every copied value was already equal.

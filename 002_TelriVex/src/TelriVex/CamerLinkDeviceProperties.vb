@@ -13,9 +13,8 @@ Public Class CamerLinkDevicePropertiesCollection : Inherits CollectionBase : Imp
 
     <Browsable(False)> <XmlIgnore()> Public Property Changes() As Boolean
         Get
-            ' Recomputed from the items on every read: True once any item reports changes, and
-            ' False for an empty list.
-            localChanges = False
+            ' True once Add, Remove or Clone has marked the list, or once any item reports
+            ' changes; only the setter clears it.
             For Each dp As CamerLinkDeviceProperties In List
                 If (dp.Changes) Then
                     localChanges = True

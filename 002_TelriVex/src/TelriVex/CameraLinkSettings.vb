@@ -18,9 +18,10 @@ Friend Class CameraLinkSettings
             Return myCamerLinkDevicePropertiesList
         End Get
         Set(ByVal Value As CamerLinkDevicePropertiesCollection)
-            ' The old collection is emptied before it is replaced, and the new one is a clone
-            ' sharing item objects with Value. A Value of Nothing throws after the clear.
-            myCamerLinkDevicePropertiesList.Clear()
+            ' The old collection is emptied before it is replaced, unless it is Value itself, and
+            ' the new one is a clone sharing item objects with Value. A Value of Nothing throws
+            ' after the clear.
+            If Not Value Is myCamerLinkDevicePropertiesList Then myCamerLinkDevicePropertiesList.Clear()
             myCamerLinkDevicePropertiesList = CType(Value.Clone(), CamerLinkDevicePropertiesCollection)
         End Set
     End Property

@@ -150,6 +150,19 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ATransportListAssignedBackKeepsItsEntriesAndAnAddIsAChange()
+        Dim layers As New TelriVex.TransportLayerCollection()
+        layers.Add(New TelriVex.TransportLayer())
+        Assert.True(layers.Changes)
+        Dim settings As New TelriVex.Settings() With {.TransportLayerList32 = layers, .TransportLayerList64 = layers}
+        For Each name In {"TransportLayerList32", "TransportLayerList64"}
+            Dim row = TypeDescriptor.GetProperties(settings)(name)
+            row.SetValue(settings, row.GetValue(settings))
+            Assert.Equal(1, CType(row.GetValue(settings), TelriVex.TransportLayerCollection).Count)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub CameraLinkDevicesKeepTheirEntriesAndCopiedBaudRate()
         Dim rates As New TelriVex.CameraLinkBaudRates(New List(Of String) From {"9600", "115200"})
         Dim settings As New TelriVex.CameraLinkSettings()

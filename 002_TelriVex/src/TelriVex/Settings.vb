@@ -600,6 +600,9 @@ Public Class Settings
 			Return m_bEnableDisplayDuringAcquisition
 		End Get
 		Set(ByVal value As Boolean)
+			If m_bEnableDisplayDuringAcquisition <> value Then
+				m_Changes = True
+			End If
 			m_bEnableDisplayDuringAcquisition = value
 		End Set
 	End Property
@@ -995,6 +998,9 @@ Public Class Settings
 			Return myDisplayNotation
 		End Get
 		Set(ByVal Value As ELocalDisplayNotation)
+			If myDisplayNotation <> Value Then
+				m_Changes = True
+			End If
 			myDisplayNotation = Value
 		End Set
 	End Property
@@ -1326,7 +1332,7 @@ Public Class Settings
 		End Get
 		Set(ByVal Value As TransportLayerCollection)
 			'The ChangesFlag can not be set using this code instead the "Clear" and "Clone" MUST be used instead!
-			myTransportEntryList32.Clear()
+			If Not Value Is myTransportEntryList32 Then myTransportEntryList32.Clear()
 			myTransportEntryList32 = Value.Clone()
 		End Set
 	End Property
@@ -1342,7 +1348,7 @@ Public Class Settings
 		End Get
 		Set(ByVal Value As TransportLayerCollection)
 			'The ChangesFlag can not be set using this code instead the "Clear" and "Clone" MUST be used instead!
-			myTransportEntryList64.Clear()
+			If Not Value Is myTransportEntryList64 Then myTransportEntryList64.Clear()
 			myTransportEntryList64 = Value.Clone()
 		End Set
 	End Property

@@ -118,6 +118,7 @@ Public Class TransportLayer
         Me.m_Path = source.m_Path
         Me.m_TLPrefex = source.m_TLPrefex
         Me.m_bEnabled = source.m_bEnabled
+        Me.m_bCacheLocalXml = source.m_bCacheLocalXml
         ' The flag is set whether or not any value differed.
         localChanges = True
     End Sub

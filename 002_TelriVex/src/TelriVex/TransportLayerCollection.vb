@@ -44,9 +44,8 @@ Namespace TelriVex
         <Browsable(False), XmlIgnore()> _
         Public Property Changes() As Boolean
             Get
-                ' Reading rebuilds the flag from the items alone and overwrites localChanges, so a
-                ' flag set by Add, Remove or Clone is not what this returns.
-                localChanges = False
+                ' True once Add, Remove or Clone has set localChanges, or once any item reports
+                ' changes; only the setter clears it.
                 For Each TL As TransportLayer In List
                     If (TL.Changes = True) Then
                         localChanges = True
@@ -58,7 +57,7 @@ Namespace TelriVex
 
             Set(ByVal Value As Boolean)
                 ' Setting False clears every item's flag, so the next read reports False until an
-                ' item changes again.
+                ' item changes again or an entry is added or removed.
                 For Each TL As TransportLayer In Me.List
                     TL.Changes = Value
                 Next

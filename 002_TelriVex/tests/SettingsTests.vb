@@ -1,6 +1,6 @@
 ' The Settings dialog and the settings as the main window keeps them: the logging rows, the SDK log
-' file, the load at start, the transport lists, and the reset menus that a right-click on a grid row
-' opens.
+' file, the load at start, the transport lists, the Camera Link device list, and the reset menus that
+' a right-click on a grid row opens.
 Public Class SettingsTests
     Implements IDisposable
 
@@ -120,10 +120,12 @@ Public Class SettingsTests
         Dim saved As New TelriVex.Settings()
         saved.LoggingProperties.EnableLogging = True
         saved.ShowToolTips = False
+        saved.LoggingProperties.FormatString = "=>LOG %d %x: %c : %m%n"
         TelriVex.Settings.SaveSettings(saved, dataPath & "\Settings.xml")
         Dim form = StartMainWindow()
         Assert.True(form.mySettings.LoggingProperties.EnableLogging)
         Assert.False(form.mySettings.ShowToolTips)
+        Assert.Equal("=>LOG %d %x: %c : %m%n", form.mySettings.LoggingProperties.FormatString)
         Assert.Empty(AnswerDialogs(Sub() form.Close(), "No"))
     End Sub
 
@@ -145,6 +147,31 @@ Public Class SettingsTests
         Finally
             IO.File.Delete(file)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATransportListAssignedBackKeepsItsEntriesAndAnAddIsAChange()
+        Dim layers As New TelriVex.TransportLayerCollection()
+        layers.Add(New TelriVex.TransportLayer())
+        Assert.True(layers.Changes)
+        Dim settings As New TelriVex.Settings() With {.TransportLayerList32 = layers, .TransportLayerList64 = layers}
+        For Each name In {"TransportLayerList32", "TransportLayerList64"}
+            Dim row = TypeDescriptor.GetProperties(settings)(name)
+            row.SetValue(settings, row.GetValue(settings))
+            Assert.Equal(1, CType(row.GetValue(settings), TelriVex.TransportLayerCollection).Count)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CameraLinkDevicesKeepTheirEntriesAndCopiedBaudRate()
+        Dim rates As New TelriVex.CameraLinkBaudRates(New List(Of String) From {"9600", "115200"})
+        Dim settings As New TelriVex.CameraLinkSettings()
+        settings.CamerLinkDevicePropertiesList.Add(New TelriVex.CamerLinkDeviceProperties("COM1", "", False, "9600", "", rates))
+        Assert.True(settings.CamerLinkDevicePropertiesList.Changes)
+        TypeDescriptor.GetProperties(settings)("CamerLinkDevicePropertiesList").SetValue(settings, settings.CamerLinkDevicePropertiesList)
+        Dim device = settings.CamerLinkDevicePropertiesList(0)
+        device.Copy(New TelriVex.CamerLinkDeviceProperties("COM1", "", False, "115200", "", rates))
+        Assert.Equal("115200", device.CurrentBaudRate)
     End Sub
 
     <Fact>

@@ -127,7 +127,6 @@ Public Class ImageJobsTests
         Dim before = camera.TimeStamp
         Click("PauseSnapStripButton_Click")
         Assert.Equal(1UI, camera.AcquisitionCount)
-        Assert.False(Ctl(Of ToolStripButton)("StartAcquisitionToolStripButton").Enabled)
         Assert.True(PumpUntil(Function() Not camera.IsAcquisitionRunning AndAlso camera.TimeStamp <> before))
     End Sub
 

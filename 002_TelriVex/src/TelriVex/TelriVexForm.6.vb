@@ -438,7 +438,7 @@ Partial Public Class TelriVexForm
                     End If
                 End If
 
-                StartAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (Not SelectedCamera.IsAcquisitionRunning))
+                StartAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
                 PauseSnapStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
                 StopAcquisitionToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))
                 SnapToolStripButton.Enabled = ((SelectedCamera.ConnectionStatus = EDeviceConnectionType.Device_Connected) AndAlso (SelectedCamera.IsAcquisitionRunning))

@@ -409,11 +409,9 @@ Public Partial Class ReplayForm
         toolStrip1.Enabled = True
     End Sub
 
-    ' Copies length bytes from source to destination through a managed buffer.
+    ' Define the Copymemory API in VB.NET (kernel32 exports it as RtlMoveMemory).
+    <DllImport("kernel32.dll", EntryPoint:="RtlMoveMemory")> _
     Private Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInt32)
-        Dim bytes(CInt(length) - 1) As Byte
-        Marshal.Copy(source, bytes, 0, bytes.Length)
-        Marshal.Copy(bytes, 0, destination, bytes.Length)
     End Sub
 
     Private m_CancelAVIFileCreation As Boolean

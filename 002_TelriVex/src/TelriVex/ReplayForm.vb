@@ -541,8 +541,8 @@ Public Partial Class ReplayForm
                         If (Not videoStream Is Nothing) Then
                             toolStripSaveProgressBar.Visible = True
                             ' The toolbar takes clicks again for the progress bar alone, whose
-                            ' click asks to cancel; timer2 would disable the bar and enable the
-                            ' buttons, so it waits until the export has ended.
+                            ' click asks to cancel; timer2 would enable the buttons, so it
+                            ' waits until the export has ended.
                             timer2.Stop()
                             For Each item As ToolStripItem In toolStrip1.Items
                                 item.Enabled = item Is toolStripSaveProgressBar
@@ -748,7 +748,7 @@ EndOfLoop:
         toolStripSaveAllButton.Enabled = Not (timer1.Enabled)
         toolStripSaveAVIButton.Enabled = Not (timer1.Enabled)
 
-        toolStripSaveProgressBar.Enabled = timer1.Enabled
+        toolStripSaveProgressBar.Enabled = Not (timer1.Enabled)
     End Sub
 
     Private Sub ReplayForm_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)

@@ -130,6 +130,7 @@ Public Partial Class ReplayForm
 
         If CurrentIndex = imageList.Count - 1 Then
             CurrentIndex = 0
+            ShowImage(CurrentIndex)
         End If
         timer1.Enabled = True
     End Sub

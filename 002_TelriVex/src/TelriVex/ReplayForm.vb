@@ -488,6 +488,7 @@ Public Partial Class ReplayForm
                         bIsMono8Optimized = True
                     Else
                         toolStrip1.Enabled = True
+                        J_Image_Free(firstImage)
                         Exit Sub
                     End If
                 Else
@@ -495,6 +496,7 @@ Public Partial Class ReplayForm
                                     "Please use a PC with more memory available or reduce the number of recorded images!", _
                                     "AVI-file Creation Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     toolStrip1.Enabled = True
+                    J_Image_Free(firstImage)
                     Exit Sub
                 End If
             End If
@@ -608,6 +610,7 @@ Public Partial Class ReplayForm
                                             Else
                                                 MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                 aviErrorOccurred = True
+                                                J_Image_Free(frameImage)
                                                 Exit For
                                             End If
                                             ' Skips the DIB conversion for frames already written
@@ -617,6 +620,7 @@ Public Partial Class ReplayForm
                                         Catch ex As Exception
                                             System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+ or because the image width is not 4-byte aligned for the 8-bit monochrome bitmap format!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             aviErrorOccurred = True
+                                            J_Image_Free(frameImage)
                                             Exit For
                                         End Try
                                     End If
@@ -660,6 +664,7 @@ Public Partial Class ReplayForm
                                             Else
                                                 MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                 aviErrorOccurred = True
+                                                J_Image_Free(frameImage)
                                                 Exit For
                                             End If
                                         Catch ex As Exception
@@ -669,6 +674,7 @@ Public Partial Class ReplayForm
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             End If
                                             aviErrorOccurred = True
+                                            J_Image_Free(frameImage)
                                             Exit For
                                         End Try
                                     End If
@@ -676,6 +682,7 @@ Public Partial Class ReplayForm
                                     MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" & vbLf & _
                                                                     "This is most likely happening because the number of recorded images exceeds the memory capacity of the PC. Please lower the number of recorded images and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     aviErrorOccurred = True
+                                    J_Image_Free(frameImage)
                                     Exit For
                                 End If
 

@@ -58,7 +58,7 @@ Partial Public Class TelriVexForm
 
         ' The rule sits 5 units above the text area, so it separates the title from the
         ' RichTextBox content.
-        g.DrawLine(New Pen(Color.Black), e.MarginBounds.Left, (e.MarginBounds.Top - 5), e.MarginBounds.Right, e.MarginBounds.Top - 5)
+        g.DrawLine(Pens.Black, e.MarginBounds.Left, (e.MarginBounds.Top - 5), e.MarginBounds.Right, e.MarginBounds.Top - 5)
 
         ' Print each line of the file.
 
@@ -73,6 +73,8 @@ Partial Public Class TelriVexForm
         End If
 
         ' Draw the page and date information below the text.
+        printFont.Dispose()
+        printBrush.Dispose()
         printFont = New Font("Microsoft Sans Serif", 10, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
         printBrush = New SolidBrush(DefaultForeColor)
         ' Interlocked.Increment returns the incremented value, so subtracting one prints the
@@ -82,8 +84,11 @@ Partial Public Class TelriVexForm
         stringFormat.Alignment = StringAlignment.Near
         ' The footer line and text sit in the bottom margin, below the area used by the
         ' RichTextBox content.
-        g.DrawLine(New Pen(Color.Black), e.MarginBounds.Left, e.MarginBounds.Bottom + 2, e.MarginBounds.Right, e.MarginBounds.Bottom + 2)
+        g.DrawLine(Pens.Black, e.MarginBounds.Left, e.MarginBounds.Bottom + 2, e.MarginBounds.Right, e.MarginBounds.Bottom + 2)
         g.DrawString(printString, printFont, printBrush, New Rectangle(e.MarginBounds.Left, e.MarginBounds.Bottom + printFont.Height, e.MarginBounds.Width, printFont.Height), stringFormat)
+        printFont.Dispose()
+        printBrush.Dispose()
+        stringFormat.Dispose()
 
 
     End Sub

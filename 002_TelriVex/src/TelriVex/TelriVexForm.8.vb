@@ -100,10 +100,12 @@ Partial Public Class TelriVexForm
                             If MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" + vbLf + "But since the recorded image are all Mono8 images then it might be possible to save the AVI-file if the Mono8 optimization is enabled!" + vbLf + "Do you want to temporarily enable the Mono8 optimization during the AVI-file creation?", "AVI-file Creation Error!", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                                 optimizeAviFileCreationForMono8 = True
                             Else
+                                Elvimex_FactoryWrapper.J_Image_Free(convertedImageInfo)
                                 Return
                             End If
                         Else
                             MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" + vbLf + "Please use a PC with more memory available or reduce the number of recorded images!", "AVI-file Creation Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Elvimex_FactoryWrapper.J_Image_Free(convertedImageInfo)
                             Return
                         End If
                     End If
@@ -227,11 +229,13 @@ Partial Public Class TelriVexForm
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
+                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
                                                     MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+ or because the image width is not 4-byte aligned for the 8-bit monochrome bitmap format!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     internalError = True
+                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                     Exit For
                                                 End Try
                                                 ' This skips the 32-bit conversion but still passes
@@ -288,6 +292,7 @@ Partial Public Class TelriVexForm
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
+                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
@@ -299,6 +304,7 @@ Partial Public Class TelriVexForm
                                                         MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     End If
                                                     internalError = True
+                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                     Exit For
                                                 End Try
 
@@ -307,6 +313,7 @@ Partial Public Class TelriVexForm
                                         Else
                                             MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" + vbLf + "This is most likely happening because the number of recorded images exceeds the memory capacity of the PC. Please lower the number of recorded images and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             internalError = True
+                                            Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                             Exit For
                                         End If
 NextImage:

@@ -276,9 +276,8 @@ Partial Public Class TelriVexForm
                                             tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
 
                                             sourceInfo.PixelFormat = tempPixelFormat
-                                            ' A frame whose conversion returns an error is not
-                                            ' written, and no message is shown. The loop goes on
-                                            ' with the next frame.
+                                            ' A frame whose conversion returns an error ends the export
+                                            ' with a message, as the other frame errors do.
                                             If eFactoryError = Elvimex_FactoryWrapper.EFactoryError.NoError Then
                                                 Try
                                                     ' The stride is width x 4 bytes, which is always a
@@ -308,6 +307,11 @@ Partial Public Class TelriVexForm
                                                     Exit For
                                                 End Try
 
+                                            Else
+                                                MessageBox.Show(Me, "Unable to convert the image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                                internalError = True
+                                                Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                Exit For
                                             End If
 
                                         Else

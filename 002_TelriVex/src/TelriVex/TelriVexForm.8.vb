@@ -215,6 +215,7 @@ Partial Public Class TelriVexForm
                                                         If avipalette Is Nothing Then
                                                             Dim tempBitmap As Bitmap = New Bitmap(1, 1, PixelFormat.Format8bppIndexed)
                                                             avipalette = tempBitmap.Palette
+                                                            tempBitmap.Dispose()
                                                             For c As Integer = 0 To 255
                                                                 avipalette.Entries(c) = Color.FromArgb(c, c, c)
                                                             Next

@@ -383,12 +383,19 @@ NextImage:
         SettingsToolStripButton_Click(sender, e)
     End Sub
 
+    Private accessKeyTipProvider As Skybound.VisualTips.VisualTipProvider
+
     ''' <summary>
     ''' Shows a long help tip for the toolbar button under the access key, chosen by its Tag string.
-    ''' The Tag must match exactly. A new provider and tip are created on each call.
+    ''' The Tag must match exactly. A new provider and tip are created on each call,
+    ''' and the provider of the call before is disposed.
     ''' </summary>
     Private Sub visualTipProvider1_AccessKeyPressed(ByVal sender As Object, ByVal e As Skybound.VisualTips.VisualTipEventArgs)
         Dim visualTipProvider1 As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
+        If Not accessKeyTipProvider Is Nothing Then
+            accessKeyTipProvider.Dispose()
+        End If
+        accessKeyTipProvider = visualTipProvider1
         Dim vt As Skybound.VisualTips.VisualTip = New Skybound.VisualTips.VisualTip("text", "Title")
 
         visualTipProvider1.ShowAlways = False

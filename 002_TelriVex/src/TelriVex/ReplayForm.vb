@@ -130,6 +130,7 @@ Public Partial Class ReplayForm
 
         If CurrentIndex = imageList.Count - 1 Then
             CurrentIndex = 0
+            ShowImage(CurrentIndex)
         End If
         timer1.Enabled = True
     End Sub
@@ -409,11 +410,9 @@ Public Partial Class ReplayForm
         toolStrip1.Enabled = True
     End Sub
 
-    ' Copies length bytes from source to destination through a managed buffer.
+    ' Define the Copymemory API in VB.NET (kernel32 exports it as RtlMoveMemory).
+    <DllImport("kernel32.dll", EntryPoint:="RtlMoveMemory")> _
     Private Shared Sub CopyMemory(ByVal destination As IntPtr, ByVal source As IntPtr, ByVal length As UInt32)
-        Dim bytes(CInt(length) - 1) As Byte
-        Marshal.Copy(source, bytes, 0, bytes.Length)
-        Marshal.Copy(bytes, 0, destination, bytes.Length)
     End Sub
 
     Private m_CancelAVIFileCreation As Boolean
@@ -489,6 +488,7 @@ Public Partial Class ReplayForm
                         bIsMono8Optimized = True
                     Else
                         toolStrip1.Enabled = True
+                        J_Image_Free(firstImage)
                         Exit Sub
                     End If
                 Else
@@ -496,6 +496,7 @@ Public Partial Class ReplayForm
                                     "Please use a PC with more memory available or reduce the number of recorded images!", _
                                     "AVI-file Creation Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     toolStrip1.Enabled = True
+                    J_Image_Free(firstImage)
                     Exit Sub
                 End If
             End If
@@ -543,8 +544,8 @@ Public Partial Class ReplayForm
                         If (Not videoStream Is Nothing) Then
                             toolStripSaveProgressBar.Visible = True
                             ' The toolbar takes clicks again for the progress bar alone, whose
-                            ' click asks to cancel; timer2 would disable the bar and enable the
-                            ' buttons, so it waits until the export has ended.
+                            ' click asks to cancel; timer2 would enable the buttons, so it
+                            ' waits until the export has ended.
                             timer2.Stop()
                             For Each item As ToolStripItem In toolStrip1.Items
                                 item.Enabled = item Is toolStripSaveProgressBar
@@ -609,6 +610,7 @@ Public Partial Class ReplayForm
                                             Else
                                                 MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                 aviErrorOccurred = True
+                                                J_Image_Free(frameImage)
                                                 Exit For
                                             End If
                                             ' Skips the DIB conversion for frames already written
@@ -618,6 +620,7 @@ Public Partial Class ReplayForm
                                         Catch ex As Exception
                                             System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+ or because the image width is not 4-byte aligned for the 8-bit monochrome bitmap format!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             aviErrorOccurred = True
+                                            J_Image_Free(frameImage)
                                             Exit For
                                         End Try
                                     End If
@@ -661,6 +664,7 @@ Public Partial Class ReplayForm
                                             Else
                                                 MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                 aviErrorOccurred = True
+                                                J_Image_Free(frameImage)
                                                 Exit For
                                             End If
                                         Catch ex As Exception
@@ -670,6 +674,7 @@ Public Partial Class ReplayForm
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             End If
                                             aviErrorOccurred = True
+                                            J_Image_Free(frameImage)
                                             Exit For
                                         End Try
                                     End If
@@ -677,6 +682,7 @@ Public Partial Class ReplayForm
                                     MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" & vbLf & _
                                                                     "This is most likely happening because the number of recorded images exceeds the memory capacity of the PC. Please lower the number of recorded images and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     aviErrorOccurred = True
+                                    J_Image_Free(frameImage)
                                     Exit For
                                 End If
 
@@ -750,7 +756,7 @@ EndOfLoop:
         toolStripSaveAllButton.Enabled = Not (timer1.Enabled)
         toolStripSaveAVIButton.Enabled = Not (timer1.Enabled)
 
-        toolStripSaveProgressBar.Enabled = timer1.Enabled
+        toolStripSaveProgressBar.Enabled = Not (timer1.Enabled)
     End Sub
 
     Private Sub ReplayForm_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)

@@ -100,10 +100,12 @@ Partial Public Class TelriVexForm
                             If MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" + vbLf + "But since the recorded image are all Mono8 images then it might be possible to save the AVI-file if the Mono8 optimization is enabled!" + vbLf + "Do you want to temporarily enable the Mono8 optimization during the AVI-file creation?", "AVI-file Creation Error!", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                                 optimizeAviFileCreationForMono8 = True
                             Else
+                                Elvimex_FactoryWrapper.J_Image_Free(convertedImageInfo)
                                 Return
                             End If
                         Else
                             MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" + vbLf + "Please use a PC with more memory available or reduce the number of recorded images!", "AVI-file Creation Error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                            Elvimex_FactoryWrapper.J_Image_Free(convertedImageInfo)
                             Return
                         End If
                     End If
@@ -213,6 +215,7 @@ Partial Public Class TelriVexForm
                                                         If avipalette Is Nothing Then
                                                             Dim tempBitmap As Bitmap = New Bitmap(1, 1, PixelFormat.Format8bppIndexed)
                                                             avipalette = tempBitmap.Palette
+                                                            tempBitmap.Dispose()
                                                             For c As Integer = 0 To 255
                                                                 avipalette.Entries(c) = Color.FromArgb(c, c, c)
                                                             Next
@@ -227,11 +230,13 @@ Partial Public Class TelriVexForm
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
+                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
                                                     MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+ or because the image width is not 4-byte aligned for the 8-bit monochrome bitmap format!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     internalError = True
+                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                     Exit For
                                                 End Try
                                                 ' This skips the 32-bit conversion but still passes
@@ -272,9 +277,8 @@ Partial Public Class TelriVexForm
                                             tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
 
                                             sourceInfo.PixelFormat = tempPixelFormat
-                                            ' A frame whose conversion returns an error is not
-                                            ' written, and no message is shown. The loop goes on
-                                            ' with the next frame.
+                                            ' A frame whose conversion returns an error ends the export
+                                            ' with a message, as the other frame errors do.
                                             If eFactoryError = Elvimex_FactoryWrapper.EFactoryError.NoError Then
                                                 Try
                                                     ' The stride is width x 4 bytes, which is always a
@@ -288,6 +292,7 @@ Partial Public Class TelriVexForm
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
+                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
@@ -299,14 +304,21 @@ Partial Public Class TelriVexForm
                                                         MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     End If
                                                     internalError = True
+                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                                     Exit For
                                                 End Try
 
+                                            Else
+                                                MessageBox.Show(Me, "Unable to convert the image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                                internalError = True
+                                                Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                Exit For
                                             End If
 
                                         Else
                                             MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" + vbLf + "This is most likely happening because the number of recorded images exceeds the memory capacity of the PC. Please lower the number of recorded images and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             internalError = True
+                                            Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
                                             Exit For
                                         End If
 NextImage:
@@ -371,12 +383,19 @@ NextImage:
         SettingsToolStripButton_Click(sender, e)
     End Sub
 
+    Private accessKeyTipProvider As Skybound.VisualTips.VisualTipProvider
+
     ''' <summary>
     ''' Shows a long help tip for the toolbar button under the access key, chosen by its Tag string.
-    ''' The Tag must match exactly. A new provider and tip are created on each call.
+    ''' The Tag must match exactly. A new provider and tip are created on each call,
+    ''' and the provider of the call before is disposed.
     ''' </summary>
     Private Sub visualTipProvider1_AccessKeyPressed(ByVal sender As Object, ByVal e As Skybound.VisualTips.VisualTipEventArgs)
         Dim visualTipProvider1 As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
+        If Not accessKeyTipProvider Is Nothing Then
+            accessKeyTipProvider.Dispose()
+        End If
+        accessKeyTipProvider = visualTipProvider1
         Dim vt As Skybound.VisualTips.VisualTip = New Skybound.VisualTips.VisualTip("text", "Title")
 
         visualTipProvider1.ShowAlways = False

@@ -597,6 +597,7 @@ Public Partial Class ReplayForm
                                                     ' Replace greyscale color table with our own.
                                                     Dim bm As New System.Drawing.Bitmap(1, 1, System.Drawing.Imaging.PixelFormat.Format8bppIndexed)
                                                     palette = bm.Palette
+                                                    bm.Dispose()
                                                     For index As Integer = 0 To 255
                                                         palette.Entries(index) = System.Drawing.Color.FromArgb(index, index, index)
                                                     Next
@@ -677,6 +678,11 @@ Public Partial Class ReplayForm
                                             J_Image_Free(frameImage)
                                             Exit For
                                         End Try
+                                    Else
+                                        MessageBox.Show(Me, "Unable to convert the image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                                        aviErrorOccurred = True
+                                        J_Image_Free(frameImage)
+                                        Exit For
                                     End If
                                 Else
                                     MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" & vbLf & _

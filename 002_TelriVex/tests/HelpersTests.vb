@@ -17,13 +17,22 @@ Public Class HelpersTests
             first.Bounds = saved
             first.Close()
         End Using
+        ' A form closed minimized keeps its bounds but writes no window state.
+        Using stored = Registry.CurrentUser.OpenSubKey("Software\" & key, True)
+            stored.DeleteValue("WindowState")
+        End Using
+        Dim failures As New List(Of Exception)
+        Dim failed As Threading.ThreadExceptionEventHandler = Sub(s, e) failures.Add(e.Exception)
         Using second As New Form()
             Dim keep As New UIPersistLib.FormPersistence(second, key, UIPersistLib.FormPersistence.RestoreFlags.ClientSizeAndLocation)
+            AddHandler Application.ThreadException, failed
             second.Show()
+            RemoveHandler Application.ThreadException, failed
             Dim restored = second.Bounds
             second.Close()
             Registry.CurrentUser.DeleteSubKeyTree("Software\" & key)
             Assert.Equal(saved, restored)
+            Assert.Empty(failures)
         End Using
     End Sub
 

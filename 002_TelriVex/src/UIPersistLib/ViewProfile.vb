@@ -25,9 +25,11 @@ Public Class ViewProfile
 
     Public Function ReadInt(ByVal fieldName As String) As Integer
         Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey(SubKey)
-        ' The key and value must already exist, and DirectCast requires the value to be stored as
+        ' A key or value never written reads as 0. DirectCast requires the value to be stored as
         ' an Integer. The Integer overload of Write stores it that way.
-        Dim result As Integer = DirectCast(key.GetValue(fieldName), Integer)
+        If key Is Nothing Then Return 0
+        Dim result As Integer = DirectCast(key.GetValue(fieldName, 0), Integer)
+        key.Close()
         Return result
     End Function
 
@@ -37,6 +39,7 @@ Public Class ViewProfile
             Dim key As RegistryKey = Registry.CurrentUser.CreateSubKey(SubKey)
             If key IsNot Nothing Then
                 key.SetValue(fieldName, value)
+                key.Close()
             End If
         Catch ex As Exception
         End Try

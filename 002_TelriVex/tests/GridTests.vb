@@ -72,6 +72,23 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub LUTEditorListTakesOnlyNumbersWithinTheValueRange()
+        OnMainWindow(Sub(form)
+                         SelectFeature(form, 0, "LUTValue")
+                         Dim camera = CType(Member(form, "SelectedCamera"), CCamera)
+                         WhileShown(Of TelriVex.LUTEditorForm)(
+                             Sub(f)
+                                 Invoke(f, "listView1_AfterLabelEdit", Nothing, New LabelEditEventArgs(0, "abc"))
+                                 Invoke(f, "listView1_AfterLabelEdit", Nothing, New LabelEditEventArgs(1, "99999"))
+                                 Invoke(f, "saveAndCloseButton_Click", Nothing, EventArgs.Empty)
+                             End Sub,
+                             Sub() Invoke(form, "WizardToolStripButton_Click", Nothing, EventArgs.Empty))
+                         camera.GetNode("LUTIndex").Value = 1L
+                         Assert.Equal(4095L, Convert.ToInt64(camera.GetNode("LUTValue").Value))
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SoftwareTriggerRowFiresThroughItsPushButton()
         OnMainWindow(Sub(form)
                          Dim grid = SelectFeature(form, 2, "SoftwareTrigger0")

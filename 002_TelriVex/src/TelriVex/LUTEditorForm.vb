@@ -140,10 +140,21 @@ Partial Public Class LUTEditorForm
       Return
     End If
 
+    ' Text that is no number is refused; a number outside the node's range is clamped to it and
+    ' the row shows the clamped value, as drawing does.
+    Dim newY As Integer
+    If Not Int32.TryParse(e.Label, newY) Then
+      e.CancelEdit = True
+      Return
+    End If
+    newY = Math.Min(Math.Max(newY, myValueMin), myValueMax)
+    e.CancelEdit = True
+    Me.listView1.Items(e.Item).Text = newY.ToString()
+
     ' The row position matches the curve point and the array offset, because the list, the curve
     ' and myNewValues are all built in the same order.
-    CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(e.Item), PointPair).Y = Convert.ToDouble(e.Label)
-    myNewValues(e.Item) = Int32.Parse(e.Label)
+    CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(e.Item), PointPair).Y = newY
+    myNewValues(e.Item) = newY
   End Sub
 
 

@@ -931,6 +931,8 @@ Public Class Int64Slider
             innerBrush = New LinearGradientBrush(RectangleF.Inflate(drawRect, -1.0F, -1.0F), Color.LightGray, Color.DarkGray, 0, True)
         End If
         g.FillRectangle(innerBrush, RectangleF.Inflate(drawRect, -1.0F, -1.0F))
+        brush.Dispose()
+        innerBrush.Dispose()
     End Sub
 
     Private Sub DrawTracker(ByVal g As Graphics, ByVal trackerRect As RectangleF)
@@ -942,6 +944,8 @@ Public Class Int64Slider
         Dim innerBrush As LinearGradientBrush = New LinearGradientBrush(RectangleF.Inflate(trackerRect, -1.5F, -1.5F), Color.White, _
             Color.DarkGray, 0, True)
         g.FillEllipse(innerBrush, RectangleF.Inflate(trackerRect, -1.5F, -1.5F))
+        brush.Dispose()
+        innerBrush.Dispose()
         g.SmoothingMode = SmoothingMode.Default
     End Sub
 
@@ -1077,6 +1081,8 @@ Public Class Int64Slider
                 End If
             Next
         End If
+        textBrush.Dispose()
+        Strformat.Dispose()
     End Sub
     ' this method will round of to next multiple of 10, 100, 1000.. based on max N digits..
     Private Function RoundOf(ByVal p As Long) As Long
@@ -1144,7 +1150,8 @@ Public Class Int64Slider
             Next
             g.DrawLine(drawBoldPen, drawRect.Left, drawRect.Top, drawRect.Right, drawRect.Top)
         End If
-
+        drawPen.Dispose()
+        drawBoldPen.Dispose()
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics)
@@ -1281,8 +1288,8 @@ Public Class Int64Slider
                         ElseIf location.Y + Me._trackerSize.Width \ 2 <= Me._indentHeight Then
                             newValue = Me.Maximum - Me.Minimum
                         Else
-                            newValue = CLng(Fix((Me.Height - location.Y + Me._trackerSize.Width \ 2 - Me.mouseStartPos - Me._indentHeight) _
-                                * (Me.Maximum - Me.Minimum) / (Me.Height - 2 * Me._indentHeight) + 0.5))
+                            newValue = CLng(Fix((Me.Height - location.Y + Me.mouseStartPos - Me._trackerSize.Width - Me._indentHeight) _
+                                * (Me.Maximum - Me.Minimum) / (Me.Height - 2 * Me._indentHeight - Me._trackerSize.Width) + 0.5))
                         End If
 
                 End Select
@@ -1292,12 +1299,11 @@ Public Class Int64Slider
                 ' If the calculation above throws, newValue stays 0 and this block still moves
                 ' Value to Minimum.
                 oldValue = _value
-                ' Goes through the Value setter, which clamps to the range.
+                ' Goes through the Value setter, which clamps to the range and raises ValueChanged.
                 Me.Value = Me.Minimum + newValue
                 Me.Refresh()
                 If oldValue <> _value Then
                     Me.OnScroll()
-                    Me.OnValueChanged(Me.Value)
                 End If
             End Try
         End If

@@ -7,7 +7,7 @@ Class Mozilla
     ''' The signature and calling convention must match the MAPISendMail export found by
     ''' GetProcAddress, or the call will not marshal the arguments correctly.
     ''' </summary>
-    <UnmanagedFunctionPointer(CallingConvention.Cdecl)> _
+    <UnmanagedFunctionPointer(CallingConvention.StdCall)> _
     Private Delegate Function MAPISendMail(ByVal sess As IntPtr, ByVal hwnd As IntPtr, ByVal message As MapiMessage, ByVal flg As Int32, ByVal rsv As Int32) As Int32
 
     <DllImportAttribute("kernel32.dll")> _
@@ -36,6 +36,7 @@ Class Mozilla
                 DirectCast(Marshal.GetDelegateForFunctionPointer(pfn, GetType(MAPISendMail)), MAPISendMail)
             Dim iRes As Int32 = fn(sess, hwnd, message, flg, rsv)
             Mozilla.FreeLibrary(hlib)
+            Return iRes
         End If
         Return 0
     End Function

@@ -10,11 +10,11 @@ Public Class ElvimexLog4netAppender
         If m_Form IsNot Nothing Then
 
             Dim logtype As ElvimexLog4netAppender.LogType = ElvimexLog4netAppender.LogType.Info
-            ' Matched by exact level name, so FATAL, DEBUG and custom levels all show as Info.
+            ' Matched by exact level name: FATAL shows as Error; DEBUG and custom levels show as Info.
             Select Case loggingEvent.Level.Name
                 Case "WARN"
                     logtype = ElvimexLog4netAppender.LogType.Warning
-                Case "ERROR"
+                Case "ERROR", "FATAL"
                     logtype = ElvimexLog4netAppender.LogType.Error
             End Select
             Dim Message As String = RenderLoggingEvent(loggingEvent)

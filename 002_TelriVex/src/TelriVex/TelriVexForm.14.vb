@@ -382,9 +382,9 @@ Partial Public Class TelriVexForm
     Public Sub LogMessage(ByVal logtype As ElvimexLog4netAppender.LogType, ByVal strText As String) Implements Elvimex_FactoryDotNET.ILoggingForm.LogMessage
 
         If myErrorStatusForm IsNot Nothing Then
-            ' The camera name comes from the log4net ThreadContext of the thread that logs. The
-            ' time is recorded in UTC.
-            Dim strCameraName As String = log4net.ThreadContext.Properties("CameraName").ToString()
+            ' The camera name comes from the log4net ThreadContext of the thread that logs; a thread
+            ' that set none gives an empty name. The time is recorded in UTC.
+            Dim strCameraName As String = Convert.ToString(log4net.ThreadContext.Properties("CameraName"))
             myErrorStatusForm.AddItem(logtype, 0, strCameraName, DateTime.UtcNow, strText)
         End If
 

@@ -71,7 +71,9 @@ Public Module UiTestSupport
             c.StopImageAcquisition()
         Next
         If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
+        Application.DoEvents()
         If Not form.myErrorStatusForm.IsDisposed Then form.myErrorStatusForm.Close()
+        form.myErrorStatusForm.Dispose()
         form.Dispose()
     End Sub
 

@@ -107,7 +107,7 @@ namespace IPConfig
                 {
                     myCurrentIPConfiguration = (IPConfiguration)regValue;
 
-                    LLACheckBox.Checked = (((myCurrentIPConfiguration) & (IPConfiguration.LLA)) == (IPConfiguration.LLA));
+                    LLACheckBox.Checked = ((myCurrentIPConfiguration & IPConfiguration.LLA) == IPConfiguration.LLA);
                     DHCPCheckBox.Checked = ((myCurrentIPConfiguration & IPConfiguration.DHCP) == IPConfiguration.DHCP);
                     persistentIPCheckBox.Checked = ((myCurrentIPConfiguration & IPConfiguration.PersistentIP) == IPConfiguration.PersistentIP);
                 }
@@ -120,19 +120,19 @@ namespace IPConfig
                     // Swapping it to network order fits IPAddress(long), so 0xC0A80001 shows as
                     // 192.168.0.1. The cast to UInt32 keeps a first octet of 128 or more from
                     // turning into a negative long.
-                    myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                    myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
                     currentIPAddress.Text = myAddress.ToString();
                 }
                 if (mySelectedCamera.ReadRegister(0x0034, ref regValue) == Elvimex_FactoryWrapper.EFactoryError.Success)
                 {
 
-                    myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                    myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
 
                     currentSubnetMask.Text = myAddress.ToString();
                 }
                 if (mySelectedCamera.ReadRegister(0x0044, ref regValue) == Elvimex_FactoryWrapper.EFactoryError.Success)
                 {
-                    myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                    myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
 
                     currentDefaultGateway.Text = myAddress.ToString();
                 }
@@ -144,20 +144,20 @@ namespace IPConfig
                     if (mySelectedCamera.ReadRegister(0x064C, ref regValue) == Elvimex_FactoryWrapper.EFactoryError.Success)
                     {
 
-                        myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                        myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
                         persistentIPAddressControl.Text = myAddress.ToString();
                     }
 
                     if (mySelectedCamera.ReadRegister(0x065C, ref regValue) == Elvimex_FactoryWrapper.EFactoryError.Success)
                     {
 
-                        myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                        myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
                         subnetMaskIPAddressControl.Text = myAddress.ToString();
                     }
                     if (mySelectedCamera.ReadRegister(0x066C, ref regValue) == Elvimex_FactoryWrapper.EFactoryError.Success)
                     {
 
-                        myAddress = new IPAddress((((UInt32)IPAddress.HostToNetworkOrder((int)regValue))) & 0x0FFFFFFFF);
+                        myAddress = new IPAddress((UInt32)IPAddress.HostToNetworkOrder((int)regValue) & 0x0FFFFFFFF);
                         defaultGateWayIPAddressControl.Text = myAddress.ToString();
                     }
                     

@@ -126,7 +126,7 @@ Partial Public Class TelriVexForm
                 If Not NodeCamera Is Nothing Then
                     StatusLabel.Text = "Closing camera"
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NodeCamera.DisplayName, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NodeCamera.DisplayName, DateTime.UtcNow, StatusLabel.Text)
                     End If
                     RemoveHandler NodeCamera.NewConnectionStatusDelegate, AddressOf Me.myLocalNewConnectionStatusFunction
                     RemoveHandler NodeCamera.GEVEventDelegate, AddressOf Me.myLocalNewGEVEventFunction
@@ -142,7 +142,7 @@ Partial Public Class TelriVexForm
 
                     StatusLabel.Text = "Done"
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NodeCamera.DisplayName, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NodeCamera.DisplayName, DateTime.UtcNow, StatusLabel.Text)
                     End If
                 End If
 
@@ -301,7 +301,7 @@ Partial Public Class TelriVexForm
                     ' same device reached through another driver. The open one is closed first so
                     ' the device is never held by two driver objects.
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, SelectedCamera.Name, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, SelectedCamera.Name, DateTime.UtcNow, StatusLabel.Text)
                     End If
                     ' Handlers are removed before Close so that no connection, GEV, node or
                     ' view-window event reaches the form while the device is closing or
@@ -317,7 +317,7 @@ Partial Public Class TelriVexForm
 
                     StatusLabel.Text = "Done"
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, SelectedCamera.Name, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, SelectedCamera.Name, DateTime.UtcNow, StatusLabel.Text)
                     End If
                 End If
 
@@ -334,38 +334,38 @@ Partial Public Class TelriVexForm
 
                 ' Open our selected camera
                 If myErrorStatusForm IsNot Nothing Then
-                    myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
+                    myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
                 End If
 
                 ' ACCESS_DENIED is preset so that when the preferred access mode is value 2, the
                 ' normal Open() is skipped and the fallback Open below runs at once. For any other
                 ' preferred mode, Open() is tried first and its result decides whether the
                 ' fallback runs.
-                OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) 'EFactoryError.ACCESS_DENIED
-                If mySettings.PreferredDeviceAccessMode <> CType(2, Elvimex_FactoryWrapper.EDeviceAccessFlags) Then
+                OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied
+                If mySettings.PreferredDeviceAccessMode <> Elvimex_FactoryWrapper.EDeviceAccessFlags.Monitor Then
                     OpenError = NewSelectedGenericDevice.Open()
                 End If
 
-                If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) Then 'EFactoryError.ACCESS_DENIED
+                If OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied Then
                     ' The fallback uses access flag 2 and runs only after ACCESS_DENIED, whether
                     ' that came back from Open() or was preset above. Any other error is passed on
                     ' unchanged.
-                    OpenError = NewSelectedGenericDevice.Open(CType(2, Elvimex_FactoryWrapper.EDeviceAccessFlags), 0UI)
+                    OpenError = NewSelectedGenericDevice.Open(Elvimex_FactoryWrapper.EDeviceAccessFlags.Monitor, 0UI)
                 End If
 
-                If OpenError <> CType(0, Elvimex_FactoryWrapper.EFactoryError) Then
+                If OpenError <> Elvimex_FactoryWrapper.EFactoryError.FactoryNoError Then
                     Dim ErrorMessage As [String] = ""
                     ' For a device whose CameraID contains "Elvimex_VirtualIF", ACCESS_DENIED is only
                     ' written to the log and status label, with no dialog. Every other error is
                     ' shown through DisplayFactoryError, whose text goes to the log and status
                     ' label.
-                    If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then 'EFactoryError.ACCESS_DENIED
+                    If OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then
                         ErrorMessage = Elvimex_FactoryWrapper.GetFactoryErrorString(OpenError)
                     Else
                         ErrorMessage = DisplayFactoryError(OpenError)
                     End If
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(2, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)
                     End If
                     StatusLabel.Text = ErrorMessage
                     ' The method leaves here before any handler is attached and before
@@ -386,7 +386,7 @@ Partial Public Class TelriVexForm
 
                 StatusLabel.Text = "Done"
                 If myErrorStatusForm IsNot Nothing Then
-                    myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.DisplayName, DateTime.UtcNow, StatusLabel.Text)
+                    myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NewSelectedGenericDevice.DisplayName, DateTime.UtcNow, StatusLabel.Text)
                 End If
 
                 ' Update our CCamera handle.
@@ -406,27 +406,27 @@ Partial Public Class TelriVexForm
                     Cursor.Current = Cursors.WaitCursor
 
                     If (myErrorStatusForm IsNot Nothing) Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
                     End If
 
-                    OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) 'EFactoryError.ACCESS_DENIED
-                    If mySettings.PreferredDeviceAccessMode <> CType(2, Elvimex_FactoryWrapper.EDeviceAccessFlags) Then
+                    OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied
+                    If mySettings.PreferredDeviceAccessMode <> Elvimex_FactoryWrapper.EDeviceAccessFlags.Monitor Then
                         OpenError = NewSelectedGenericDevice.Open()
                     End If
 
-                    If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) Then 'EFactoryError.ACCESS_DENIED
-                        OpenError = NewSelectedGenericDevice.Open(CType(2, Elvimex_FactoryWrapper.EDeviceAccessFlags), 0UI)
+                    If OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied Then
+                        OpenError = NewSelectedGenericDevice.Open(Elvimex_FactoryWrapper.EDeviceAccessFlags.Monitor, 0UI)
                     End If
 
-                    If OpenError <> CType(0, Elvimex_FactoryWrapper.EFactoryError) Then
+                    If OpenError <> Elvimex_FactoryWrapper.EFactoryError.FactoryNoError Then
                         Dim ErrorMessage As [String] = ""
-                        If OpenError = CType(-1005, Elvimex_FactoryWrapper.EFactoryError) AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then 'EFactoryError.ACCESS_DENIED
+                        If OpenError = Elvimex_FactoryWrapper.EFactoryError.Access_Denied AndAlso NewSelectedGenericDevice.CameraID.Contains("Elvimex_VirtualIF") Then
                             ErrorMessage = Elvimex_FactoryWrapper.GetFactoryErrorString(OpenError)
                         Else
                             ErrorMessage = DisplayFactoryError(OpenError)
                         End If
                         If myErrorStatusForm IsNot Nothing Then
-                            myErrorStatusForm.AddItem(CType(2, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)
+                            myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Error, 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, ErrorMessage)
                         End If
                         StatusLabel.Text = ErrorMessage
                         Return False
@@ -439,7 +439,7 @@ Partial Public Class TelriVexForm
                     AddHandler NewSelectedGenericDevice.ViewWindowEventDelegate, AddressOf Me.myLocalViewWindowCallbackFunction
                     StatusLabel.Text = "Done"
                     If myErrorStatusForm IsNot Nothing Then
-                        myErrorStatusForm.AddItem(CType(0, ElvimexLog4netAppender.LogType), 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
+                        myErrorStatusForm.AddItem(ElvimexLog4netAppender.LogType.Info, 0, NewSelectedGenericDevice.Name, DateTime.UtcNow, StatusLabel.Text)
                     End If
                 End If
             End If

@@ -391,7 +391,7 @@ Partial Public Class TelriVexForm
                         ' control whose handle receives the video.
                         If (SelectedCamera.StretchLiveVideo) Then
                             mCurrentTabPage.Controls.Add(New PictureBox())
-                            CType(mCurrentTabPage.Controls(0), PictureBox).Dock = DockStyle.Fill
+                            mCurrentTabPage.Controls(0).Dock = DockStyle.Fill
                         Else
                             mCurrentTabPage.Controls.Add(New Panel())
                             mCurrentTabPage.Controls(0).Dock = DockStyle.Fill

@@ -605,7 +605,7 @@ Partial Public Class TelriVexForm
         If SelectedCamera IsNot Nothing Then
             ' This writes 0 to the register at &HF000, the same write used at the end of
             ' saveInAllUserAreasToolStripMenuItem_Click.
-            Dim res As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError = SelectedCamera.WriteRegister(&HF000, CType(0, UInt32))
+            Dim res As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError = SelectedCamera.WriteRegister(&HF000, 0UI)
 
             If res = Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError.Success Then
                 If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then
@@ -683,7 +683,7 @@ Partial Public Class TelriVexForm
             ' factory-area write happens even when the user-set loop or the node lookup has
             ' already failed.
             Do
-                Dim res As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError = SelectedCamera.WriteRegister(&HF000, CType(0, UInt32))
+                Dim res As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError = SelectedCamera.WriteRegister(&HF000, 0UI)
 
                 If res <> Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError.Success Then
                     If myErrorStatusForm IsNot Nothing AndAlso SelectedCamera IsNot Nothing Then

@@ -487,10 +487,10 @@ Partial Public Class TelriVexForm
 
                 ' Add properites to our propertygrid
                 Dim NodeList As List(Of CNode) = SelectedCamera.GetSubFeatures("Root")
-                Dim intPosition As Integer = 0 'ID per node in the propertygrid (Note: Increase by 1 per node!)
-                Dim charDorder As Char = "a"c 'Order of the class or custom entries
+                Dim level As Integer = 0 'Depth of the node walk, back to 0 after it
+                Dim categoryPrefix As Char = "a"c 'Order of the class or custom entries
 
-                AddNodeListToPropertyBag(NodeList, "root", bag, intPosition, charDorder)
+                AddNodeListToPropertyBag(NodeList, "root", bag, level, categoryPrefix)
 
                 bag.camera = SelectedCamera
 

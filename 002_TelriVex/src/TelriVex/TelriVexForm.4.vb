@@ -339,7 +339,7 @@ Namespace TelriVex
                     If Me.myUseVideoTabPages = True Then
                         'Check if the selected camera is already opened... To avoid duplicates in the TabPages                            
                         Dim CamIsOpen As Boolean = False
-                        Dim tabtoremove As TabPage = Nothing
+                        Dim videoTabPage As TabPage = Nothing
 
                         ' The scan keeps the last tab tagged with this camera. Tabs whose Tag is
                         ' Nothing never match. The same variable then holds the tab to display
@@ -347,47 +347,47 @@ Namespace TelriVex
                         For TabIndex As Integer = 0 To tabControl1.TabPages.Count - 1
                             If CType(tabControl1.TabPages.Item(TabIndex).Tag, CCamera) Is SelectedCamera Then
                                 CamIsOpen = True
-                                tabtoremove = tabControl1.TabPages.Item(TabIndex)
+                                videoTabPage = tabControl1.TabPages.Item(TabIndex)
                             End If
                         Next
 
                         If Not CamIsOpen Then
-                            tabtoremove = New TabPage("Video - " & SelectedCamera.ModelName)
+                            videoTabPage = New TabPage("Video - " & SelectedCamera.ModelName)
 
                             'Add User name if not nothing
                             If Not SelectedCamera.UserName.Equals("") Then
-                                tabtoremove.Text = "Video - " & SelectedCamera.ModelName & " - " & SelectedCamera.UserName
+                                videoTabPage.Text = "Video - " & SelectedCamera.ModelName & " - " & SelectedCamera.UserName
                             End If
 
                             If SelectedCamera.StretchLiveVideo = True Then
                                 'Add a stretch PictureBox
-                                tabtoremove.Controls.Add(New PictureBox())
-                                tabtoremove.Controls.Item(0).Dock = DockStyle.Fill
+                                videoTabPage.Controls.Add(New PictureBox())
+                                videoTabPage.Controls.Item(0).Dock = DockStyle.Fill
                             Else
                                 'Add a scrollable panel
-                                tabtoremove.Controls.Add(New Panel())
-                                tabtoremove.Controls.Item(0).Dock = DockStyle.Fill
-                                DirectCast(tabtoremove.Controls.Item(0), Panel).AutoScroll = True
+                                videoTabPage.Controls.Add(New Panel())
+                                videoTabPage.Controls.Item(0).Dock = DockStyle.Fill
+                                DirectCast(videoTabPage.Controls.Item(0), Panel).AutoScroll = True
 
                                 'Add a child PictureBox in original size
-                                tabtoremove.Controls.Item(0).Controls.Add(New PictureBox())
+                                videoTabPage.Controls.Item(0).Controls.Add(New PictureBox())
                                 ' Without stretching, the child PictureBox is sized to the maximum
                                 ' of the camera's "Width" and "Height" nodes, so the auto-scroll
                                 ' panel can scroll over the full image.
-                                tabtoremove.Controls.Item(0).Controls.Item(0).Width = Convert.ToInt32(SelectedCamera.GetNode("Width").Max)
-                                tabtoremove.Controls.Item(0).Controls.Item(0).Height = Convert.ToInt32(SelectedCamera.GetNode("Height").Max)
+                                videoTabPage.Controls.Item(0).Controls.Item(0).Width = Convert.ToInt32(SelectedCamera.GetNode("Width").Max)
+                                videoTabPage.Controls.Item(0).Controls.Item(0).Height = Convert.ToInt32(SelectedCamera.GetNode("Height").Max)
                             End If
 
                             'Tag the Camera
-                            tabtoremove.Tag = SelectedCamera
+                            videoTabPage.Tag = SelectedCamera
 
-                            tabControl1.TabPages.Add(tabtoremove)
+                            tabControl1.TabPages.Add(videoTabPage)
                         End If
 
                         Dim tempError As EFactoryError = SelectedCamera.StartImageAcquisition( _
                                     True, _
                                     SelectedCamera.AcquisitionBufferCount, _
-                                    tabtoremove.Controls(0).Handle)
+                                    videoTabPage.Controls(0).Handle)
 
                         If tempError <> Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.EFactoryError.Success Then
 
@@ -412,7 +412,7 @@ Namespace TelriVex
                             ' The child window is sized to the tab in stretch mode and to the full
                             ' image maximum otherwise, matching the controls built above.
                             If SelectedCamera.StretchLiveVideo = True Then
-                                myResize = New RECT(0, 0, tabtoremove.Width, tabtoremove.Height)
+                                myResize = New RECT(0, 0, videoTabPage.Width, videoTabPage.Height)
                             Else
                                 myResize = New RECT(0, 0, Convert.ToInt32(SelectedCamera.GetNode("Width").Max), Convert.ToInt32(SelectedCamera.GetNode("Height").Max))
                             End If
@@ -420,7 +420,7 @@ Namespace TelriVex
                             J_Image_ResizeChildWindow(SelectedCamera.WindowHandle, _
                                     myResize)
 
-                            tabControl1.SelectedTab = tabtoremove
+                            tabControl1.SelectedTab = videoTabPage
 
                         End If
 

@@ -24,11 +24,11 @@ Namespace Ralvavan.Windows.Forms
       Dim pspecPropDesc As PropertyBag.PropertySpecDescriptor = TryCast(context.PropertyDescriptor, PropertyBag.PropertySpecDescriptor)
       If Not pspecPropDesc Is Nothing AndAlso Not pspecPropDesc.item Is Nothing Then
         If Not pspecPropDesc.item.Node Is Nothing Then
-          ' Only node types 102 and 108 accept typed text; any other node type makes the cell
+          ' Only Integer and Float nodes accept typed text; any other node type makes the cell
           ' non-editable. Entries without a node, or without a PropertySpecDescriptor, stay
           ' editable.
-          If CInt(pspecPropDesc.item.Node.NodeType) <> 102 _
-           AndAlso CInt(pspecPropDesc.item.Node.NodeType) <> 108 Then
+          If pspecPropDesc.item.Node.NodeType <> Elvimex_FactoryWrapper.EConfNodeType.Integer _
+           AndAlso pspecPropDesc.item.Node.NodeType <> Elvimex_FactoryWrapper.EConfNodeType.Float Then
             Return False
           End If
         End If

@@ -24,7 +24,7 @@ Namespace CheckSubnets
             Dim SubnetBytes As Byte() = New Byte(IPByte.Length - 1) {}
 
             For i As Integer = 0 To IPByte.Length - 1
-                SubnetBytes(i) = CByte(IPByte(i) And SubnetByte(i))
+                SubnetBytes(i) = IPByte(i) And SubnetByte(i)
             Next
 
             ' Four bytes give an IPv4 address, sixteen an IPv6 one.

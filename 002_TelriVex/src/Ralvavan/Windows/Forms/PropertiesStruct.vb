@@ -39,7 +39,7 @@ Namespace Ralvavan.Windows.Forms
     Public Overrides Function ConvertFrom(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
       If TypeOf value Is String Then
         ' Text is returned as is; it is not parsed into the property's type here.
-        Return CType(value, String)
+        Return value
       Else : Return MyBase.ConvertFrom(context, culture, value)
       End If
     End Function

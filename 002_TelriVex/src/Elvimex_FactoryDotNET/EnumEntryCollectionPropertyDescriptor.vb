@@ -37,24 +37,24 @@ Namespace Elvimex_FactoryDotNET
 
         Public Overrides ReadOnly Property DisplayName() As String
             Get
-                Dim customerEnumValue As CNode.IEnumValue = Me.collection(Me.index)
-                Return customerEnumValue.DisplayName
+                Dim enumValue As CNode.IEnumValue = Me.collection(Me.index)
+                Return enumValue.DisplayName
             End Get
 
         End Property
 
         Public Overrides ReadOnly Property Description() As String
             Get
-                Dim customerEnumValue As CNode.IEnumValue = Me.collection(Me.index)
-                Return customerEnumValue.Description
+                Dim enumValue As CNode.IEnumValue = Me.collection(Me.index)
+                Return enumValue.Description
             End Get
         End Property
 
         Public Overrides Function GetValue(ByVal component As Object) As Object
-            Dim customerEnumValue As CNode.IEnumValue = Me.collection(Me.index)
+            Dim enumValue As CNode.IEnumValue = Me.collection(Me.index)
             ' The component argument is ignored; the row's value is always the entry object
             ' itself.
-            Return customerEnumValue
+            Return enumValue
         End Function
 
 

@@ -160,7 +160,7 @@ Partial Public Class TelriVexForm
                     Dim GevControlTimeout As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "GevControlTimeout")
                     Dim GevControlRetryCount As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "GevControlRetryCount")
 
-                    Dim NumberOfFramesToBuffer As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "Manifest Entry Selector")
+                    Dim ManifestEntrySelector As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "Manifest Entry Selector")
                     Dim NumberOfResendsRequested As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "NumberOfResendsRequested")
 
                     Dim EnableWireSharkMode As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "EnableWireSharkMode")
@@ -205,8 +205,8 @@ Partial Public Class TelriVexForm
                         GevControlRetryCount.Value = localDevice.GevControlRetryCount
                     End If
 
-                    If (NumberOfFramesToBuffer IsNot Nothing) Then
-                        NumberOfFramesToBuffer.Value = localDevice.ManifestEntrySelector
+                    If (ManifestEntrySelector IsNot Nothing) Then
+                        ManifestEntrySelector.Value = localDevice.ManifestEntrySelector
                     End If
 
                     If (NumberOfResendsRequested IsNot Nothing) Then
@@ -261,7 +261,7 @@ Partial Public Class TelriVexForm
                     Dim EnablePacketResend As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "EnablePacketResend")
                     Dim PassCorruptFrames As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "PassCorruptFrames")
 
-                    Dim NumberOfFramesToBuffer As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "Manifest Entry Selector")
+                    Dim ManifestEntrySelector As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "Manifest Entry Selector")
                     Dim NumberOfResendsRequested As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "NumberOfResendsRequested")
 
                     Dim EnableWireSharkMode As CNode = Elvimex_FactoryDotNET.CNodeHandler.GetNode(localDevice.ItemHandle, "EnableWireSharkMode")
@@ -293,8 +293,8 @@ Partial Public Class TelriVexForm
 
 
                     camera.ManifestEntrySelector = localDevice.ManifestEntrySelector
-                    If (NumberOfFramesToBuffer IsNot Nothing) Then
-                        NumberOfFramesToBuffer.Value = localDevice.ManifestEntrySelector
+                    If (ManifestEntrySelector IsNot Nothing) Then
+                        ManifestEntrySelector.Value = localDevice.ManifestEntrySelector
                     End If
 
 

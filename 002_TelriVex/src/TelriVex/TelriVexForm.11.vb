@@ -50,7 +50,7 @@ Partial Public Class TelriVexForm
                     If ((myIndex >= 0) AndAlso (myIndex < Me.zedGraphControl1.GraphPane.CurveList(0).Points.Count)) Then
                         ' The plotted point and the camera LUT entry are changed together so the
                         ' graph keeps matching the table.
-                        CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(myIndex), ZedGraph.PointPairBase).Y = Y
+                        Me.zedGraphControl1.GraphPane.CurveList(0).Points(myIndex).Y = Y
                         Me.zedGraphControl1.Refresh()
 
                         Elvimex_FactoryWrapper.J_Image_SetLUTValue(lut, myColorIndex, Convert.ToUInt32(myIndex), Convert.ToUInt32(Y))
@@ -160,7 +160,7 @@ Partial Public Class TelriVexForm
 
                 If ((Me.myLUTMode = 0)) Then
                     If ((myIndex >= 0) AndAlso (myIndex < Me.zedGraphControl1.GraphPane.CurveList(0).Points.Count)) Then
-                        CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(myIndex), ZedGraph.PointPairBase).Y = Y
+                        Me.zedGraphControl1.GraphPane.CurveList(0).Points(myIndex).Y = Y
                         Me.zedGraphControl1.Refresh()
 
                         Elvimex_FactoryWrapper.J_Image_SetLUTValue(lut, myColorIndex, Convert.ToUInt32(myIndex), Convert.ToUInt32(Y))
@@ -199,7 +199,7 @@ Partial Public Class TelriVexForm
                 ' maps to 0. Every channel gets the same curve.
                 ' The new table gives the size: it follows the current pixel format, which may
                 ' differ from the one the camera's table was made for.
-                Elvimex_FactoryWrapper.J_Image_CreateLinearLUT(myNewLUT, myIndex, 0, (CType(myNewLUT.LUTEntries, UInt32) - 1), (CType(myNewLUT.LUTEntries, UInt32) - 1), 0)
+                Elvimex_FactoryWrapper.J_Image_CreateLinearLUT(myNewLUT, myIndex, 0, (myNewLUT.LUTEntries - 1), (myNewLUT.LUTEntries - 1), 0)
             Next
             ' The camera gets the new table before the old one is freed, so it never holds
             ' released memory. After FreeLUT, lut must not be used again.

@@ -166,7 +166,7 @@ Partial Public Class TelriVexForm
         Dim value As String = ""
 
         ' With nothing selected in the grid, the report stays empty apart from the header.
-        Dim selgi As GridItem = CType(NodePropertyGridEx.SelectedGridItem, GridItem)
+        Dim selgi As GridItem = NodePropertyGridEx.SelectedGridItem
         If Not selgi Is Nothing Then
 
             ' Alphabetical view lists only the selected item's siblings, with raw converter text.

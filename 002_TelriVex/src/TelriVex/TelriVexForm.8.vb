@@ -391,20 +391,20 @@ NextImage:
     ''' and the provider of the call before is disposed.
     ''' </summary>
     Private Sub visualTipProvider1_AccessKeyPressed(ByVal sender As Object, ByVal e As Skybound.VisualTips.VisualTipEventArgs)
-        Dim visualTipProvider1 As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
+        Dim tipProvider As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
         If Not accessKeyTipProvider Is Nothing Then
             accessKeyTipProvider.Dispose()
         End If
-        accessKeyTipProvider = visualTipProvider1
+        accessKeyTipProvider = tipProvider
         Dim vt As Skybound.VisualTips.VisualTip = New Skybound.VisualTips.VisualTip("text", "Title")
 
-        visualTipProvider1.ShowAlways = False
-        visualTipProvider1.DisplayAtMousePosition = True
-        visualTipProvider1.DisplayMode = Skybound.VisualTips.VisualTipDisplayMode.FadeImage
-        visualTipProvider1.Animation = Skybound.VisualTips.VisualTipAnimation.Roll
-        visualTipProvider1.Renderer = New Skybound.VisualTips.Rendering.VisualTipOfficeRenderer()
-        visualTipProvider1.Shadow = Skybound.VisualTips.VisualTipShadow.System
-        visualTipProvider1.SetVisualTip(Me, vt)
+        tipProvider.ShowAlways = False
+        tipProvider.DisplayAtMousePosition = True
+        tipProvider.DisplayMode = Skybound.VisualTips.VisualTipDisplayMode.FadeImage
+        tipProvider.Animation = Skybound.VisualTips.VisualTipAnimation.Roll
+        tipProvider.Renderer = New Skybound.VisualTips.Rendering.VisualTipOfficeRenderer()
+        tipProvider.Shadow = Skybound.VisualTips.VisualTipShadow.System
+        tipProvider.SetVisualTip(Me, vt)
 
         ' Every button reaching these checks needs a non-Nothing Tag, because Tag.Equals is called
         ' on it.
@@ -425,7 +425,7 @@ NextImage:
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Start Acquisition"
                 ' A zero-size rectangle at the cursor places the tip at the mouse position.
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Pause/Snap") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.pause
@@ -436,7 +436,7 @@ NextImage:
                            "If the acquisition has been paused then the acqusition inside the camera will be re-started and automatically stopped again when the next image is received" + _
                            vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Pause/Snap"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Stop Acquisition") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.play_stop
@@ -448,7 +448,7 @@ NextImage:
                           vbLf + "- The Stream Channel between the camera and the Control Tool will be closed and all buffers will be de-allocated" + _
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Stop Acquisition"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Save Last Image") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.save
@@ -460,7 +460,7 @@ NextImage:
                           vbLf + "- Bmp: This is the Windows Bitmap format and it only supports 8-bit Monochrome or 24-bit Color" + _
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Save the last acquired image to disk"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             End If
         ElseIf TypeOf (e.Instance) Is ToolStripSplitButton = True Then
             Dim btn As ToolStripSplitButton = CType(e.Instance, ToolStripSplitButton)
@@ -478,7 +478,7 @@ NextImage:
                                           vbLf + vbLf + "It is also possible to 'Replay' the recorded images in a new Video Window. In the Replay Window it will be possible to step back and forth between individual images and to save single frames to disk." + vbLf + vbLf + _
                                           "Press ESC key or click this to close the Help window!"
                 vt.Title = "Start/Stop asynchronous image recording"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             End If
         End If
 

@@ -356,8 +356,7 @@ Partial Public Class TelriVexForm
         PopulateTreeView(aTaggedObject)
         UpdateSearchList()
         Cursor.Current = LastCursor
-        Dim strMsg As String = aTaggedObject.Name
-        StatusLabel.Text = strMsg
+        StatusLabel.Text = aTaggedObject.Name
         UpdateCameraTreeViewCameraNames()
 
     End Sub

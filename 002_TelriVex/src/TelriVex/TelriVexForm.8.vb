@@ -56,8 +56,7 @@ Partial Public Class TelriVexForm
                 ' The first image is processed the same way as every frame so that SizeX and SizeY
                 ' match the final frame size. A rotation can swap width and height, and the AVI
                 ' stream is created with these sizes.
-                Dim convertedImageInfo As Elvimex_FactoryWrapper.ImageInfo = New Elvimex_FactoryWrapper.ImageInfo()
-                convertedImageInfo = CloneImage(imageList.Item(0))
+                Dim convertedImageInfo As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(0))
 
                 If SelectedCamera.EnableLUT AndAlso Not SelectedCamera.LUT.LutR = IntPtr.Zero Then
                     eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(convertedImageInfo, SelectedCamera.LUT)
@@ -176,12 +175,10 @@ Partial Public Class TelriVexForm
                                         ' Every frame is processed in its own ImageInfo, which is
                                         ' freed at NextImage on the normal path.
                                         Dim DIBImage As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageNum))
-                                        Dim tempPixelFormat As Elvimex_FactoryWrapper.EPixelFormatType = DIBImage.PixelFormat
                                         ' The top bit of the pixel format value is cleared so that
                                         ' the Mono8 comparison below tests only the remaining
                                         ' bits.
-                                        tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
-                                        DIBImage.PixelFormat = tempPixelFormat
+                                        DIBImage.PixelFormat = DIBImage.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
                                         If DIBImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 Then
                                             ' In the Mono8 path the frame buffer is wrapped
                                             ' directly as an 8-bit indexed bitmap with stride =
@@ -273,10 +270,8 @@ Partial Public Class TelriVexForm
                                             ' overwrites the previous one, so the frame must be
                                             ' written before the next iteration.
                                             eFactoryError = Elvimex_FactoryWrapper.J_Image_FromRawToDIB(DIBImage, sourceInfo, redGain, greenGain, blueGain)
-                                            tempPixelFormat = sourceInfo.PixelFormat
-                                            tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
 
-                                            sourceInfo.PixelFormat = tempPixelFormat
+                                            sourceInfo.PixelFormat = sourceInfo.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
                                             ' A frame whose conversion returns an error ends the export
                                             ' with a message, as the other frame errors do.
                                             If eFactoryError = Elvimex_FactoryWrapper.EFactoryError.NoError Then

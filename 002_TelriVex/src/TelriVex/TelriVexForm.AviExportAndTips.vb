@@ -56,8 +56,7 @@ Partial Public Class TelriVexForm
                 ' The first image is processed the same way as every frame so that SizeX and SizeY
                 ' match the final frame size. A rotation can swap width and height, and the AVI
                 ' stream is created with these sizes.
-                Dim convertedImageInfo As Elvimex_FactoryWrapper.ImageInfo = New Elvimex_FactoryWrapper.ImageInfo()
-                convertedImageInfo = CloneImage(imageList.Item(0))
+                Dim convertedImageInfo As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(0))
 
                 If SelectedCamera.EnableLUT AndAlso Not SelectedCamera.LUT.LutR = IntPtr.Zero Then
                     eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(convertedImageInfo, SelectedCamera.LUT)
@@ -176,12 +175,10 @@ Partial Public Class TelriVexForm
                                         ' Every frame is processed in its own ImageInfo, which is
                                         ' freed at NextImage on the normal path.
                                         Dim DIBImage As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageNum))
-                                        Dim tempPixelFormat As Elvimex_FactoryWrapper.EPixelFormatType = DIBImage.PixelFormat
                                         ' The top bit of the pixel format value is cleared so that
                                         ' the Mono8 comparison below tests only the remaining
                                         ' bits.
-                                        tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
-                                        DIBImage.PixelFormat = tempPixelFormat
+                                        DIBImage.PixelFormat = DIBImage.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
                                         If DIBImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 Then
                                             ' In the Mono8 path the frame buffer is wrapped
                                             ' directly as an 8-bit indexed bitmap with stride =
@@ -273,10 +270,8 @@ Partial Public Class TelriVexForm
                                             ' overwrites the previous one, so the frame must be
                                             ' written before the next iteration.
                                             eFactoryError = Elvimex_FactoryWrapper.J_Image_FromRawToDIB(DIBImage, sourceInfo, redGain, greenGain, blueGain)
-                                            tempPixelFormat = sourceInfo.PixelFormat
-                                            tempPixelFormat = tempPixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
 
-                                            sourceInfo.PixelFormat = tempPixelFormat
+                                            sourceInfo.PixelFormat = sourceInfo.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
                                             ' A frame whose conversion returns an error ends the export
                                             ' with a message, as the other frame errors do.
                                             If eFactoryError = Elvimex_FactoryWrapper.EFactoryError.NoError Then
@@ -391,20 +386,20 @@ NextImage:
     ''' and the provider of the call before is disposed.
     ''' </summary>
     Private Sub visualTipProvider1_AccessKeyPressed(ByVal sender As Object, ByVal e As Skybound.VisualTips.VisualTipEventArgs)
-        Dim visualTipProvider1 As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
+        Dim tipProvider As Skybound.VisualTips.VisualTipProvider = New Skybound.VisualTips.VisualTipProvider()
         If Not accessKeyTipProvider Is Nothing Then
             accessKeyTipProvider.Dispose()
         End If
-        accessKeyTipProvider = visualTipProvider1
+        accessKeyTipProvider = tipProvider
         Dim vt As Skybound.VisualTips.VisualTip = New Skybound.VisualTips.VisualTip("text", "Title")
 
-        visualTipProvider1.ShowAlways = False
-        visualTipProvider1.DisplayAtMousePosition = True
-        visualTipProvider1.DisplayMode = Skybound.VisualTips.VisualTipDisplayMode.FadeImage
-        visualTipProvider1.Animation = Skybound.VisualTips.VisualTipAnimation.Roll
-        visualTipProvider1.Renderer = New Skybound.VisualTips.Rendering.VisualTipOfficeRenderer()
-        visualTipProvider1.Shadow = Skybound.VisualTips.VisualTipShadow.System
-        visualTipProvider1.SetVisualTip(Me, vt)
+        tipProvider.ShowAlways = False
+        tipProvider.DisplayAtMousePosition = True
+        tipProvider.DisplayMode = Skybound.VisualTips.VisualTipDisplayMode.FadeImage
+        tipProvider.Animation = Skybound.VisualTips.VisualTipAnimation.Roll
+        tipProvider.Renderer = New Skybound.VisualTips.Rendering.VisualTipOfficeRenderer()
+        tipProvider.Shadow = Skybound.VisualTips.VisualTipShadow.System
+        tipProvider.SetVisualTip(Me, vt)
 
         ' Every button reaching these checks needs a non-Nothing Tag, because Tag.Equals is called
         ' on it.
@@ -425,7 +420,7 @@ NextImage:
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Start Acquisition"
                 ' A zero-size rectangle at the cursor places the tip at the mouse position.
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Pause/Snap") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.pause
@@ -436,7 +431,7 @@ NextImage:
                            "If the acquisition has been paused then the acqusition inside the camera will be re-started and automatically stopped again when the next image is received" + _
                            vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Pause/Snap"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Stop Acquisition") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.play_stop
@@ -448,7 +443,7 @@ NextImage:
                           vbLf + "- The Stream Channel between the camera and the Control Tool will be closed and all buffers will be de-allocated" + _
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Stop Acquisition"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             ElseIf btn.Tag.Equals("Save Last Image") Then
                 vt.MaximumWidth = 512
                 vt.TitleImage = Properties.Resources.save
@@ -460,7 +455,7 @@ NextImage:
                           vbLf + "- Bmp: This is the Windows Bitmap format and it only supports 8-bit Monochrome or 24-bit Color" + _
                           vbLf + vbLf + "Click this window to close it!"
                 vt.Title = "Save the last acquired image to disk"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             End If
         ElseIf TypeOf (e.Instance) Is ToolStripSplitButton = True Then
             Dim btn As ToolStripSplitButton = CType(e.Instance, ToolStripSplitButton)
@@ -478,7 +473,7 @@ NextImage:
                                           vbLf + vbLf + "It is also possible to 'Replay' the recorded images in a new Video Window. In the Replay Window it will be possible to step back and forth between individual images and to save single frames to disk." + vbLf + vbLf + _
                                           "Press ESC key or click this to close the Help window!"
                 vt.Title = "Start/Stop asynchronous image recording"
-                visualTipProvider1.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
+                tipProvider.ShowTip(vt, New Rectangle(Control.MousePosition, New Size(0, 0)))
             End If
         End If
 

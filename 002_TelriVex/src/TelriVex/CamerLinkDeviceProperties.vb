@@ -1,158 +1,179 @@
 Imports System.ComponentModel
-Imports System.ComponentModel.Design
-Imports System.Globalization
 Imports System.Xml.Serialization
-Namespace TelriVex
-#Region "class - CamerLinkDevicePropertiesCollection"
-''' <summary>
-''' Shows each device in the list as its own property grid row through ICustomTypeDescriptor, and
-''' tracks whether any device changed.
-''' </summary>
-Public Class CamerLinkDevicePropertiesCollection : Inherits CollectionBase : Implements ICustomTypeDescriptor : Implements ICloneable
-    Private localChanges As Boolean
 
-    <Browsable(False)> <XmlIgnore()> Public Property Changes() As Boolean
+Namespace TelriVex
+''' <summary>
+''' Settings for one serial camera link port. The converter shows the port name as the row text.
+''' Setters raise the Changes flag only when a value actually differs.
+''' </summary>
+<TypeConverter(GetType(CamerLinkDevicePropertiesConverter))> _
+Public Class CamerLinkDeviceProperties
+
+    <Description("Camera Link Port Name."), DisplayName("Port Name"), DefaultValue("")> _
+    Public ReadOnly Property Port() As String
         Get
-            ' True once Add, Remove or Clone has marked the list, or once any item reports
-            ' changes; only the setter clears it.
-            For Each dp As CamerLinkDeviceProperties In List
-                If (dp.Changes) Then
-                    localChanges = True
-                    Exit For
-                End If
-            Next
-            Return localChanges
+            Return m_Port
         End Get
-        Set(ByVal Value As Boolean)
-            ' Pushes the same flag to every item, so setting False clears every item's flag too.
-            For Each dp As CamerLinkDeviceProperties In List
-                dp.Changes = Value
-            Next
-            localChanges = Value
+    End Property
+
+
+    <Description("CLProtocol Short Device Name."), DisplayName("Short Device Name"), DefaultValue("")> _
+    Public ReadOnly Property ShortDeviceID() As String
+        Get
+            Return m_ShortDeviceID
+        End Get
+    End Property
+
+
+    <Description("True if the maximum baud rate will be used to download camera XML file."), DefaultValue(""), DisplayName("Auto Baud")> _
+    Public Property AutoBaud() As Boolean
+        Get
+            Return m_bAutoBaud
+        End Get
+        Set(ByVal value As Boolean)
+            If (m_bAutoBaud <> value) Then
+                localChanges = True
+            End If
+            m_bAutoBaud = value
         End Set
     End Property
 
-    Public Overloads Sub Add(ByVal emp As CamerLinkDeviceProperties)
-        List.Add(emp)
-        localChanges = True
-    End Sub
 
-    Public Overloads Sub Remove(ByVal emp As CamerLinkDeviceProperties)
-        List.Remove(emp)
-        localChanges = True
-    End Sub
-
-    Protected Overrides Sub OnInsert(ByVal index As Integer, ByVal value As Object)
-    End Sub
-
-    Default Public ReadOnly Property Item(ByVal index As Integer) As CamerLinkDeviceProperties
+    <Description("Current baud rate."), Browsable(False), DisplayName("Current baud rate"), DefaultValue("9600")> _
+    Public Property CurrentBaudRate() As String
         Get
-            Return CType(List(index), CamerLinkDeviceProperties)
+            ' Each read overwrites the stored string with the list's current selection, so the
+            ' selection wins over whatever was last set.
+            m_CurrentBaudRate = m_SupportedBaudRates.SelectedItem
+            Return m_CurrentBaudRate
+        End Get
+        Set(ByVal value As String)
+            If (m_CurrentBaudRate <> value) Then
+                localChanges = True
+            End If
+            m_CurrentBaudRate = value
+
+            ' The selection moves only when the value is in the list. For example, setting
+            ' "115200" on a list without it is lost on the next read, which returns the old
+            ' selection.
+            If m_SupportedBaudRates.Values.Contains(m_CurrentBaudRate) Then
+                m_SupportedBaudRates.SelectedItem = m_CurrentBaudRate
+            End If
+        End Set
+    End Property
+
+
+    <Description("CLProtocol Device ID."), DisplayName("Device ID"), DefaultValue("")> _
+    Public ReadOnly Property DeviceID() As String
+        Get
+            Return m_DeviceID
         End Get
     End Property
 
-    Public Function GetClassName() As String Implements ICustomTypeDescriptor.GetClassName
-        Return TypeDescriptor.GetClassName(Me, True)
-    End Function
+    <Description("List of supported baud rates."), DisplayName("Baud rate")> _
+    Public Property SupportedBaudRates() As CameraLinkBaudRates
+        Get
+            Return m_SupportedBaudRates
+        End Get
+        Set(ByVal value As CameraLinkBaudRates)
+            m_SupportedBaudRates = value
 
-    Public Function GetAttributes() As AttributeCollection Implements ICustomTypeDescriptor.GetAttributes
-        Return TypeDescriptor.GetAttributes(Me, True)
-    End Function
-
-    Public Function GetComponentName() As String Implements ICustomTypeDescriptor.GetComponentName
-        Return TypeDescriptor.GetComponentName(Me, True)
-    End Function
-
-    Public Function GetConverter() As TypeConverter Implements ICustomTypeDescriptor.GetConverter
-        Return TypeDescriptor.GetConverter(Me, True)
-    End Function
-
-    Public Function GetDefaultEvent() As EventDescriptor Implements ICustomTypeDescriptor.GetDefaultEvent
-        Return TypeDescriptor.GetDefaultEvent(Me, True)
-    End Function
-
-    Public Function GetDefaultProperty() As PropertyDescriptor Implements ICustomTypeDescriptor.GetDefaultProperty
-        Return TypeDescriptor.GetDefaultProperty(Me, True)
-    End Function
-
-    Public Function GetEditor(ByVal editorBaseType As Type) As Object Implements ICustomTypeDescriptor.GetEditor
-        Return TypeDescriptor.GetEditor(Me, editorBaseType, True)
-    End Function
-
-    Public Function GetEvents(ByVal attributes As Attribute()) As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-        Return TypeDescriptor.GetEvents(Me, attributes, True)
-    End Function
-
-    Public Function GetEvents() As EventDescriptorCollection Implements ICustomTypeDescriptor.GetEvents
-        Return TypeDescriptor.GetEvents(Me, True)
-    End Function
-
-    Public Function GetPropertyOwner(ByVal pd As PropertyDescriptor) As Object Implements ICustomTypeDescriptor.GetPropertyOwner
-        Return Me
-    End Function
+        End Set
+    End Property
 
     ''' <summary>
-    ''' The attribute filter is ignored, so every item is listed.
+    ''' XmlIgnore keeps the edit flag out of the saved settings.
     ''' </summary>
-    Public Function GetProperties(ByVal attributes As Attribute()) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-        Return GetProperties()
-    End Function
+    <XmlIgnore(), Browsable(False)> _
+    Public Property Changes() As Boolean
 
-    Public Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-        Dim pds As PropertyDescriptorCollection = New PropertyDescriptorCollection(Nothing)
+        Get
+            Return localChanges
+        End Get
+        Set(ByVal value As Boolean)
+            localChanges = value
+        End Set
+    End Property
 
-        ' One descriptor per position. For example, three devices give descriptors for indexes 0,
-        ' 1 and 2.
-        For i As Integer = 0 To List.Count - 1
-            Dim cdppcpd As CamerLinkDevicePropertiesCollectionPropertyDescriptor = New CamerLinkDevicePropertiesCollectionPropertyDescriptor(Me, i)
-            pds.Add(cdppcpd)
-        Next
-        Return pds
-    End Function
 
-    ''' <summary>
-    ''' Shallow copy: the new collection holds the same item objects, so editing an item through
-    ''' either collection changes both.
-    ''' </summary>
-    Public Function Clone() As Object Implements ICloneable.Clone
-        Dim copy As CamerLinkDevicePropertiesCollection = New CamerLinkDevicePropertiesCollection
+    Public Sub New()
+        MyBase.New()
+    End Sub
+    Public Sub New(ByVal Port As String, ByVal ShortDeviceID As String, ByVal bAutoBaud As Boolean, ByVal CurrentBaudRate As String, ByVal DeviceID As String, ByVal SupportedBaudRates As CameraLinkBaudRates)
+        Me.m_Port = Port
+        Me.m_ShortDeviceID = ShortDeviceID
+        Me.m_bAutoBaud = bAutoBaud
+        Me.m_CurrentBaudRate = CurrentBaudRate
+        Me.m_DeviceID = DeviceID
+        If (Not (SupportedBaudRates Is Nothing)) Then
 
-        For Each dp As CamerLinkDeviceProperties In List
-            copy.Add(dp)
-        Next
+            ' The rates are copied into this object's own list, so later changes to the argument
+            ' do not reach it.
+            Me.m_SupportedBaudRates.Values.Clear()
+            Me.m_SupportedBaudRates.Values.AddRange(SupportedBaudRates.Values)
 
-        ' A clone always starts marked as changed.
-        copy.localChanges = True
-
-        Return copy
-    End Function
-
-    ''' <summary>
-    ''' Copies item by item by position from ppCollection. It must hold at least as many items as
-    ''' this collection, its extra items are ignored, and this count never changes.
-    ''' </summary>
-    Friend Sub Copy(ByVal ppCollection As CamerLinkDevicePropertiesCollection)
-        Dim x As Integer
-
-        For x = 0 To List.Count - 1
-            Me(x).Copy(ppCollection(x))
-        Next
+            ' Update the selected item
+            If Me.m_SupportedBaudRates.Values.Contains(Me.m_CurrentBaudRate) Then
+                Me.m_SupportedBaudRates.SelectedItem = Me.m_CurrentBaudRate
+            End If
+        End If
     End Sub
 
+    Public Sub New(ByVal source As CamerLinkDeviceProperties)
+        Me.m_Port = source.m_Port
+        Me.m_ShortDeviceID = source.m_ShortDeviceID
+        Me.m_bAutoBaud = source.m_bAutoBaud
+        Me.m_CurrentBaudRate = source.m_CurrentBaudRate
+        Me.m_DeviceID = source.m_DeviceID
+
+        ' A new list is created so the copy never shares its rate list with the source.
+        m_SupportedBaudRates = New CameraLinkBaudRates
+
+        Me.m_SupportedBaudRates.Values.Clear()
+
+        If (Not (source.m_SupportedBaudRates Is Nothing)) Then
+
+            Me.m_SupportedBaudRates.Values.AddRange(source.m_SupportedBaudRates.Values)
+            ' Update the selected item
+            If Me.m_SupportedBaudRates.Values.Contains(Me.m_CurrentBaudRate) Then
+                Me.m_SupportedBaudRates.SelectedItem = Me.m_CurrentBaudRate
+            End If
+
+        End If
+    End Sub
+    Friend Sub Copy(ByVal source As CamerLinkDeviceProperties)
+
+        Me.m_Port = source.m_Port
+        Me.m_ShortDeviceID = source.m_ShortDeviceID
+        Me.m_bAutoBaud = source.m_bAutoBaud
+        Me.m_CurrentBaudRate = source.m_CurrentBaudRate
+        Me.m_DeviceID = source.m_DeviceID
+
+        ' Copy the baud rates when the source has any
+        Me.m_SupportedBaudRates.Values.Clear()
+        If (Not (source.m_SupportedBaudRates Is Nothing)) Then
+            Me.m_SupportedBaudRates.Values.AddRange(source.m_SupportedBaudRates.Values)
+            ' Update the selected item
+            If Me.m_SupportedBaudRates.Values.Contains(Me.m_CurrentBaudRate) Then
+                Me.m_SupportedBaudRates.SelectedItem = Me.m_CurrentBaudRate
+            End If
+        End If
+
+        ' Copy marks the object changed even when every copied value was already equal.
+        localChanges = True
+
+    End Sub
+
+
+    Private m_Port As String = String.Empty
+    Private m_ShortDeviceID As String = String.Empty
+    Private m_bAutoBaud As Boolean = True
+    Private m_CurrentBaudRate As String = "9600"
+    Private m_DeviceID As String = String.Empty
+
+    Private m_SupportedBaudRates As New CameraLinkBaudRates
+
+    Private localChanges As Boolean = False
+
 End Class
-#End Region
-#Region "class - CamerLinkDevicePropertiesCollectionConverter"
-Friend Class CamerLinkDevicePropertiesCollectionConverter : Inherits ExpandableObjectConverter
-
-    Public Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As Object, ByVal destType As Type) As Object
-
-        ' Shows a fixed caption in the grid row instead of the type name. The base class still
-        ' lets the row expand into the items.
-        If (destType Is GetType(String) AndAlso TypeOf value Is CamerLinkDevicePropertiesCollection) Then Return "Available Camera Link Devices"
-
-        Return MyBase.ConvertTo(context, culture, value, destType)
-    End Function
-End Class
-#End Region
-
 End Namespace

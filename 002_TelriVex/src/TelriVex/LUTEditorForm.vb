@@ -153,7 +153,7 @@ Partial Public Class LUTEditorForm
 
     ' The row position matches the curve point and the array offset, because the list, the curve
     ' and myNewValues are all built in the same order.
-    CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(e.Item), PointPair).Y = newY
+    Me.zedGraphControl1.GraphPane.CurveList(0).Points(e.Item).Y = newY
     myNewValues(e.Item) = newY
   End Sub
 
@@ -180,7 +180,7 @@ Partial Public Class LUTEditorForm
     If (ModifierKeys And Keys.Alt) = Keys.Alt AndAlso e.Button = MouseButtons.Left Then
 
       ' Reverse transform the mouse point to get our Y value
-      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(Single.Parse(e.X.ToString()), Single.Parse(e.Y.ToString())), x, y)
+      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(e.X, e.Y), x, y)
       ' Convert.ToInt32 rounds to the nearest whole number, so the cursor snaps to the closest
       ' index and value.
       xInt = Convert.ToInt32(x)
@@ -204,7 +204,7 @@ Partial Public Class LUTEditorForm
       If newIndex >= 0 AndAlso newIndex < Me.zedGraphControl1.GraphPane.CurveList(0).Points.Count Then
 
         ' If so, update its Y value
-        CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(newIndex), PointPair).Y = yInt
+        Me.zedGraphControl1.GraphPane.CurveList(0).Points(newIndex).Y = yInt
         ' Force a redraw
         Me.zedGraphControl1.Refresh()
 
@@ -248,7 +248,7 @@ Partial Public Class LUTEditorForm
     If (ModifierKeys And Keys.Alt) = Keys.Alt Then
 
       ' Reverse transform the mouse point to get our Y value
-      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(Single.Parse(e.X.ToString()), Single.Parse(e.Y.ToString())), hoverX, hoverY)
+      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(e.X, e.Y), hoverX, hoverY)
       hoverXInt = Convert.ToInt32(hoverX)
       hoverYInt = Convert.ToInt32(hoverY)
 
@@ -343,7 +343,7 @@ Partial Public Class LUTEditorForm
       Dim yValue As Double
 
       ' Reverse transform the mouse point to get our Y value
-      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(Single.Parse(e.X.ToString()), Single.Parse(e.Y.ToString())), xValue, yValue)
+      Me.zedGraphControl1.GraphPane.ReverseTransform(New PointF(e.X, e.Y), xValue, yValue)
       Dim x As Integer = Convert.ToInt32(xValue)
       Dim newY As Integer = Convert.ToInt32(yValue)
 
@@ -362,7 +362,7 @@ Partial Public Class LUTEditorForm
       ' Make sure it's in range
       If index >= 0 AndAlso index < Me.zedGraphControl1.GraphPane.CurveList(0).Points.Count Then
         ' If so, update its Y value
-        CType(Me.zedGraphControl1.GraphPane.CurveList(0).Points(index), PointPair).Y = newY
+        Me.zedGraphControl1.GraphPane.CurveList(0).Points(index).Y = newY
 
         ' Force a redraw
         Me.zedGraphControl1.Refresh()

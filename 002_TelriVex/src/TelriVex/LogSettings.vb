@@ -69,7 +69,7 @@ Namespace TelriVex
 
             ' TryCast yields Nothing for any other type, which counts as not equal.
             Dim settings As LogSettings = TryCast(obj, LogSettings)
-            If CType(settings, Object) Is Nothing Then Return False
+            If settings Is Nothing Then Return False
 
             ' Strings use the VB = operator, which treats Nothing and an empty string as equal.
             Return (Me.m_bEnableGenApi = settings.m_bEnableGenApi) AndAlso (Me.m_bEnableGenTL = settings.m_bEnableGenTL) AndAlso _
@@ -81,7 +81,7 @@ Namespace TelriVex
         End Function
 
         Public Overloads Function Equals(ByVal source As LogSettings) As Boolean
-            If CType(source, Object) Is Nothing Then Return False
+            If source Is Nothing Then Return False
 
             Return (Me.m_bEnableGenApi = source.m_bEnableGenApi) AndAlso (Me.m_bEnableGenTL = source.m_bEnableGenTL) AndAlso _
                     (Me.m_bEnableClProtocol = source.m_bEnableClProtocol) AndAlso (Me.m_bEnableUSB = source.m_bEnableUSB) AndAlso _
@@ -98,7 +98,7 @@ Namespace TelriVex
             End If
 
             ' If one is null, but not both, return false.
-            If CType(a, Object) Is Nothing OrElse CType(b, Object) Is Nothing Then
+            If a Is Nothing OrElse b Is Nothing Then
                 Return False
             End If
 

@@ -468,7 +468,7 @@ Public Partial Class ReplayForm
         Dim bIsMono8Optimized As Boolean = mySettings.OptimizeAviFileCreationForMono8
         ' The 32-bit DIB buffer is needed unless the recording is Mono8 and the optimization is
         ' enabled.
-        If (asyncImages(0).PixelFormat <> CType(EPixelType.Mono8, EPixelType)) OrElse (bIsMono8Optimized = False) Then
+        If (asyncImages(0).PixelFormat <> EPixelType.Mono8) OrElse (bIsMono8Optimized = False) Then
             ' Create another buffers for the image conversion
             If (iiDIBprev.ImageBuffer = IntPtr.Zero) Then
                 ' One DIB buffer is allocated from the processed first image and reused for every
@@ -478,7 +478,7 @@ Public Partial Class ReplayForm
             If (iiDIBprev.ImageBuffer = IntPtr.Zero) Then
                 ' Was not able to malloc the iiDIBprev buffer to hold the bitmap image, possibly due to the PC running 
                 ' out of memory because the amount of memory required is more than the amount of free physical memory in the PC
-                If (asyncImages(0).PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                If (asyncImages(0).PixelFormat = EPixelType.Mono8) Then
                     If MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" & vbLf & _
                                        "But since the recorded image are all Mono8 images then it might be possible to save the AVI-file if the Mono8 optimization is enabled!" & vbLf & _
                                        "Do you want to temporarily enable the Mono8 optimization during the AVI-file creation?", _
@@ -521,7 +521,7 @@ Public Partial Class ReplayForm
                 If (Not asyncImages Is Nothing) AndAlso (asyncImages.Count > 0) Then
                     ' Calculate frame rate (round to nearest integer value)
                     Dim bitdepthFormat As System.Drawing.Imaging.PixelFormat = System.Drawing.Imaging.PixelFormat.Format32bppArgb
-                    If (bIsMono8Optimized = True) AndAlso (asyncImages(0).PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                    If (bIsMono8Optimized = True) AndAlso (asyncImages(0).PixelFormat = EPixelType.Mono8) Then
                         bitdepthFormat = System.Drawing.Imaging.PixelFormat.Format8bppIndexed
                         ' The optimized stream uses 1 byte per pixel. The 4-byte estimate above
                         ' would otherwise be passed to AddVideoStream.
@@ -563,7 +563,7 @@ Public Partial Class ReplayForm
                                 Dim frameImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
                                 frameImage = Me.CloneImage(asyncImages(imageIndex))
 
-                                If (frameImage.PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                                If (frameImage.PixelFormat = EPixelType.Mono8) Then
                                     If (bIsMono8Optimized = True) Then
                                         Try
                                             ' Since the pixel format is Mono8 this means that we can just dump the raw buffer into the AVI-stream - without having to convert the image to a DIB.
@@ -669,7 +669,7 @@ Public Partial Class ReplayForm
                                                 Exit For
                                             End If
                                         Catch ex As Exception
-                                            If (iiClone.PixelFormat = CType(EPixelType.Mono8, EPixelType)) AndAlso (bIsMono8Optimized = False) Then
+                                            If (iiClone.PixelFormat = EPixelType.Mono8) AndAlso (bIsMono8Optimized = False) Then
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+. Please try to enable the Mono8 optimization and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             Else
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)

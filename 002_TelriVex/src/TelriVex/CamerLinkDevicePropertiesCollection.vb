@@ -104,8 +104,7 @@ Public Class CamerLinkDevicePropertiesCollection : Inherits CollectionBase : Imp
         ' One descriptor per position. For example, three devices give descriptors for indexes 0,
         ' 1 and 2.
         For i As Integer = 0 To List.Count - 1
-            Dim cdppcpd As CamerLinkDevicePropertiesCollectionPropertyDescriptor = New CamerLinkDevicePropertiesCollectionPropertyDescriptor(Me, i)
-            pds.Add(cdppcpd)
+            pds.Add(New CamerLinkDevicePropertiesCollectionPropertyDescriptor(Me, i))
         Next
         Return pds
     End Function

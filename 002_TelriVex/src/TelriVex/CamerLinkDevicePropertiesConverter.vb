@@ -12,8 +12,7 @@ Friend Class CamerLinkDevicePropertiesConverter
     Public Overrides Function ConvertTo(ByVal context As ITypeDescriptorContext, ByVal culture As CultureInfo, ByVal value As Object, ByVal destType As Type) As Object
         If destType Is GetType(String) AndAlso TypeOf value Is CamerLinkDeviceProperties Then
             ' Return the port name as the text for the property
-            Dim clProp As CamerLinkDeviceProperties = CType(value, CamerLinkDeviceProperties)
-            Return clProp.Port
+            Return CType(value, CamerLinkDeviceProperties).Port
         End If
 
         Return MyBase.ConvertTo(context, culture, value, destType)

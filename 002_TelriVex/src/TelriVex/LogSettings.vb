@@ -389,7 +389,6 @@ Namespace TelriVex
 
                 ' Any LogSettings yields the same text, whatever its values.
                 If TypeOf value Is LogSettings Then
-                    Dim logSet As LogSettings = CType(value, LogSettings)
                     Return "Logging Properties"
                 End If
 

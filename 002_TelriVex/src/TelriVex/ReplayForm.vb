@@ -371,8 +371,7 @@ Public Partial Class ReplayForm
 
             For imageIndex = 0 To imageList.Count - 1
                 toolStripSaveProgressBar.Value = imageIndex
-                Dim sourceImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-                sourceImage = Me.CloneImage(imageList.Item(imageIndex))
+                Dim sourceImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageIndex))
                 If (myCamera.EnableLUT) AndAlso (Not myCamera.LUT.LutR = IntPtr.Zero) Then
                     J_Image_LUT(sourceImage, myCamera.LUT)
                 End If
@@ -437,8 +436,7 @@ Public Partial Class ReplayForm
         Dim iiDIBprev As New Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo()
         iiDIBprev.ImageBuffer = IntPtr.Zero
 
-        Dim firstImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-        firstImage = Me.CloneImage(asyncImages(0))
+        Dim firstImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(asyncImages(0))
 
         If (myCamera.EnableLUT) AndAlso (Not myCamera.LUT.LutR = IntPtr.Zero) Then
             status = J_Image_LUT(firstImage, myCamera.LUT)
@@ -560,8 +558,7 @@ Public Partial Class ReplayForm
                             ' save each image to stream one by one.
                             For imageIndex = 0 To myCamera.TotalAsyncImagesRecordedCount - 1
                                 toolStripSaveProgressBar.Value = imageIndex
-                                Dim frameImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-                                frameImage = Me.CloneImage(asyncImages(imageIndex))
+                                Dim frameImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(asyncImages(imageIndex))
 
                                 If (frameImage.PixelFormat = EPixelType.Mono8) Then
                                     If (bIsMono8Optimized = True) Then

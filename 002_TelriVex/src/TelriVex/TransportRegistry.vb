@@ -44,8 +44,7 @@ Public Class TransportRegistry
             ' parse error, so a failed load leaves the destination unchanged.
             fs = New FileStream(Filename, FileMode.Open)
             ' Loads the XML file in an instance of the TransportRegistry class
-            Dim readctrl As Object = x.Deserialize(fs)
-            Tempreg = DirectCast(readctrl, TransportRegistry)
+            Tempreg = DirectCast(x.Deserialize(fs), TransportRegistry)
             ' The destination is changed only after Deserialize has succeeded. Changes is not
             ' reset by a load.
             DesinationSettings.myTransportEntryList.Clear()

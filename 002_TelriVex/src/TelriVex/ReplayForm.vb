@@ -145,7 +145,7 @@ Public Partial Class ReplayForm
         Dim clonedImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
         clonedImage.ImageBuffer = IntPtr.Zero
         Dim Status As EFactoryError = J_Image_Malloc(originalImage, clonedImage, 0)
-        If (Status = 0) Then
+        If (Status = EFactoryError.NoError) Then
             CopyMemory(clonedImage.ImageBuffer, originalImage.ImageBuffer, originalImage.ImageSize)
         End If
         Return clonedImage

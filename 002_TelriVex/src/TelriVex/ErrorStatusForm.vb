@@ -83,7 +83,7 @@ Public Class ErrorStatusForm
             ' so each target is free before it is filled.
             File.Delete(LastFileName)
             Dim i As Integer
-            For i = NumberOfFiles - 1 To 1 + 1 Step -1
+            For i = NumberOfFiles - 1 To 2 Step -1
                 Dim CurrentFileName As String
                 CurrentFileName = String.Format(NamingFormat, i - 1)
                 LastFileName = String.Format(NamingFormat, i)

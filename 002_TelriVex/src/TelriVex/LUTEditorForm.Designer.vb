@@ -28,7 +28,7 @@ Partial Class LUTEditorForm
     Me.tabPage1 = New System.Windows.Forms.TabPage()
     Me.tabPage2 = New System.Windows.Forms.TabPage()
     Me.toolTip1 = New System.Windows.Forms.ToolTip(Me.components)
-    Me.cancelButton = New System.Windows.Forms.Button()
+    Me.cancelButton1 = New System.Windows.Forms.Button()
     Me.linearButton = New System.Windows.Forms.Button()
     Me.resetButton = New System.Windows.Forms.Button()
     Me.saveScriptButton = New System.Windows.Forms.Button()
@@ -144,17 +144,17 @@ Partial Class LUTEditorForm
     Me.tabPage2.Text = "Table"
     Me.tabPage2.UseVisualStyleBackColor = True
     '
-    'cancelButton
+    'cancelButton1
     '
-    Me.cancelButton.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-    Me.cancelButton.DialogResult = System.Windows.Forms.DialogResult.Cancel
-    Me.cancelButton.Location = New System.Drawing.Point(677, 575)
-    Me.cancelButton.Name = "cancelButton"
-    Me.cancelButton.Size = New System.Drawing.Size(75, 33)
-    Me.cancelButton.TabIndex = 6
-    Me.cancelButton.Text = "Cancel"
-    Me.toolTip1.SetToolTip(Me.cancelButton, "Cancel the LUT edit without any changes")
-    Me.cancelButton.UseVisualStyleBackColor = True
+    Me.cancelButton1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+    Me.cancelButton1.DialogResult = System.Windows.Forms.DialogResult.Cancel
+    Me.cancelButton1.Location = New System.Drawing.Point(677, 575)
+    Me.cancelButton1.Name = "cancelButton1"
+    Me.cancelButton1.Size = New System.Drawing.Size(75, 33)
+    Me.cancelButton1.TabIndex = 6
+    Me.cancelButton1.Text = "Cancel"
+    Me.toolTip1.SetToolTip(Me.cancelButton1, "Cancel the LUT edit without any changes")
+    Me.cancelButton1.UseVisualStyleBackColor = True
     '
     'linearButton
     '
@@ -211,7 +211,7 @@ Partial Class LUTEditorForm
     Me.Controls.Add(Me.resetButton)
     Me.Controls.Add(Me.linearButton)
     Me.Controls.Add(Me.saveScriptButton)
-    Me.Controls.Add(Me.cancelButton)
+    Me.Controls.Add(Me.cancelButton1)
     Me.Controls.Add(Me.tabControl1)
     Me.Controls.Add(Me.saveAndCloseButton)
     Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -234,7 +234,7 @@ Partial Class LUTEditorForm
   Private tabPage1 As System.Windows.Forms.TabPage
   Private tabPage2 As System.Windows.Forms.TabPage
   Private toolTip1 As System.Windows.Forms.ToolTip
-  Private cancelButton As System.Windows.Forms.Button
+  Private cancelButton1 As System.Windows.Forms.Button
   Private saveScriptButton As System.Windows.Forms.Button
   Private scriptSaveFileDialog As System.Windows.Forms.SaveFileDialog
   Private linearButton As System.Windows.Forms.Button

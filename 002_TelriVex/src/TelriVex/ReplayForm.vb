@@ -145,7 +145,7 @@ Public Partial Class ReplayForm
         Dim clonedImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
         clonedImage.ImageBuffer = IntPtr.Zero
         Dim Status As EFactoryError = J_Image_Malloc(originalImage, clonedImage, 0)
-        If (Status = 0) Then
+        If (Status = EFactoryError.NoError) Then
             CopyMemory(clonedImage.ImageBuffer, originalImage.ImageBuffer, originalImage.ImageSize)
         End If
         Return clonedImage
@@ -371,8 +371,7 @@ Public Partial Class ReplayForm
 
             For imageIndex = 0 To imageList.Count - 1
                 toolStripSaveProgressBar.Value = imageIndex
-                Dim sourceImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-                sourceImage = Me.CloneImage(imageList.Item(imageIndex))
+                Dim sourceImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageIndex))
                 If (myCamera.EnableLUT) AndAlso (Not myCamera.LUT.LutR = IntPtr.Zero) Then
                     J_Image_LUT(sourceImage, myCamera.LUT)
                 End If
@@ -437,8 +436,7 @@ Public Partial Class ReplayForm
         Dim iiDIBprev As New Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo()
         iiDIBprev.ImageBuffer = IntPtr.Zero
 
-        Dim firstImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-        firstImage = Me.CloneImage(asyncImages(0))
+        Dim firstImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(asyncImages(0))
 
         If (myCamera.EnableLUT) AndAlso (Not myCamera.LUT.LutR = IntPtr.Zero) Then
             status = J_Image_LUT(firstImage, myCamera.LUT)
@@ -468,7 +466,7 @@ Public Partial Class ReplayForm
         Dim bIsMono8Optimized As Boolean = mySettings.OptimizeAviFileCreationForMono8
         ' The 32-bit DIB buffer is needed unless the recording is Mono8 and the optimization is
         ' enabled.
-        If (asyncImages(0).PixelFormat <> CType(EPixelType.Mono8, EPixelType)) OrElse (bIsMono8Optimized = False) Then
+        If (asyncImages(0).PixelFormat <> EPixelType.Mono8) OrElse (bIsMono8Optimized = False) Then
             ' Create another buffers for the image conversion
             If (iiDIBprev.ImageBuffer = IntPtr.Zero) Then
                 ' One DIB buffer is allocated from the processed first image and reused for every
@@ -478,7 +476,7 @@ Public Partial Class ReplayForm
             If (iiDIBprev.ImageBuffer = IntPtr.Zero) Then
                 ' Was not able to malloc the iiDIBprev buffer to hold the bitmap image, possibly due to the PC running 
                 ' out of memory because the amount of memory required is more than the amount of free physical memory in the PC
-                If (asyncImages(0).PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                If (asyncImages(0).PixelFormat = EPixelType.Mono8) Then
                     If MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" & vbLf & _
                                        "But since the recorded image are all Mono8 images then it might be possible to save the AVI-file if the Mono8 optimization is enabled!" & vbLf & _
                                        "Do you want to temporarily enable the Mono8 optimization during the AVI-file creation?", _
@@ -521,7 +519,7 @@ Public Partial Class ReplayForm
                 If (Not asyncImages Is Nothing) AndAlso (asyncImages.Count > 0) Then
                     ' Calculate frame rate (round to nearest integer value)
                     Dim bitdepthFormat As System.Drawing.Imaging.PixelFormat = System.Drawing.Imaging.PixelFormat.Format32bppArgb
-                    If (bIsMono8Optimized = True) AndAlso (asyncImages(0).PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                    If (bIsMono8Optimized = True) AndAlso (asyncImages(0).PixelFormat = EPixelType.Mono8) Then
                         bitdepthFormat = System.Drawing.Imaging.PixelFormat.Format8bppIndexed
                         ' The optimized stream uses 1 byte per pixel. The 4-byte estimate above
                         ' would otherwise be passed to AddVideoStream.
@@ -560,10 +558,9 @@ Public Partial Class ReplayForm
                             ' save each image to stream one by one.
                             For imageIndex = 0 To myCamera.TotalAsyncImagesRecordedCount - 1
                                 toolStripSaveProgressBar.Value = imageIndex
-                                Dim frameImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = New ImageInfo()
-                                frameImage = Me.CloneImage(asyncImages(imageIndex))
+                                Dim frameImage As Elvimex_FactoryDotNET.Elvimex_FactoryWrapper.ImageInfo = CloneImage(asyncImages(imageIndex))
 
-                                If (frameImage.PixelFormat = CType(EPixelType.Mono8, EPixelType)) Then
+                                If (frameImage.PixelFormat = EPixelType.Mono8) Then
                                     If (bIsMono8Optimized = True) Then
                                         Try
                                             ' Since the pixel format is Mono8 this means that we can just dump the raw buffer into the AVI-stream - without having to convert the image to a DIB.
@@ -669,7 +666,7 @@ Public Partial Class ReplayForm
                                                 Exit For
                                             End If
                                         Catch ex As Exception
-                                            If (iiClone.PixelFormat = CType(EPixelType.Mono8, EPixelType)) AndAlso (bIsMono8Optimized = False) Then
+                                            If (iiClone.PixelFormat = EPixelType.Mono8) AndAlso (bIsMono8Optimized = False) Then
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+. Please try to enable the Mono8 optimization and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             Else
                                                 System.Windows.Forms.MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -72,7 +72,8 @@ Public Module UiTestSupport
         Next
         If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
         Application.DoEvents()
-        If Not form.myErrorStatusForm.IsDisposed Then form.myErrorStatusForm.Close()
+        ' Its own closing handler closes the log file also when the window was never shown.
+        If Not form.myErrorStatusForm.IsDisposed Then Invoke(form.myErrorStatusForm, "Form_Closing", form.myErrorStatusForm, New CancelEventArgs())
         form.myErrorStatusForm.Dispose()
         form.Dispose()
     End Sub

@@ -50,8 +50,8 @@ Partial Public Class TelriVexForm
 
                 ' A non-zero ImageBuffer here marks the shared DIB buffer as allocated. It is
                 ' reused for every 32-bit frame and freed once, at the end of this method.
-                Dim sourceInfo As Elvimex_FactoryWrapper.ImageInfo = New Elvimex_FactoryWrapper.ImageInfo()
-                sourceInfo.ImageBuffer = IntPtr.Zero
+                Dim dibInfo As Elvimex_FactoryWrapper.ImageInfo = New Elvimex_FactoryWrapper.ImageInfo()
+                dibInfo.ImageBuffer = IntPtr.Zero
 
                 ' The first image is processed the same way as every frame so that SizeX and SizeY
                 ' match the final frame size. A rotation can swap width and height, and the AVI
@@ -87,14 +87,14 @@ Partial Public Class TelriVexForm
                 ' The 32-bit DIB buffer is needed unless every frame can go out as 8-bit Mono8. It
                 ' is sized from the processed first image.
                 If imageList.Item(0).PixelFormat <> Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 OrElse optimizeAviFileCreationForMono8 = False Then
-                    If Not sourceInfo.ImageBuffer <> IntPtr.Zero Then
-                        eFactoryError = Elvimex_FactoryWrapper.J_Image_MallocDIB(convertedImageInfo, sourceInfo)
+                    If Not dibInfo.ImageBuffer <> IntPtr.Zero Then
+                        eFactoryError = Elvimex_FactoryWrapper.J_Image_MallocDIB(convertedImageInfo, dibInfo)
                     End If
 
                     ' The buffer is still zero after J_Image_MallocDIB, so it was not allocated.
                     ' Mono8 data can still be written through the 8-bit path, which needs no DIB
                     ' buffer. Any other format has to stop here.
-                    If sourceInfo.ImageBuffer = IntPtr.Zero Then
+                    If dibInfo.ImageBuffer = IntPtr.Zero Then
                         If imageList.Item(0).PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 Then
                             If MessageBox.Show(Me, "The amount of internal memory available for the AVI-file creation is too low!!" + vbLf + "But since the recorded image are all Mono8 images then it might be possible to save the AVI-file if the Mono8 optimization is enabled!" + vbLf + "Do you want to temporarily enable the Mono8 optimization during the AVI-file creation?", "AVI-file Creation Error!", MessageBoxButtons.YesNo, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
                                 optimizeAviFileCreationForMono8 = True
@@ -174,12 +174,12 @@ Partial Public Class TelriVexForm
                                         saveProgressToolStripProgressBar.Value = imageNum
                                         ' Every frame is processed in its own ImageInfo, which is
                                         ' freed at NextImage on the normal path.
-                                        Dim DIBImage As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageNum))
+                                        Dim frameImage As Elvimex_FactoryWrapper.ImageInfo = CloneImage(imageList.Item(imageNum))
                                         ' The top bit of the pixel format value is cleared so that
                                         ' the Mono8 comparison below tests only the remaining
                                         ' bits.
-                                        DIBImage.PixelFormat = DIBImage.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
-                                        If DIBImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 Then
+                                        frameImage.PixelFormat = frameImage.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
+                                        If frameImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 Then
                                             ' In the Mono8 path the frame buffer is wrapped
                                             ' directly as an 8-bit indexed bitmap with stride =
                                             ' width. GDI+ needs a stride that is a multiple of 4,
@@ -188,22 +188,22 @@ Partial Public Class TelriVexForm
                                             If optimizeAviFileCreationForMono8 Then
                                                 Try
                                                     If SelectedCamera.EnableLUT AndAlso Not SelectedCamera.LUT.LutR = IntPtr.Zero Then
-                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(DIBImage, SelectedCamera.LUT)
+                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(frameImage, SelectedCamera.LUT)
                                                     End If
 
                                                     If SelectedCamera.RotateImage Then
-                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Rotate(DIBImage, SelectedCamera.ImageRotateType)
+                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Rotate(frameImage, SelectedCamera.ImageRotateType)
                                                     End If
 
                                                     If SelectedCamera.FlipImageHorizontally Then
-                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(DIBImage, Elvimex_FactoryWrapper.EFlipType.Horizontal)
+                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(frameImage, Elvimex_FactoryWrapper.EFlipType.Horizontal)
                                                     End If
 
                                                     If SelectedCamera.FlipImageVertically Then
-                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(DIBImage, Elvimex_FactoryWrapper.EFlipType.Vertical)
+                                                        eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(frameImage, Elvimex_FactoryWrapper.EFlipType.Vertical)
                                                     End If
 
-                                                    Dim bitmapMono8 As Bitmap = New Bitmap(CInt(DIBImage.SizeX), CInt(DIBImage.SizeY), CInt(DIBImage.SizeX), PixelFormat.Format8bppIndexed, DIBImage.ImageBuffer)
+                                                    Dim bitmapMono8 As Bitmap = New Bitmap(CInt(frameImage.SizeX), CInt(frameImage.SizeY), CInt(frameImage.SizeX), PixelFormat.Format8bppIndexed, frameImage.ImageBuffer)
                                                     If Not bitmapMono8 Is Nothing Then
                                                         ' The grey palette is built once and reused for all
                                                         ' frames. A ColorPalette can only be got from a
@@ -221,19 +221,19 @@ Partial Public Class TelriVexForm
                                                         If Not aviStream Is Nothing Then
                                                             aviStream.AddFrame(bitmapMono8)
                                                         End If
-                                                        ' The bitmap shares DIBImage's buffer. It must be
+                                                        ' The bitmap shares frameImage's buffer. It must be
                                                         ' disposed before NextImage frees that buffer.
                                                         bitmapMono8.Dispose()
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
-                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                        Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
                                                     MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+ or because the image width is not 4-byte aligned for the 8-bit monochrome bitmap format!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     internalError = True
-                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                    Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                                     Exit For
                                                 End Try
                                                 ' This skips the 32-bit conversion but still passes
@@ -247,38 +247,38 @@ Partial Public Class TelriVexForm
                                         ' Reached for non-Mono8 frames, and for Mono8 frames when
                                         ' the optimization is off. Both need the shared DIB
                                         ' buffer.
-                                        If Not (sourceInfo.ImageBuffer = IntPtr.Zero) Then
+                                        If Not (dibInfo.ImageBuffer = IntPtr.Zero) Then
 
                                             If SelectedCamera.EnableLUT AndAlso Not SelectedCamera.LUT.LutR = IntPtr.Zero Then
-                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(DIBImage, SelectedCamera.LUT)
+                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_LUT(frameImage, SelectedCamera.LUT)
                                             End If
 
                                             If SelectedCamera.RotateImage Then
-                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Rotate(DIBImage, SelectedCamera.ImageRotateType)
+                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Rotate(frameImage, SelectedCamera.ImageRotateType)
                                             End If
 
                                             If SelectedCamera.FlipImageHorizontally Then
-                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(DIBImage, Elvimex_FactoryWrapper.EFlipType.Horizontal)
+                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(frameImage, Elvimex_FactoryWrapper.EFlipType.Horizontal)
                                             End If
 
                                             If SelectedCamera.FlipImageVertically Then
-                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(DIBImage, Elvimex_FactoryWrapper.EFlipType.Vertical)
+                                                eFactoryError = Elvimex_FactoryWrapper.J_Image_Flip(frameImage, Elvimex_FactoryWrapper.EFlipType.Vertical)
                                             End If
 
                                             ' Converts the processed frame into the shared 32-bit
                                             ' DIB using the white-balance gains. Each frame
                                             ' overwrites the previous one, so the frame must be
                                             ' written before the next iteration.
-                                            eFactoryError = Elvimex_FactoryWrapper.J_Image_FromRawToDIB(DIBImage, sourceInfo, redGain, greenGain, blueGain)
+                                            eFactoryError = Elvimex_FactoryWrapper.J_Image_FromRawToDIB(frameImage, dibInfo, redGain, greenGain, blueGain)
 
-                                            sourceInfo.PixelFormat = sourceInfo.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
+                                            dibInfo.PixelFormat = dibInfo.PixelFormat And CType(&H7FFFFFFF, Elvimex_FactoryWrapper.EPixelFormatType)
                                             ' A frame whose conversion returns an error ends the export
                                             ' with a message, as the other frame errors do.
                                             If eFactoryError = Elvimex_FactoryWrapper.EFactoryError.NoError Then
                                                 Try
                                                     ' The stride is width x 4 bytes, which is always a
                                                     ' multiple of 4, so any width is accepted here.
-                                                    Dim frameBitmap As Bitmap = New Bitmap(CInt(sourceInfo.SizeX), CInt(sourceInfo.SizeY), CInt(sourceInfo.SizeX) * 4, PixelFormat.Format32bppArgb, sourceInfo.ImageBuffer)
+                                                    Dim frameBitmap As Bitmap = New Bitmap(CInt(dibInfo.SizeX), CInt(dibInfo.SizeY), CInt(dibInfo.SizeX) * 4, PixelFormat.Format32bppArgb, dibInfo.ImageBuffer)
                                                     If Not frameBitmap Is Nothing Then
                                                         If Not aviStream Is Nothing Then
                                                             aviStream.AddFrame(frameBitmap)
@@ -287,37 +287,37 @@ Partial Public Class TelriVexForm
                                                     Else
                                                         MessageBox.Show(Me, "Unable to create Bitmap image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                         internalError = True
-                                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                        Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                                         Exit For
                                                     End If
                                                 Catch ex As System.Exception
                                                     ' The Mono8 hint is only offered when the frame is
                                                     ' Mono8 and the optimization was not already in use.
-                                                    If DIBImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 AndAlso optimizeAviFileCreationForMono8 = False Then
+                                                    If frameImage.PixelFormat = Elvimex_FactoryWrapper.EPixelFormatType.J_GVSP_PIX_MONO8 AndAlso optimizeAviFileCreationForMono8 = False Then
                                                         MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+. Please try to enable the Mono8 optimization and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     Else
                                                         MessageBox.Show(Me, ex.Message + vbLf + "This error most likely happens because of the image size is too big to be handled by GDI+.", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                     End If
                                                     internalError = True
-                                                    Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                    Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                                     Exit For
                                                 End Try
 
                                             Else
                                                 MessageBox.Show(Me, "Unable to convert the image to be added to the AVI file!!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                                 internalError = True
-                                                Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                                Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                                 Exit For
                                             End If
 
                                         Else
                                             MessageBox.Show(Me, "Unable to allocate memory for the image conversion required for the AVI-file creation!" + vbLf + "This is most likely happening because the number of recorded images exceeds the memory capacity of the PC. Please lower the number of recorded images and try again!", "AVI-file creation error!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                             internalError = True
-                                            Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                            Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                             Exit For
                                         End If
 NextImage:
-                                        Elvimex_FactoryWrapper.J_Image_Free(DIBImage)
+                                        Elvimex_FactoryWrapper.J_Image_Free(frameImage)
                                         ' DoEvents keeps the progress bar and the window
                                         ' responsive during a long export, and lets a cancel
                                         ' request be seen by the check below.
@@ -361,9 +361,9 @@ NextImage:
 
                 ' The shared DIB is freed only if it was allocated. Resetting the pointer keeps a
                 ' second free from happening.
-                If Not sourceInfo.ImageBuffer = IntPtr.Zero Then
-                    Elvimex_FactoryWrapper.J_Image_Free(sourceInfo)
-                    sourceInfo.ImageBuffer = IntPtr.Zero
+                If Not dibInfo.ImageBuffer = IntPtr.Zero Then
+                    Elvimex_FactoryWrapper.J_Image_Free(dibInfo)
+                    dibInfo.ImageBuffer = IntPtr.Zero
                 End If
             End If
         End If

@@ -123,7 +123,7 @@ Partial Public Class TelriVexForm
                     ' camera share one adapter. Whichever of the two is shown first creates it.
                     If localDeviceSetingsAdapterMap.ContainsKey(localDevice) = False Then
                         adapter = New LocalDeviceSettingsAdapter()
-                        adapter.m_Camera = localDevice
+                        adapter.m_LocalDevice = localDevice
                         localDeviceSetingsAdapterMap.Add(localDevice, adapter)
                         newInput = True
                     Else
@@ -233,7 +233,7 @@ Partial Public Class TelriVexForm
                     Dim newInput As Boolean = False
                     If localDeviceSetingsAdapterMap.ContainsKey(localDevice) = False Then
                         adapter = New LocalDeviceSettingsAdapter()
-                        adapter.m_Camera = localDevice
+                        adapter.m_LocalDevice = localDevice
                         localDeviceSetingsAdapterMap.Add(localDevice, adapter)
                         newInput = True
                     Else

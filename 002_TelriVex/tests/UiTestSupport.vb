@@ -63,8 +63,8 @@ Public Module UiTestSupport
     End Function
 
     ''' <summary>
-    ''' Stops every camera's acquisition and closes the main window, answering No to saving. Its error
-    ''' window is closed too, which closes the log file that the next window of this process opens.
+    ''' Stops every camera's acquisition and closes the main window, answering No to saving. The error
+    ''' window's log file is closed too, so the next window of this process can open it.
     ''' </summary>
     Public Sub CloseMainWindow(form As TelriVexForm)
         For Each c As CCamera In form.factory.CameraList
@@ -72,8 +72,10 @@ Public Module UiTestSupport
         Next
         If Not form.IsDisposed Then AnswerDialogs(Sub() form.Close(), "No")
         Application.DoEvents()
-        ' Its own closing handler closes the log file also when the window was never shown.
-        If Not form.myErrorStatusForm.IsDisposed Then Invoke(form.myErrorStatusForm, "Form_Closing", form.myErrorStatusForm, New CancelEventArgs())
+        ' An error window that was never shown is only disposed by Close, which leaves its log file open,
+        ' and entries logged after that reopen it. Closed here, it stays closed.
+        Dim logFile = CType(Member(form.myErrorStatusForm, "m_swLogFile"), StreamWriter)
+        If logFile IsNot Nothing Then logFile.Close()
         form.myErrorStatusForm.Dispose()
         form.Dispose()
     End Sub
